@@ -115,8 +115,8 @@ Public Class DeployManagerEnvironmentManagement
                         Try
                             DeployManagerService.Log("LoadTNSNames Regex", logWriter)
                             Dim mc_tns As Integer
-                            For mc_tns = 0 To System.Text.RegularExpressions.Regex.Matches(Global.Deployment.CurrentSession.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns).Count - 1
-                                DBNamesCollection.Add(System.Text.RegularExpressions.Regex.Matches(Global.Deployment.CurrentSession.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(mc_tns).Value.Trim.Substring(0, System.Text.RegularExpressions.Regex.Matches(Global.Deployment.CurrentSession.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(mc_tns).Value.Trim.IndexOf("=")))
+                            For mc_tns = 0 To System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns).Count - 1
+                                DBNamesCollection.Add(System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(mc_tns).Value.Trim.Substring(0, System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(mc_tns).Value.Trim.IndexOf("=")))
                             Next
                         Catch ex As Exception
                             Throw New Exception(ex.Message)

@@ -107,10 +107,10 @@ Partial Public Class Form1
                                 OracleCommand.Parameters.Add("ENVIRONMENT_TYPE", OracleDbType.Int16).Value = row("ENVIRONMENT_TYPE")
                                 OracleCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = rowToCheckOnTarget("TYPE")
                                 OracleCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = rowToCheckOnTarget("NAME")
-                                ' When the dependency's owner equals _objectName and differs from
+                                ' When the dependency's owner equals _currentObjectName and differs from
                                 ' _targetSchemaName, the object is looked up under
                                 ' _targetSchemaName on the target.
-                                OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _objectName) AndAlso _objectName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
+                                OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _currentObjectName) AndAlso _currentObjectName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
                                 Using dbAdapter = New OracleDataAdapter(OracleCommand)
                                     Try
                                         ' Fill(DataSet) writes to the default table, the same one
@@ -367,7 +367,7 @@ WHERE
     End Sub
 
     'Checking correct connection to db and makes sure that user is registered as contributor.
-    Private Sub CheckConnection()
+    Private Sub CheckRepositoryConnection()
 
 
 ' Each failed check shows the repository dialog and jumps back here, so the method returns only
@@ -382,7 +382,7 @@ Retry:
             Dim vRepoConnString As String = "x"
 
             Try
-                vRepoConnString = _encryptor.decrypt(My.Settings.envRepoConnString)
+                vRepoConnString = _encryptor.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString)
                 connection.ConnectionString = vRepoConnString
             Catch
                 rCheckContributor = 1

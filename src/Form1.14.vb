@@ -21,7 +21,7 @@ Partial Public Class Form1
                     ' the type and the name. A node text containing "\" would shift these parts.
                     Dim procedureArray = mainTreeNode.FullPath.Split("\")
 
-                    Using DeployProcedureListForm As DeployManagerNewTestProcedureList = New DeployManagerNewTestProcedureList(Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue)), _connectionIndex, _executionRuns, _abortTestAfterSec, conConnectionString, conSourceConnectionString, _objectName, procedureArray(0), procedureArray(1))
+                    Using DeployProcedureListForm As DeployManagerNewTestProcedureList = New DeployManagerNewTestProcedureList(Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue)), _connectionIndex, _executionRuns, _abortTestAfterSec, conConnectionString, conSourceConnectionString, _currentObjectName, procedureArray(0), procedureArray(1))
 
                         ' A zero return means the procedure list is empty, and no dialog is shown.
                         If DeployProcedureListForm.fnGetProcedureList(1) = 0 Then
@@ -435,7 +435,7 @@ Partial Public Class Form1
         Dim mymail As DeployManagerContactAuthor = New DeployManagerContactAuthor()
         Dim body As String = vbCrLf & vbCrLf & "********************* PLEASE INCLUDE THIS INFO ************************" & vbCrLf & _appName & "," & _appVersion & vbCrLf &
             "Subject: " & mymail.cbSubject.SelectedIndex.ToString() & vbCrLf &
-            "Contact id: " & _encryptor.encrypt(TextBoxClientName.Text.Substring(4) & "||" & My.Settings.envRepoID.ToString & "||" & My.Computer.Info.OSFullName & "||" & IIf(_licenseData.Count() > 0, _licenseData(1), "-") & "||" & _contactReference & "||" & _targetSchemaName & "||" & _objectName) &
+            "Contact id: " & _encryptor.encrypt(TextBoxClientName.Text.Substring(4) & "||" & Global.Deployment.SettingsAccess.Settings.envRepoID.ToString & "||" & My.Computer.Info.OSFullName & "||" & IIf(_licenseData.Count() > 0, _licenseData(1), "-") & "||" & _contactReference & "||" & _targetSchemaName & "||" & _currentObjectName) &
             vbCrLf & "****************************************** "
         mymail.tbMailBody.Text = body
         mymail.ShowDialog()

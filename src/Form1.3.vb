@@ -132,7 +132,7 @@ Partial Public Class Form1
 
     Private Function SaveLicenseRegistry(ByVal userId As String, ByVal localPath As String) As Boolean
         Try
-            Dim compId As String = EncryptToHex(cHardware.GetMotherBoardId().Trim())
+            Dim compId As String = EncryptToHex(ReadBaseBoardSerial().Trim())
             Dim myKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software", True)
             myKey = myKey.CreateSubKey(RegistryKeyPath)
             myKey.SetValue("USERID", EncryptToHex(userId))
@@ -184,7 +184,7 @@ Partial Public Class Form1
         If Len(computerId) < 7 Then
             ' Runs only when the id is shorter than 7 characters. The user name must then be at
             ' least 9 characters long, or Substring throws.
-            computerId = computerId & CurrentSession.User.Name.Substring(1, 1) & CurrentSession.User.Name.Substring(4, 1) & CurrentSession.User.Name.Substring(6, 1) & CurrentSession.User.Name.Substring(8, 1)
+            computerId = computerId & My.User.Name.Substring(1, 1) & My.User.Name.Substring(4, 1) & My.User.Name.Substring(6, 1) & My.User.Name.Substring(8, 1)
         End If
 
         Return computerId
@@ -313,7 +313,7 @@ Partial Public Class Form1
         If Not IsNothing(_licenseData) Then
             ' _licenseData(0) must equal the current user name. On a mismatch the function exits
             ' before setting a return value, so the status label is left empty.
-            If _licenseData(0).ToString() <> CurrentSession.User.Name Then
+            If _licenseData(0).ToString() <> My.User.Name Then
                 MsgBox("User information mismatch!", MsgBoxStyle.Information)
                 TabDeploy.Enabled = False
                 TabAppUsers.Enabled = False ' should not be enabled if neither user 
@@ -397,7 +397,7 @@ Partial Public Class Form1
             ' Both checks must pass. The motherboard id is encrypted again now and compared as hex
             ' with the CompID that SaveLicenseRegistry stored, so this relies on EncryptToHex
             ' giving the same hex for the same input.
-            If strSerialNumber = DecryptHex(storedIdLocalProjectPath) AndAlso EncryptToHex(cHardware.GetMotherBoardId().Trim().ToString()) = storeIdCompID Then
+            If strSerialNumber = DecryptHex(storedIdLocalProjectPath) AndAlso EncryptToHex(ReadBaseBoardSerial().Trim().ToString()) = storeIdCompID Then
                 ' Insert dash into the serial 
                 encryptedKey = encryptedKey.Insert(4, "-")
                 encryptedKey = encryptedKey.Insert(8, "-")

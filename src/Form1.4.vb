@@ -91,7 +91,7 @@ Partial Public Class Form1
             TabDeployManagerCurrUser.Text = My.User.Name
 
             'set the connection string
-            conConnectionString = _encryptor.decrypt(My.Settings.envRepoConnString) & ";Validate Connection=True"
+            conConnectionString = _encryptor.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString) & ";Validate Connection=True"
             _databaseConnection.ConnectionString = conConnectionString
             _scriptWorkForm.conConnectionString = conConnectionString
 
@@ -255,8 +255,8 @@ WHERE
                         ' means the next start cannot open the repository until the string is
                         ' re-entered. Kill ends the process at once, so nothing after it in this
                         ' handler runs.
-                        My.Settings.envRepoConnString = "x"
-                        My.Settings.Save()
+                        Global.Deployment.SettingsAccess.Settings.envRepoConnString = "x"
+                        Global.Deployment.SettingsAccess.Settings.Save()
                         Process.GetCurrentProcess.Kill()
                     End Try
 

@@ -14,9 +14,9 @@ Partial Public Class Form1
         Dim imlList As New ImageList
         Me.TreeViewDatabase.Nodes.Clear()
         imlList.Images.Add("DEFAULT", New Bitmap(1, 1))
-        imlList.Images.Add("PACKAGE", My.Resources.package)
-        imlList.Images.Add("PROCEDURE", My.Resources.procedure)
-        imlList.Images.Add("FUNCTION", My.Resources._function)
+        imlList.Images.Add("PACKAGE", Global.Deployment.LocalizedResources.package)
+        imlList.Images.Add("PROCEDURE", Global.Deployment.LocalizedResources.procedure)
+        imlList.Images.Add("FUNCTION", Global.Deployment.LocalizedResources._function)
         TreeViewDatabase.ImageList = imlList
 
         ' Exits only after the tree is already cleared, so a call made while _busyFlag is True
@@ -36,7 +36,7 @@ Partial Public Class Form1
                     ' that some row matched.
                     If cbDeployManagerSourceDatabaseEnvironment.SelectedValue = row("ENVIRONMENT_ID") Then
                         sDataSourceEnvironmentConnString = row("ENVIRONMENT_CONNECTION_STRING") + ";User ID=" + row("ENVIRONMENT_USER") + ";Password=" + _encryptor.decrypt(row("ENVIRONMENT_PASSWORD")) + ";"
-                        _objectName = row("SCHEMA_NAME")
+                        _currentObjectName = row("SCHEMA_NAME")
                         iCount = 1
                     End If
                 Next
@@ -54,7 +54,7 @@ Partial Public Class Form1
 
                         ' ODP.NET binds by position unless BindByName is set, so "@OWNER" fills :x
                         ' regardless of its name.
-                        ocmd1.Parameters.Add("@OWNER", OracleDbType.Char).Value = _objectName
+                        ocmd1.Parameters.Add("@OWNER", OracleDbType.Char).Value = _currentObjectName
                         Dim dadapterProj1 = New OracleDataAdapter(ocmd1)
                         Using (dadapterProj1)
                             Using dset1 As New DataSet
@@ -185,7 +185,7 @@ Partial Public Class Form1
     Private Sub DeployToTarget(sender As System.Object, e As System.EventArgs) Handles btDeployManagerDatabase.Click
         ' Deploying needs either the admin flag or deploy role level 1.
         If _adminFlag = 1 Or _deployRoleLevel = 1 Then
-            If Not (IsNothing(_targetSchemaName) Or IsNothing(_objectName)) Then
+            If Not (IsNothing(_targetSchemaName) Or IsNothing(_currentObjectName)) Then
 
                 ' These buttons are re-enabled at Continue_Sea_1. Every exit path, the GoTo jumps
                 ' included, ends there.
@@ -204,7 +204,7 @@ Partial Public Class Form1
                         Dim words As String() = selectedNode.FullPath.Split("\")
 
                         'Connect to source and get script of selected object
-                        _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conSourceConnectionString, words(0), words(1), _objectName)
+                        _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conSourceConnectionString, words(0), words(1), _currentObjectName)
 
                         ' With no source text, the files, the compare and the deployment are
                         ' skipped. The node is still unchecked and a worklist entry is still

@@ -120,7 +120,7 @@ End;"
                 Dim objectName() = element.FullPath.Split("\")
 
 
-                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _objectName)
+                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _currentObjectName)
                 If _dataTable.Rows.Count > 0 Then
 
 
@@ -138,7 +138,7 @@ End;"
 
                 ' The file paths and the /dl and /dr labels are wrapped in quotes so that spaces
                 ' survive as single arguments.
-                Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize /dl """ & _objectName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
+                Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize /dl """ & _currentObjectName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
 
             Next
 
@@ -237,7 +237,7 @@ End;"
     Function fnScriptWorkDBObject2Script() As Tuple(Of String, String, String, String)
 
         ' Tuple order: source environment, file repository, source connection string, object name.
-        Return (New Tuple(Of String, String, String, String)(cbDeployManagerSourceDatabaseEnvironment.Text, sDataProjectContributorFileRepo, conSourceConnectionString, _objectName))
+        Return (New Tuple(Of String, String, String, String)(cbDeployManagerSourceDatabaseEnvironment.Text, sDataProjectContributorFileRepo, conSourceConnectionString, _currentObjectName))
 
     End Function
 

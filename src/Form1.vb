@@ -106,6 +106,5 @@ Partial Public Class Form1
     ''' throws a NullReferenceException.
     ''' </summary>
     Private _licenseData As String()
-    Private Const EncryptionKey As String = "YOUR_16_CHAR_KEY"
     Private Const RegistryKeyPath As String = "Miveto\\DBDeployManager"
 End Class
