@@ -15,7 +15,7 @@ Public Class DeployManagerScriptWorkNew
 
     Private Sub cmdCloseForm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeployScriptClose.Click
         ' Hiding keeps the instance and the entered values. Nothing is written to the database.
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -138,7 +138,7 @@ Public Class DeployManagerScriptWorkNew
             ' The form is hidden, not disposed, so the same instance serves the next task. Only
             ' the description, script list and progress are reset below. Assignee, type, module,
             ' priority, link and work ID keep their values.
-            Me.Hide()
+            Me.DialogResult = DialogResult.Cancel
             Me.Invalidate()
             tbScriptWorkDescription.Clear()
             DeployScriptAssociatedCheckedList.Items.Clear()
@@ -180,7 +180,7 @@ Public Class DeployManagerScriptWorkNew
             End Try
         End If
         ' The form hides whether the answer was Yes or No, and also after an error.
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub scriptWorkLink_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles scriptWorkLink.LinkClicked

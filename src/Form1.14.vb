@@ -170,8 +170,59 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ShowEnvironments(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabEnvironments.Enter
-        If _dataCompareAuthLevel = 1 Then
+    ' Duplicates the selected environment into the current project, or creates the project named in
+    ' txCopyProjectName with all the current project's environments and the current user's rights.
+    Private Sub CopyEnvironments(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbCopy.Click
+        If _adminFlag <> 1 Then
+            MsgBox("You are not authorized to copy environments. Please contact your repository administrator.", MsgBoxStyle.Information)
+            Exit Sub
+        End If
+        Dim columns As String = "ENVIRONMENT_NAME, ENVIRONMENT_CONNECTION_STRING, ENVIRONMENT_USER, ENVIRONMENT_PASSWORD, IS_ACTIVE, ENVIRONMENT_TYPE, SCHEMA_NAME"
+        Try
+            Using conCentral = New OracleConnection(conConnectionString)
+                conCentral.Open()
+                Using cmd = New OracleCommand("", conCentral)
+                    cmd.BindByName = True
+                    If rbCopyAllEnvironments.Checked Then
+                        cmd.CommandText = "SELECT SEQ_DBMAN_PROJECTS.NEXTVAL FROM DUAL"
+                        cmd.Parameters.Add("NEW_PROJECT_ID", OracleDbType.Int64).Value = cmd.ExecuteScalar()
+                    ElseIf IsNothing(sDataGridEnvironments.CurrentRow) Then
+                        Exit Sub
+                    Else
+                        cmd.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int64).Value = sDataGridEnvironments.Item("ENVIRONMENT_ID", sDataGridEnvironments.CurrentRow.Index).Value
+                    End If
+                    cmd.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(CStr(cbDeployManagerProject.SelectedValue))
+                    If rbCopyOneEnvironment.Checked Then
+                        cmd.CommandText = "INSERT INTO DBMAN_ENVIRONMENTS (ENVIRONMENT_ID, PROJECT_ID, " & columns & ") SELECT SEQ_DBMAN_ENVIRONMENTS.NEXTVAL, :PROJECT_ID, " & columns & " FROM DBMAN_ENVIRONMENTS WHERE ENVIRONMENT_ID = :ENVIRONMENT_ID"
+                        cmd.ExecuteNonQuery()
+                        LoadEnvironments()
+                    Else
+                        Using tr = conCentral.BeginTransaction()
+                            cmd.Parameters.Add("PROJECT_NAME", OracleDbType.Varchar2, 100).Value = txCopyProjectName.Text.Trim
+                            cmd.CommandText = "INSERT INTO DBMAN_PROJECTS (PROJECT_ID, PROJECT_NAME, PROJECT_FILE_REPO, IS_ACTIVE) SELECT :NEW_PROJECT_ID, :PROJECT_NAME, PROJECT_FILE_REPO, 1 FROM DBMAN_PROJECTS WHERE PROJECT_ID = :PROJECT_ID"
+                            cmd.ExecuteNonQuery()
+                            cmd.Parameters.RemoveAt("PROJECT_NAME")
+                            cmd.CommandText = "INSERT INTO DBMAN_ENVIRONMENTS (ENVIRONMENT_ID, PROJECT_ID, " & columns & ") SELECT SEQ_DBMAN_ENVIRONMENTS.NEXTVAL, :NEW_PROJECT_ID, " & columns & " FROM DBMAN_ENVIRONMENTS WHERE PROJECT_ID = :PROJECT_ID"
+                            cmd.ExecuteNonQuery()
+                            cmd.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64).Value = _contributorId
+                            cmd.CommandText = "INSERT INTO DBMAN_PROJECT_CONTRIBUTORS (PROJECT_CONTRIBUTOR_ID, PROJECT_ID, CONTRIBUTOR_ID, PROJECT_CONTRIBUTOR_FILE_REPO, IS_ACTIVE, IS_ADMIN, IS_READER, IS_WRITER, IS_TESTER) SELECT SEQ_DBMAN_PROJECT_CONTRIBUTORS.NEXTVAL, :NEW_PROJECT_ID, CONTRIBUTOR_ID, PROJECT_CONTRIBUTOR_FILE_REPO, IS_ACTIVE, IS_ADMIN, IS_READER, IS_WRITER, IS_TESTER FROM DBMAN_PROJECT_CONTRIBUTORS WHERE PROJECT_ID = :PROJECT_ID AND CONTRIBUTOR_ID = :CONTRIBUTOR_ID"
+                            cmd.ExecuteNonQuery()
+                            tr.Commit()
+                        End Using
+                        ' The new project joins the project list the way the start loads it.
+                        RefreshProject(sender, e)
+                    End If
+                End Using
+            End Using
+        Catch ex As Exception
+            MsgBox("Failed copying environments, with error:" & ex.Message, MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    ' Selected tab, not Enter: see ShowProjectUsers.
+    Private Sub ShowEnvironments(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
+        If TabControl1.SelectedTab IsNot TabEnvironments Then
+        ElseIf _dataCompareAuthLevel = 1 Then
             ' The grid is reloaded every time the tab is entered, so edits by others show up.
             LoadEnvironments()
         Else
@@ -229,8 +280,11 @@ Partial Public Class Form1
         End Using
     End Sub
 
-    Private Sub ShowProjectUsers(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabAppUsers.Enter
-        If _dataCompareAuthLevel = 1 Then
+    ' Reloads when the tab is selected and shown; Mono raises the page's Enter before the grid is
+    ' shown (the column settings were lost) and at every focus move inside it (unsaved edits were lost).
+    Private Sub ShowProjectUsers(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
+        If TabControl1.SelectedTab IsNot TabAppUsers Then
+        ElseIf _dataCompareAuthLevel = 1 Then
             LoadProjectUsers()
         Else
             MsgBox("You are not authorized to view project users. Please contact your repository administrator.", MsgBoxStyle.Information)
@@ -327,6 +381,8 @@ Partial Public Class Form1
                 ' Validate commits a cell still in edit mode into the DataTable. Without it, the
                 ' last edited value would not be in the row that Update sends.
                 Me.Validate() 'ends editing mode (works better than endedit() method)
+                ' Mono's Validate does nothing; this ends the current row's edit so Update sees it.
+                Me.BindingContext(_configDataSet.Tables("Table1")).EndCurrentEdit()
                 ' The adapter opens a closed connection by itself, but the explicit open here
                 ' pairs with the Close call after Update.
                 If _databaseConnection.State = ConnectionState.Closed Then
@@ -378,18 +434,64 @@ Partial Public Class Form1
 
     End Sub
 
+    ' Runs one statement on the repository with the named values, then reloads both user grids.
+    Private Sub ExecuteUserAdmin(ByVal sql As String, ByVal ParamArray values() As Object)
+        Try
+            Using conCentral = New OracleConnection(conConnectionString)
+                conCentral.Open()
+                Using cmd = New OracleCommand(sql, conCentral)
+                    cmd.BindByName = True
+                    For i As Integer = 0 To values.Length - 1 Step 2
+                        cmd.Parameters.Add(New OracleParameter With {.ParameterName = values(i), .Value = values(i + 1)})
+                    Next
+                    cmd.ExecuteNonQuery()
+                End Using
+            End Using
+        Catch ex As Exception
+            MsgBox("Failed saving user, with error:" & ex.Message, MsgBoxStyle.Critical)
+        End Try
+        LoadProjectUsers()
+    End Sub
+
+    Private Sub AddProjectContributor(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btUserAdminAddNewProjContributor.Click
+        If _adminFlag <> 1 Then
+            MsgBox("You are not authorized to add project contributors. Please contact your repository administrator.", MsgBoxStyle.Information)
+        ElseIf Not IsNothing(sDataGridUsers.CurrentRow) Then
+            ' The rights start from the table defaults (active reader); a user already on the project is not added twice.
+            ExecuteUserAdmin("INSERT INTO DBMAN_PROJECT_CONTRIBUTORS (PROJECT_CONTRIBUTOR_ID, PROJECT_ID, CONTRIBUTOR_ID) SELECT SEQ_DBMAN_PROJECT_CONTRIBUTORS.NEXTVAL, :PROJECT_ID, :CONTRIBUTOR_ID FROM DUAL " &
+                "WHERE NOT EXISTS (SELECT 1 FROM DBMAN_PROJECT_CONTRIBUTORS WHERE PROJECT_ID = :PROJECT_ID AND CONTRIBUTOR_ID = :CONTRIBUTOR_ID)",
+                "PROJECT_ID", Integer.Parse(CStr(cbDeployManagerProject.SelectedValue)), "CONTRIBUTOR_ID", sDataGridUsers.Item("CONTRIBUTOR_ID", sDataGridUsers.CurrentRow.Index).Value)
+        End If
+    End Sub
+
+    Private Sub AddNewUser(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btUserAdminAddNew.Click
+        If _adminFlag <> 1 Then
+            MsgBox("You are not authorized to add users. Please contact your repository administrator.", MsgBoxStyle.Information)
+            Exit Sub
+        End If
+        ' The tab has no box for the login, so it is asked for; initials and compare tool path as at registration.
+        Dim login As String = InputBox("Login of the new user (DOMAIN\user):", "Add new user").Trim
+        If login = "" Then Exit Sub
+        ExecuteUserAdmin("INSERT INTO DBMAN_CONTRIBUTORS (CONTRIBUTOR_ID, LOGIN, CONTRIBUTOR_INITIALS, IS_ACTIVE, DEFAULT_PROJECT_ID, WIN_MERGE_CMD_PATH) " &
+            "VALUES (SEQ_DBMAN_CONTRIBUTORS.NEXTVAL, :LOGIN, SUBSTR(NVL(REGEXP_SUBSTR(:LOGIN, '[^\]+', 1, 2), :LOGIN), 1, 2), 1, 0, :WIN_MERGE_CMD_PATH)",
+            "LOGIN", login, "WIN_MERGE_CMD_PATH", FileIO.SpecialDirectories.MyDocuments + "\DeployManager\WinMergePortable\App\WinMerge\WinMergeU.exe")
+    End Sub
+
 
     Private Sub FilterLastThreeDays(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filterLastUpd3.Click
         ' The date is taken from the current moment, including the time of day.
         filterLastUpdDateFrom.Value = System.DateTime.Now.AddDays(-3)
+        filterLastUpdDateFrom.Checked = True
     End Sub
 
     Private Sub FilterLastSevenDays(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filterLastUpd7.Click
         filterLastUpdDateFrom.Value = System.DateTime.Now.AddDays(-7)
+        filterLastUpdDateFrom.Checked = True
     End Sub
 
     Private Sub FilterLastFifteenDays(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filterLastUpd15.Click
         filterLastUpdDateFrom.Value = System.DateTime.Now.AddDays(-15)
+        filterLastUpdDateFrom.Checked = True
     End Sub
 
 
@@ -439,6 +541,10 @@ Partial Public Class Form1
             vbCrLf & "****************************************** "
         mymail.tbMailBody.Text = body
         mymail.ShowDialog()
+    End Sub
+
+    Private Sub StartStepsRecorder(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles txStepsRecorder.LinkClicked
+        Process.Start("psr.exe")
     End Sub
 
     Private Sub OpenWinmergeLink(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles aboutWinmergeLink.LinkClicked

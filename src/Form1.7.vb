@@ -303,12 +303,12 @@ Partial Public Class Form1
         If sDeployScriptWorkId = 0 Then
             _scriptWorkForm.txtDeployScriptWorkID.Text = 0
             _scriptWorkForm.scriptWorkPercOfCompletion.Value = 0
-            _scriptWorkForm.cbScriptWorkContributor.SelectedValue = _contributorId
+            _scriptWorkForm.cbScriptWorkContributor.SelectedValue = CDec(_contributorId)
             ' The last change date is always set to now, in the configured format with the
             ' invariant culture, and is never read from the row.
             _scriptWorkForm.txScriptWorkLastChangeDate.Text = Date.Now.ToString(_dateFormat & " " & _timeFormat, CultureInfo.InvariantCulture)
             _scriptWorkForm.btScriptWorkRemoveSelected.Visible = False
-            _scriptWorkForm.scriptWorkLink.Tag = ""
+            _scriptWorkForm.scriptWorkLink.Tag = DBNull.Value
             _scriptWorkForm.tbScriptWorkDescription.Text = ""
             For Each dRow1 As DataRow In sDataProjectModules.Rows
                 ' For a new item, the DB object defaults to the one set on the selected project
@@ -323,10 +323,10 @@ Partial Public Class Form1
             Next
         Else
             '1. Fill revision data in ScriptWork form
-            _scriptWorkForm.cbScriptWorkContributor.SelectedValue = Me.DataGridViewScripts("CONTRIBUTOR_ID", iRowIndex).Value
+            _scriptWorkForm.cbScriptWorkContributor.SelectedValue = CDec(Me.DataGridViewScripts("CONTRIBUTOR_ID", iRowIndex).Value)
             _scriptWorkForm.txtDeployScriptWorkID.Text = Me.DataGridViewScripts("WORK_ID", iRowIndex).Value
-            _scriptWorkForm.cbScriptWorkWorkType.SelectedValue = Me.DataGridViewScripts("WORK_TYPE_ID", iRowIndex).Value
-            _scriptWorkForm.cbScriptWorkProjectModule.SelectedValue = Me.DataGridViewScripts("PROJECT_MODULE_ID", iRowIndex).Value
+            _scriptWorkForm.cbScriptWorkWorkType.SelectedValue = CDec(Me.DataGridViewScripts("WORK_TYPE_ID", iRowIndex).Value)
+            _scriptWorkForm.cbScriptWorkProjectModule.SelectedValue = CDec(Me.DataGridViewScripts("PROJECT_MODULE_ID", iRowIndex).Value)
             ' PERCENT_COMPLETE is stored as a fraction, so 0.25 shows as 25.
             _scriptWorkForm.scriptWorkPercOfCompletion.Value = Me.DataGridViewScripts("PERCENT_COMPLETE", iRowIndex).Value * 100
             _scriptWorkForm.tbScriptWorkDescription.Text = Me.DataGridViewScripts("DESCRIPTION", iRowIndex).Value

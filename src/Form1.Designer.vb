@@ -1616,7 +1616,6 @@ Partial Class Form1
         Me.btUserAdminAddNew.TabIndex = 8
         Me.btUserAdminAddNew.Text = "     ADD NEW"
         Me.btUserAdminAddNew.UseVisualStyleBackColor = True
-        Me.btUserAdminAddNew.Visible = False
         '
         'Label15
         '

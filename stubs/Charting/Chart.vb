@@ -111,10 +111,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
     End Class
     Public Class DataPointCollection
         Inherits Collection(Of DataPoint)
-        Private ReadOnly _series As Series
-        Friend Sub New(series As Series)
-            _series = series
-        End Sub
         Public Function AddXY(xValue As Object, yValue As Object) As Integer
             Add(New DataPoint With {.XValue = xValue, .YValue = Convert.ToDouble(yValue, CultureInfo.InvariantCulture)})
             Return Count - 1
@@ -123,9 +119,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
 
     Public Class Series
         Inherits ChartNamedElement
-        Public Sub New()
-            Points = New DataPointCollection(Me)
-        End Sub
         Public Property ChartType As SeriesChartType = SeriesChartType.Column
         Public Property Font As Font
         Public Property LabelForeColor As Color = Color.Black
@@ -133,7 +126,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Property XValueMember As String = ""
         Public Property YValueMembers As String = ""
         Public Property YValueType As ChartValueType
-        Public ReadOnly Property Points As DataPointCollection
+        Public ReadOnly Property Points As New DataPointCollection
     End Class
 
     Public Class Chart

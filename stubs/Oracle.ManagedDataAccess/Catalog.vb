@@ -19,11 +19,10 @@ INSERT INTO sqlite_sequence(name, seq) SELECT 'ALL_OBJECTS', 73000 WHERE NOT EXI
 CREATE TABLE IF NOT EXISTS ALL_SOURCE(OWNER TEXT, NAME TEXT, TYPE TEXT, LINE INTEGER, TEXT TEXT);
 CREATE TABLE IF NOT EXISTS ALL_VIEWS(OWNER TEXT, VIEW_NAME TEXT, TEXT_LENGTH INTEGER, TEXT TEXT);
 CREATE TABLE IF NOT EXISTS ALL_TABLES(OWNER TEXT, TABLE_NAME TEXT, TABLESPACE_NAME TEXT, STATUS TEXT, TEMPORARY TEXT, DURATION TEXT);
-CREATE TABLE IF NOT EXISTS ALL_TAB_COLS(OWNER TEXT, TABLE_NAME TEXT, COLUMN_NAME TEXT, DATA_TYPE TEXT, DATA_LENGTH INTEGER, DATA_PRECISION INTEGER, DATA_SCALE INTEGER, NULLABLE TEXT, COLUMN_ID INTEGER, DATA_DEFAULT TEXT, CHAR_LENGTH INTEGER, CHAR_USED TEXT, HIDDEN_COLUMN TEXT);
-CREATE VIEW IF NOT EXISTS ALL_TAB_COLUMNS AS SELECT OWNER, TABLE_NAME, COLUMN_NAME, DATA_TYPE, DATA_LENGTH, DATA_PRECISION, DATA_SCALE, NULLABLE, COLUMN_ID, DATA_DEFAULT, CHAR_LENGTH, CHAR_USED FROM ALL_TAB_COLS WHERE HIDDEN_COLUMN = 'NO';
+CREATE TABLE IF NOT EXISTS ALL_TAB_COLS(OWNER TEXT, TABLE_NAME TEXT, COLUMN_NAME TEXT, DATA_TYPE TEXT, DATA_LENGTH INTEGER, DATA_PRECISION INTEGER, DATA_SCALE INTEGER, NULLABLE TEXT, COLUMN_ID INTEGER, DATA_DEFAULT TEXT);
+CREATE VIEW IF NOT EXISTS ALL_TAB_COLUMNS AS SELECT * FROM ALL_TAB_COLS;
 CREATE TABLE IF NOT EXISTS ALL_CONSTRAINTS(OWNER TEXT, CONSTRAINT_NAME TEXT, CONSTRAINT_TYPE TEXT, TABLE_NAME TEXT, SEARCH_CONDITION TEXT, R_OWNER TEXT, R_CONSTRAINT_NAME TEXT, DELETE_RULE TEXT, STATUS TEXT, INDEX_NAME TEXT, GENERATED TEXT);
 CREATE TABLE IF NOT EXISTS ALL_CONS_COLUMNS(OWNER TEXT, CONSTRAINT_NAME TEXT, TABLE_NAME TEXT, COLUMN_NAME TEXT, POSITION INTEGER);
-CREATE TABLE IF NOT EXISTS ALL_INDEXES(OWNER TEXT, INDEX_NAME TEXT, TABLE_OWNER TEXT, TABLE_NAME TEXT, UNIQUENESS TEXT);
 CREATE TABLE IF NOT EXISTS ALL_TAB_PRIVS(GRANTOR TEXT, GRANTEE TEXT, TABLE_SCHEMA TEXT, TABLE_NAME TEXT, PRIVILEGE TEXT, GRANTABLE TEXT, HIERARCHY TEXT, TYPE TEXT);
 CREATE TABLE IF NOT EXISTS ALL_ERRORS(OWNER TEXT, NAME TEXT, TYPE TEXT, SEQUENCE INTEGER, LINE INTEGER, POSITION INTEGER, TEXT TEXT, ATTRIBUTE TEXT, MESSAGE_NUMBER INTEGER);
 CREATE TABLE IF NOT EXISTS ALL_DEPENDENCIES(OWNER TEXT, NAME TEXT, TYPE TEXT, REFERENCED_OWNER TEXT, REFERENCED_NAME TEXT, REFERENCED_TYPE TEXT, REFERENCED_LINK_NAME TEXT, DEPENDENCY_TYPE TEXT);
@@ -37,7 +36,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
         Function TryExecuteDdl(s As OracleSession, sql As String) As Boolean
             If Not DdlHead.IsMatch(sql) Then Return False
             Dim t = Lex(sql), db = s.Db, k1 = W(t, 1)
-            If W(t, 0) = "ALTER" AndAlso Array.IndexOf({"TABLE", "PACKAGE", "PROCEDURE", "FUNCTION", "VIEW"}, k1) < 0 Then Return False
+            If W(t, 0) = "ALTER" AndAlso Not Among(k1, "TABLE|PACKAGE|PROCEDURE|FUNCTION|VIEW") Then Return False
             Dim unit = W(t, 0) = "CREATE" AndAlso t.Take(6).Any(Function(x) x.T = "PACKAGE" OrElse x.T = "PROCEDURE" OrElse x.T = "FUNCTION")
             If Not unit AndAlso t(t.Count - 1).T = ";" Then Throw New OracleException(911, "invalid character")
             EnsureDictionary(db)
@@ -99,6 +98,12 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
         End Function
         Private Function Qn(nm As String()) As String
             Return """" & nm(0) & "." & nm(1) & """"
+        End Function
+        Private Function IsId(x As KTok) As Boolean
+            Return x.K = "I"c OrElse x.K = "Q"c
+        End Function
+        Private Function Among(x As String, l As String) As Boolean
+            Return Array.IndexOf(l.Split("|"c), x) >= 0
         End Function
         Private Function Names(l As IEnumerable(Of String)) As String
             Return " (" & String.Join(", ", l.Select(Function(x) """" & x & """")) & ")"
@@ -238,7 +243,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
         End Function
 
         Private Class Col
-            Public Name, Typ, Def, Aff, CharUsed As String, Len, Prec, Scale As Object, NotNull As Boolean
+            Public Name, Typ, Def, Aff As String, Len, Prec, Scale As Object, NotNull As Boolean
         End Class
         Private Class Con
             Public Name, Typ, Cond, ROwner, RTable, DelRule As String, Cols As New List(Of String), RCols As New List(Of String)
@@ -246,15 +251,14 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
 
         ' Oracle column type at t(i) -> dictionary type, length, precision, scale and SQLite affinity.
         Private Sub ParseType(c As Col, t As List(Of KTok), ByRef i As Integer)
-            Dim n = W(t, i), a As New List(Of Object), tz = ""
+            Dim n = W(t, i), a As New List(Of Object), tz = "", ch = False
             i += 1
             If (n = "DOUBLE" AndAlso W(t, i) = "PRECISION") OrElse (n = "LONG" AndAlso W(t, i) = "RAW") Then n &= " " & W(t, i) : i += 1
-            c.CharUsed = Nothing
             If W(t, i) = "(" Then
                 Dim e = Close(t, i)
                 For j = i + 1 To e - 1
                     If t(j).K = "N"c Then a.Add(CInt(t(j).T)) Else If t(j).T = "*" Then a.Add(Nothing)
-                    If t(j).T = "CHAR" Then c.CharUsed = "C"
+                    If t(j).T = "CHAR" Then ch = True
                 Next
                 i = e + 1
             End If
@@ -268,9 +272,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
                 Case "VARCHAR2", "VARCHAR", "NVARCHAR2", "CHAR", "NCHAR"
                     If n = "VARCHAR" Then c.Typ = "VARCHAR2"
                     Dim l = If(p0, 1)
-                    c.Prec = Nothing : c.Len = If(n.StartsWith("N"), 2 * l, If(c.CharUsed = "C", 4 * l, l))
-                    c.CharUsed = If(c.CharUsed, "B")
-                    c.CharUsed = If(n.StartsWith("N"), "C", c.CharUsed)
+                    c.Len = If(n.StartsWith("N"), 2 * l, If(ch, 4 * l, l))
                 Case "NUMBER", "DECIMAL", "NUMERIC", "INTEGER", "INT", "SMALLINT"
                     c.Typ = "NUMBER" : c.Len = 22 : c.Prec = p0 : c.Scale = If(n.StartsWith("INT") OrElse n = "SMALLINT", 0, If(p1, If(p0 IsNot Nothing, CObj(0), Nothing)))
                     If a.Count > 1 AndAlso p0 Is Nothing Then c.Scale = p1
@@ -328,7 +330,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             While a < b
                 If W(t, a) = "DEFAULT" Then
                     Dim e = a + 2, d = If(W(t, a + 1) = "(", 1, 0)
-                    While e < b AndAlso (d > 0 OrElse Array.IndexOf({"CONSTRAINT", "NOT", "NULL", "PRIMARY", "UNIQUE", "REFERENCES", "CHECK", "ENABLE"}, W(t, e)) < 0)
+                    While e < b AndAlso (d > 0 OrElse Not Among(W(t, e), "CONSTRAINT|NOT|NULL|PRIMARY|UNIQUE|REFERENCES|CHECK|ENABLE"))
                         If W(t, e) = "(" Then d += 1 Else If W(t, e) = ")" Then d -= 1
                         e += 1
                     End While
@@ -361,8 +363,8 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
         End Function
 
         Private Sub AddColDict(db As SqliteConnection, nm As String(), c As Col, id As Integer)
-            Ex(db, "INSERT INTO ALL_TAB_COLS VALUES (?,?,?,?,?,?,?,?,?,?,?,?,'NO')", nm(0), nm(1), c.Name, c.Typ, c.Len, c.Prec, c.Scale, If(c.NotNull, "N", "Y"), id, c.Def,
-               If(c.CharUsed Is Nothing, 0, If(c.Typ.StartsWith("N"), CInt(c.Len) \ 2, If(c.CharUsed = "C", CInt(c.Len) \ 4, c.Len))), c.CharUsed)
+            Ex(db, "INSERT INTO ALL_TAB_COLS(OWNER, TABLE_NAME, COLUMN_NAME, DATA_TYPE, DATA_LENGTH, DATA_PRECISION, DATA_SCALE, NULLABLE, COLUMN_ID, DATA_DEFAULT) VALUES (?,?,?,?,?,?,?,?,?,?)",
+               nm(0), nm(1), c.Name, c.Typ, c.Len, c.Prec, c.Scale, If(c.NotNull, "N", "Y"), id, c.Def)
         End Sub
 
         ' Dictionary rows of a constraint; live adds the unique index SQLite needs on an existing table.
@@ -382,8 +384,6 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             If k.Typ = "P" OrElse k.Typ = "U" Then
                 idx = k.Name
                 If live Then Ex(db, "CREATE UNIQUE INDEX " & Qn({nm(0), idx}) & " ON " & Qn(nm) & Names(k.Cols))
-                Ex(db, "INSERT INTO ALL_INDEXES VALUES (?,?,?,?,'UNIQUE')", nm(0), idx, nm(0), nm(1))
-                Upsert(db, nm(0), idx, "INDEX")
             End If
             If k.Typ = "P" Then Ex(db, "UPDATE ALL_TAB_COLS SET NULLABLE = 'N' WHERE OWNER = ? AND TABLE_NAME = ? AND COLUMN_NAME IN (" & String.Join(",", k.Cols.Select(Function(x) "'" & x.Replace("'", "''") & "'")) & ")", nm(0), nm(1))
             Ex(db, "INSERT INTO ALL_CONSTRAINTS VALUES (?,?,?,?,?,?,?,?,'ENABLED',?,?)", nm(0), k.Name, k.Typ, nm(1), k.Cond, If(rc Is Nothing, Nothing, k.ROwner), rc, If(k.Typ = "R", If(k.DelRule, "NO ACTION"), Nothing), idx, gen)
@@ -397,7 +397,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             If Obj(db, nm(0), nm(1)) IsNot Nothing Then Throw E955()
             If W(t, i) <> "(" Then Throw New OracleException(906, "missing left parenthesis")
             For Each r In Items(t, i)
-                If Array.IndexOf({"CONSTRAINT", "PRIMARY", "UNIQUE", "FOREIGN", "CHECK"}, W(t, r(0))) >= 0 Then
+                If Among(W(t, r(0)), "CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK") Then
                     Dim a = r(0), k = ParseCon(s, sql, t, a, Nothing)
                     If k IsNot Nothing Then cons.Add(k)
                 Else
@@ -500,7 +500,6 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             If Obj(db, tb(0), tb(1), "'TABLE'") Is Nothing Then Throw E942()
             If Obj(db, nm(0), nm(1), "'INDEX'") IsNot Nothing Then Throw E955()
             Ex(db, "CREATE " & If(uniq, "UNIQUE ", "") & "INDEX " & Qn(nm) & " ON " & Qn(tb) & " (" & sql.Substring(t(i + 1).P, t(e - 1).E - t(i + 1).P) & ")")
-            Ex(db, "INSERT INTO ALL_INDEXES VALUES (?,?,?,?,?)", nm(0), nm(1), tb(0), tb(1), If(uniq, "UNIQUE", "NONUNIQUE"))
             Upsert(db, nm(0), nm(1), "INDEX")
         End Sub
 
@@ -510,7 +509,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             If W(t, i) <> "ADD" Then Throw New OracleException(1735, "invalid ALTER TABLE option")
             i += 1
             Dim cons As New List(Of Con)
-            If Array.IndexOf({"CONSTRAINT", "PRIMARY", "UNIQUE", "FOREIGN", "CHECK"}, W(t, i)) >= 0 Then
+            If Among(W(t, i), "CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK") Then
                 cons.Add(ParseCon(s, sql, t, i, Nothing))
             Else
                 For Each r In If(W(t, i) = "(", Items(t, i), New List(Of Integer()) From {New Integer() {i, t.Count}})
@@ -550,14 +549,13 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
                 Next
                 Ex(db, "DELETE FROM ALL_VIEWS WHERE OWNER = ? AND VIEW_NAME = ?", o, n)
             End If
-            If k = "INDEX" Then Ex(db, "DELETE FROM ALL_INDEXES WHERE OWNER = ? AND INDEX_NAME = ?", o, n)
             If k = "SEQUENCE" Then Ex(db, "DELETE FROM STANDIN_SEQUENCES WHERE OWNER = ? AND SEQUENCE_NAME = ?", o, n)
         End Sub
 
         Private Function DoDrop(s As OracleSession, t As List(Of KTok)) As Boolean
             Dim db = s.Db, k = W(t, 1), i = 2
             If k = "PACKAGE" AndAlso W(t, 2) = "BODY" Then k = "PACKAGE BODY" : i = 3
-            If Array.IndexOf({"TABLE", "VIEW", "SEQUENCE", "INDEX", "PACKAGE", "PACKAGE BODY", "PROCEDURE", "FUNCTION"}, k) < 0 Then Return False
+            If Not Among(k, "TABLE|VIEW|SEQUENCE|INDEX|PACKAGE|PACKAGE BODY|PROCEDURE|FUNCTION") Then Return False
             Dim nm = RdName(s, t, i)
             If Obj(db, nm(0), nm(1), "'" & k & "'") Is Nothing Then
                 Select Case k
@@ -569,10 +567,11 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             End If
             Select Case k
                 Case "TABLE"
-                    Ex(db, "DROP TABLE " & Qn(nm))
-                    For Each r In Rows(db, "SELECT OWNER, INDEX_NAME FROM ALL_INDEXES WHERE TABLE_OWNER = ? AND TABLE_NAME = ?", nm(0), nm(1))
-                        DropDict(db, r(0), r(1), "INDEX")
+                    For Each r In Rows(db, "SELECT name FROM sqlite_master WHERE type = 'index' AND tbl_name = ?", nm(0) & "." & nm(1))
+                        Dim x = CStr(r(0))
+                        DropDict(db, x.Split("."c)(0), x.Substring(x.IndexOf("."c) + 1), "INDEX")
                     Next
+                    Ex(db, "DROP TABLE " & Qn(nm))
                 Case "VIEW" : Ex(db, "DROP VIEW IF EXISTS " & Qn(nm))
                 Case "INDEX" : Ex(db, "DROP INDEX IF EXISTS " & Qn(nm))
                 Case "PACKAGE" : DropDict(db, nm(0), nm(1), "PACKAGE BODY")
@@ -585,7 +584,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
         ' GRANT|REVOKE privs ON obj TO|FROM grantees [WITH GRANT OPTION]; system privileges and roles leave these views alone.
         Private Function DoGrant(s As OracleSession, t As List(Of KTok)) As Boolean
             Dim db = s.Db, i = 1, privs As New List(Of String), cur = ""
-            While i < t.Count AndAlso Array.IndexOf({"ON", "TO", "FROM"}, W(t, i)) < 0
+            While i < t.Count AndAlso Not Among(W(t, i), "ON|TO|FROM")
                 If W(t, i) = "," Then
                     privs.Add(cur.Trim()) : cur = ""
                 ElseIf W(t, i) = "(" Then
@@ -609,7 +608,7 @@ CREATE TABLE IF NOT EXISTS ALL_ARGUMENTS(OWNER TEXT, OBJECT_NAME TEXT, PACKAGE_N
             For Each g In gs
                 For Each p In privs
                     Ex(db, "DELETE FROM ALL_TAB_PRIVS WHERE GRANTEE = ? AND TABLE_SCHEMA = ? AND TABLE_NAME = ? AND PRIVILEGE = ?", g, nm(0), nm(1), p)
-                    If W(t, 0) = "GRANT" Then Ex(db, "INSERT INTO ALL_TAB_PRIVS VALUES (?,?,?,?,?,?,'NO',?)", s.UserName, g, nm(0), nm(1), p, opt, ty)
+                    If W(t, 0) = "GRANT" Then Ex(db, "INSERT INTO ALL_TAB_PRIVS VALUES (?,?,?,?,?,?,'NO',?)", nm(0), g, nm(0), nm(1), p, opt, ty)
                 Next
             Next
             Ex(db, "UPDATE ALL_OBJECTS SET LAST_DDL_TIME = ? WHERE OBJECT_ID = ?", Now(), o(0))

@@ -78,7 +78,7 @@ Namespace Oracle.ManagedDataAccess.Client
                 sq += 1
                 Ex(db, "INSERT INTO ALL_ERRORS VALUES (?,?,?,?,?,?,?,'ERROR',?)", o, n, k, sq, line, col, e(1), If(m.Success, CInt(m.Groups(2).Value), 0))
             Next
-            For Each d In deps.GroupBy(Function(x) String.Join(".", x)).Select(Function(g) g.First())
+            For Each d In deps
                 Ex(db, "INSERT INTO ALL_DEPENDENCIES VALUES (?,?,?,?,?,?,NULL,'HARD')", o, n, k, d(0), d(1), d(2))
             Next
             Dim st = If(u.Errs.Count = 0, "VALID", "INVALID")
@@ -92,7 +92,7 @@ Namespace Oracle.ManagedDataAccess.Client
         Private Function Dotted(t As List(Of KTok), ByRef e As Integer) As List(Of String)
             Dim p As New List(Of String) From {t(e).T}
             e += 1
-            While W(t, e) = "." AndAlso e + 1 < t.Count AndAlso (t(e + 1).K = "I"c OrElse t(e + 1).K = "Q"c)
+            While W(t, e) = "." AndAlso e + 1 < t.Count AndAlso IsId(t(e + 1))
                 p.Add(t(e + 1).T) : e += 2
             End While
             Return p
@@ -137,7 +137,7 @@ Namespace Oracle.ManagedDataAccess.Client
                             If w0 = "TYPE" Then u.Types(t(i + 1).T) = kind Else If w0 = "SUBTYPE" Then u.Types(t(i + 1).T) = "=" & k3
                         Case "PRAGMA", "BEGIN", "END"
                         Case Else
-                            If x.K = "I"c OrElse x.K = "Q"c Then AddDecl(u, st, x.T)
+                            If IsId(x) Then AddDecl(u, st, x.T)
                     End Select
                 ElseIf atStart AndAlso Not decl AndAlso depth = 0 AndAlso (x.K = "Q"c OrElse (x.K = "I"c AndAlso Not Kw.Contains(w0))) Then
                     Dim e = i, p = Dotted(t, e)
@@ -178,7 +178,7 @@ Namespace Oracle.ManagedDataAccess.Client
                             Return Bad(u, t, i)
                         Else
                             st.RemoveAt(st.Count - 1)
-                            If top <> "CASEX" AndAlso i + 1 < t.Count AndAlso (t(i + 1).K = "I"c OrElse t(i + 1).K = "Q"c) AndAlso W(t, i + 2) = ";" Then i += 1
+                            If top <> "CASEX" AndAlso i + 1 < t.Count AndAlso IsId(t(i + 1)) AndAlso W(t, i + 2) = ";" Then i += 1
                             If st.Count = 0 Then
                                 If W(t, i + 1) <> ";" Then Return Bad(u, t, i + 1)
                                 Return If(i + 2 < t.Count, Bad(u, t, i + 2), u)
@@ -188,7 +188,7 @@ Namespace Oracle.ManagedDataAccess.Client
                 atStart = nx
                 i += 1
             End While
-            Return Bad(u, t, t.Count)
+            Return If(u.Errs.Count > 0, u, Bad(u, t, t.Count))
         End Function
 
         ' PROCEDURE|FUNCTION name [(params)] [RETURN type] ... IS|AS|; -> the index after it; a body opens a SUB block.
@@ -215,7 +215,7 @@ Namespace Oracle.ManagedDataAccess.Client
             If sb.Func AndAlso W(t, j) = "RETURN" Then
                 Dim a = j + 1
                 j = a
-                While j < t.Count AndAlso Array.IndexOf({"IS", "AS", ";", "PIPELINED", "DETERMINISTIC", "RESULT_CACHE", "PARALLEL_ENABLE", "AUTHID"}, W(t, j)) < 0 : j += 1 : End While
+                While j < t.Count AndAlso Not Among(W(t, j), "IS|AS|;|PIPELINED|DETERMINISTIC|RESULT_CACHE|PARALLEL_ENABLE|AUTHID") : j += 1 : End While
                 sb.Ret = t.GetRange(a, j - a)
             End If
             While j < t.Count AndAlso W(t, j) <> "IS" AndAlso W(t, j) <> "AS" AndAlso W(t, j) <> ";" : j += 1 : End While
@@ -227,14 +227,14 @@ Namespace Oracle.ManagedDataAccess.Client
 
         ' Table names after FROM / JOIN / INTO / UPDATE / USING (a FROM list goes on after commas).
         Private Sub Tables(t As List(Of KTok), j As Integer, u As PUnit, stmt As KTok, list As Boolean)
-            Do While j < t.Count AndAlso (t(j).K = "I"c OrElse t(j).K = "Q"c) AndAlso W(t, j + 1) <> "(" AndAlso Not Kw.Contains(W(t, j))
+            Do While j < t.Count AndAlso IsId(t(j)) AndAlso W(t, j + 1) <> "(" AndAlso Not Kw.Contains(W(t, j))
                 Dim x = t(j), p = Dotted(t, j)
                 If W(t, j) = "@" Then
                     j += 2
                 Else
                     u.Refs.Add(New PRef With {.Kind = "T"c, .Parts = p, .Tok = x, .Stmt = stmt})
                 End If
-                If j < t.Count AndAlso (t(j).K = "I"c OrElse t(j).K = "Q"c) AndAlso Not Kw.Contains(W(t, j)) Then j += 1
+                If j < t.Count AndAlso IsId(t(j)) AndAlso Not Kw.Contains(W(t, j)) Then j += 1
                 If Not list OrElse W(t, j) <> "," Then Exit Do
                 j += 1
             Loop
@@ -270,9 +270,9 @@ Namespace Oracle.ManagedDataAccess.Client
             End If
             Dim l As New List(Of String())
             For i = 0 To t.Count - 1
-                If (t(i).K = "I"c OrElse t(i).K = "Q"c) AndAlso W(t, i - 1) <> "." AndAlso W(t, i - 1) <> ":" AndAlso Not Kw.Contains(W(t, i)) Then
+                If IsId(t(i)) AndAlso W(t, i - 1) <> "." AndAlso W(t, i - 1) <> ":" AndAlso Not Kw.Contains(W(t, i)) Then
                     Dim e = i, p = Dotted(t, e), g = If(p.Count = 1 AndAlso known.Contains(p(0)), Nothing, Resolve(c, o, p))
-                    If g IsNot Nothing AndAlso Not (g(0) = o AndAlso g(1) = n) Then l.Add({g(0), g(1), g(2)})
+                    If g IsNot Nothing AndAlso Not (g(0) = o AndAlso g(1) = n) AndAlso Not l.Any(Function(z) z(0) = g(0) AndAlso z(1) = g(1)) Then l.Add({g(0), g(1), g(2)})
                 End If
             Next
             Return l

@@ -28,25 +28,18 @@ Namespace Oracle.ManagedDataAccess.Client
     Public NotInheritable Class OracleConnection
         Inherits DbConnection
         Friend Session As OracleSession
-        Private _cs As String = ""
+        Public Overrides Property ConnectionString As String = ""
+        Public Overrides ReadOnly Property ServerVersion As String = "19.0.0.0.0"
 
         Public Sub New()
         End Sub
         Public Sub New(connectionString As String)
-            _cs = connectionString
+            Me.ConnectionString = connectionString
         End Sub
 
-        Public Overrides Property ConnectionString As String
-            Get
-                Return _cs
-            End Get
-            Set(value As String)
-                _cs = If(value, "")
-            End Set
-        End Property
-
-        Friend Function Part(ParamArray keys() As String) As String
-            For Each kv In _cs.Split(";"c)
+        ' A value of the connection string ("Key=Value;..."), keys in any case.
+        Private Function Part(ParamArray keys() As String) As String
+            For Each kv In If(ConnectionString, "").Split(";"c)
                 Dim i = kv.IndexOf("="c)
                 If i > 0 AndAlso keys.Contains(kv.Substring(0, i).Trim().ToUpperInvariant()) Then Return kv.Substring(i + 1).Trim()
             Next
@@ -63,11 +56,6 @@ Namespace Oracle.ManagedDataAccess.Client
                 Return If(Part("DATA SOURCE"), "")
             End Get
         End Property
-        Public Overrides ReadOnly Property ServerVersion As String
-            Get
-                Return "19.0.0.0.0"
-            End Get
-        End Property
         Public Overrides ReadOnly Property State As ConnectionState
             Get
                 Return If(Session Is Nothing, ConnectionState.Closed, ConnectionState.Open)
@@ -76,16 +64,14 @@ Namespace Oracle.ManagedDataAccess.Client
 
         Public Overrides Sub Open()
             If Session IsNot Nothing Then Throw New InvalidOperationException("Connection is already open")
-            Session = New OracleSession(Part("DATA SOURCE", "DATASOURCE", "SERVER"), Part("USER ID", "USERID", "UID", "USER"), Part("PASSWORD", "PWD"))
+            Session = New OracleSession(Part("DATA SOURCE", "DATASOURCE"), Part("USER ID", "USERID", "UID"), Part("PASSWORD", "PWD"))
             OnStateChange(New StateChangeEventArgs(ConnectionState.Closed, ConnectionState.Open))
         End Sub
-
         Public Overrides Sub Close()
             If Session Is Nothing Then Return
             Session.Dispose() : Session = Nothing
             OnStateChange(New StateChangeEventArgs(ConnectionState.Open, ConnectionState.Closed))
         End Sub
-
         Public Overrides Sub ChangeDatabase(databaseName As String)
             Throw New NotSupportedException()
         End Sub
@@ -102,14 +88,12 @@ Namespace Oracle.ManagedDataAccess.Client
         Protected Overrides Function BeginDbTransaction(isolationLevel As IsolationLevel) As DbTransaction
             Return BeginTransaction(isolationLevel)
         End Function
-
         Public Shadows Function CreateCommand() As OracleCommand
             Return New OracleCommand With {.Connection = Me}
         End Function
         Protected Overrides Function CreateDbCommand() As DbCommand
             Return CreateCommand()
         End Function
-
         Protected Overrides Sub Dispose(disposing As Boolean)
             If disposing Then Close()
             MyBase.Dispose(disposing)
@@ -118,11 +102,12 @@ Namespace Oracle.ManagedDataAccess.Client
 
     Public NotInheritable Class OracleTransaction
         Inherits DbTransaction
-        Private ReadOnly _c As OracleConnection, _iso As IsolationLevel
+        Private ReadOnly _c As OracleConnection
         Private _s As OracleSession
+        Public Overrides ReadOnly Property IsolationLevel As IsolationLevel
 
         Friend Sub New(c As OracleConnection, iso As IsolationLevel)
-            _c = c : _iso = iso : _s = c.Session
+            _c = c : _s = c.Session : IsolationLevel = iso
         End Sub
         Public Shadows ReadOnly Property Connection As OracleConnection
             Get
@@ -132,11 +117,6 @@ Namespace Oracle.ManagedDataAccess.Client
         Protected Overrides ReadOnly Property DbConnection As DbConnection
             Get
                 Return Connection
-            End Get
-        End Property
-        Public Overrides ReadOnly Property IsolationLevel As IsolationLevel
-            Get
-                Return _iso
             End Get
         End Property
         Public Overrides Sub Commit()
@@ -158,65 +138,7 @@ Namespace Oracle.ManagedDataAccess.Client
     Public NotInheritable Class OracleParameter
         Inherits DbParameter
         Friend T As OracleDbType?
-        Private _dir As ParameterDirection = ParameterDirection.Input
-
-        Public Sub New()
-        End Sub
-        Public Sub New(parameterName As String, oraType As OracleDbType)
-            Me.ParameterName = parameterName : T = oraType
-        End Sub
-        Public Sub New(parameterName As String, oraType As OracleDbType, size As Integer)
-            Me.New(parameterName, oraType) : Me.Size = size
-        End Sub
-
-        Public Property OracleDbType As OracleDbType
-            Get
-                If T.HasValue Then Return T.Value
-                Dim v = Value
-                If TypeOf v Is DateTime Then Return OracleDbType.Date
-                If TypeOf v Is Short OrElse TypeOf v Is Byte Then Return OracleDbType.Int16
-                If TypeOf v Is Integer Then Return OracleDbType.Int32
-                If TypeOf v Is Long OrElse TypeOf v Is Decimal OrElse TypeOf v Is Double OrElse TypeOf v Is Single Then Return OracleDbType.Int64
-                If TypeOf v Is Types.OracleRefCursor Then Return OracleDbType.RefCursor
-                Return OracleDbType.Varchar2
-            End Get
-            Set(value As OracleDbType)
-                T = value
-            End Set
-        End Property
-
-        Public Overrides Property DbType As DbType
-            Get
-                Select Case OracleDbType
-                    Case OracleDbType.Date : Return DbType.DateTime
-                    Case OracleDbType.Int16 : Return DbType.Int16
-                    Case OracleDbType.Int32 : Return DbType.Int32
-                    Case OracleDbType.Int64 : Return DbType.Int64
-                    Case OracleDbType.RefCursor : Return DbType.Object
-                End Select
-                Return DbType.String
-            End Get
-            Set(value As DbType)
-                Select Case value
-                    Case DbType.Date, DbType.DateTime : T = OracleDbType.Date
-                    Case DbType.Int16, DbType.Byte, DbType.Boolean : T = OracleDbType.Int16
-                    Case DbType.Int32 : T = OracleDbType.Int32
-                    Case DbType.Int64, DbType.Decimal, DbType.Double, DbType.Single : T = OracleDbType.Int64
-                    Case Else : T = OracleDbType.Varchar2
-                End Select
-            End Set
-        End Property
-        Public Overrides Sub ResetDbType()
-            T = Nothing
-        End Sub
-        Public Overrides Property Direction As ParameterDirection
-            Get
-                Return _dir
-            End Get
-            Set(value As ParameterDirection)
-                _dir = value
-            End Set
-        End Property
+        Public Overrides Property Direction As ParameterDirection = ParameterDirection.Input
         Public Overrides Property IsNullable As Boolean
         Public Overrides Property ParameterName As String = ""
         Public Overrides Property Size As Integer
@@ -225,41 +147,66 @@ Namespace Oracle.ManagedDataAccess.Client
         Public Overrides Property SourceVersion As DataRowVersion = DataRowVersion.Current
         Public Overrides Property Value As Object
 
-        ' The value as the engine sees it, converted to the parameter's type.
+        Public Sub New()
+        End Sub
+        Public Sub New(parameterName As String, oraType As OracleDbType, Optional size As Integer = 0)
+            Me.ParameterName = parameterName : T = oraType : Me.Size = size
+        End Sub
+
+        ' The type given, else one that fits the value.
+        Public Property OracleDbType As OracleDbType
+            Get
+                If T.HasValue Then Return T.Value
+                If TypeOf Value Is DateTime Then Return OracleDbType.Date
+                If TypeOf Value Is Types.OracleRefCursor Then Return OracleDbType.RefCursor
+                Return If(TypeOf Value Is String OrElse TypeOf Value Is Boolean OrElse Value Is Nothing OrElse TypeOf Value Is DBNull, OracleDbType.Varchar2, OracleDbType.Int64)
+            End Get
+            Set(value As OracleDbType)
+                T = value
+            End Set
+        End Property
+        Public Overrides Property DbType As DbType
+            Get
+                Dim t = OracleDbType
+                Return If(t = OracleDbType.Date, DbType.DateTime, If(t = OracleDbType.RefCursor, DbType.Object, If(t >= OracleDbType.Int16 AndAlso t <= OracleDbType.Int64, DbType.Decimal, DbType.String)))
+            End Get
+            Set(value As DbType)
+                T = If(value = DbType.Date OrElse value = DbType.DateTime, OracleDbType.Date, If(value = DbType.String OrElse value = DbType.AnsiString, OracleDbType.Varchar2, OracleDbType.Int64))
+            End Set
+        End Property
+        Public Overrides Sub ResetDbType()
+            T = Nothing
+        End Sub
+
+        ' The value as the engine sees it, converted to the parameter's type ('' is NULL).
         Friend Function InValue() As Object
             Dim v = Value
-            If _dir = ParameterDirection.Output OrElse _dir = ParameterDirection.ReturnValue Then Return DBNull.Value
-            If v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
-            If TypeOf v Is Types.OracleDate Then v = DirectCast(v, Types.OracleDate).Value
-            Try
-                Select Case OracleDbType
-                    Case OracleDbType.Varchar2, OracleDbType.Char, OracleDbType.Clob
-                        If TypeOf v Is DateTime Then Return F.DT(CDate(v))
-                        Dim s = If(TypeOf v Is IFormattable, DirectCast(v, IFormattable).ToString(Nothing, CultureInfo.InvariantCulture), v.ToString())
-                        Return If(s = "", DBNull.Value, CObj(s))
-                    Case OracleDbType.Int16, OracleDbType.Int32, OracleDbType.Int64
-                        If TypeOf v Is String AndAlso CStr(v).Trim() = "" Then Return DBNull.Value
-                        If TypeOf v Is Boolean Then Return If(CBool(v), 1D, 0D)
+            If Direction = ParameterDirection.Output OrElse Direction = ParameterDirection.ReturnValue OrElse v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
+            Select Case OracleDbType
+                Case OracleDbType.Varchar2, OracleDbType.Char, OracleDbType.Clob
+                    Dim s = If(TypeOf v Is IFormattable AndAlso Not TypeOf v Is DateTime, DirectCast(v, IFormattable).ToString(Nothing, CultureInfo.InvariantCulture), F.Str(v))
+                    Return If(s = "", DBNull.Value, CObj(s))
+                Case OracleDbType.Int16, OracleDbType.Int32, OracleDbType.Int64
+                    If TypeOf v Is String AndAlso CStr(v).Trim() = "" Then Return DBNull.Value
+                    If TypeOf v Is Boolean Then Return If(CBool(v), 1D, 0D)
+                    Try
                         Return Convert.ToDecimal(v, CultureInfo.InvariantCulture)
-                    Case OracleDbType.Date
-                        If TypeOf v Is String Then Return DateTime.Parse(CStr(v), CultureInfo.InvariantCulture)
-                        Return CDate(v)
-                End Select
-            Catch ex As FormatException
-                Throw New OracleException(1722, "invalid number")
-            End Try
+                    Catch ex As FormatException
+                        Throw New OracleException(1722, "invalid number")
+                    End Try
+                Case OracleDbType.Date
+                    ' An Oracle DATE has no fraction of a second.
+                    Dim d = If(TypeOf v Is Types.OracleDate, DirectCast(v, Types.OracleDate).Value, F.Dt_(v))
+                    Return d.AddTicks(-(d.Ticks Mod TimeSpan.TicksPerSecond))
+            End Select
             Return v
         End Function
 
         ' Stores a value the engine produced into an output parameter.
         Friend Sub SetOut(v As Object)
-            If v Is Nothing OrElse TypeOf v Is DBNull Then Value = DBNull.Value : Return
-            Select Case OracleDbType
-                Case OracleDbType.RefCursor : Value = v
-                Case OracleDbType.Varchar2, OracleDbType.Char, OracleDbType.Clob : Value = F.Str(v)
-                Case OracleDbType.Date : Value = If(TypeOf v Is DateTime, v, F.ParseDT(F.Str(v)))
-                Case Else : Value = F.Num(v)
-            End Select
+            Dim t = OracleDbType
+            Value = If(v Is Nothing OrElse TypeOf v Is DBNull, DBNull.Value, If(t = OracleDbType.RefCursor, v, If(t = OracleDbType.Date, CObj(F.Dt_(v)),
+                       If(t >= OracleDbType.Int16 AndAlso t <= OracleDbType.Int64, CObj(F.Num(v)), F.Str(v)))))
         End Sub
     End Class
 
@@ -267,11 +214,10 @@ Namespace Oracle.ManagedDataAccess.Client
         Inherits DbParameterCollection
         Private ReadOnly L As New List(Of OracleParameter)
 
+        ' Index of a parameter by name: exact, else ignoring case and a leading ':'; -1 if none.
         Friend Function Find(name As String) As Integer
             Dim i = L.FindIndex(Function(p) p.ParameterName = name)
-            If i >= 0 Then Return i
-            Dim n = name.TrimStart(":"c)
-            Return L.FindIndex(Function(p) String.Equals(If(p.ParameterName, "").TrimStart(":"c), n, StringComparison.OrdinalIgnoreCase))
+            Return If(i >= 0, i, L.FindIndex(Function(p) String.Equals(If(p.ParameterName, "").TrimStart(":"c), name.TrimStart(":"c), StringComparison.OrdinalIgnoreCase)))
         End Function
         Private Function Ix(name As String) As Integer
             Dim i = Find(name)
@@ -335,6 +281,11 @@ Namespace Oracle.ManagedDataAccess.Client
                 Return L.Count
             End Get
         End Property
+        Public Overrides ReadOnly Property SyncRoot As Object
+            Get
+                Return L
+            End Get
+        End Property
         Public Overrides Function GetEnumerator() As IEnumerator
             Return L.GetEnumerator()
         End Function
@@ -342,7 +293,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return L(index)
         End Function
         Protected Overrides Function GetParameter(parameterName As String) As DbParameter
-            Return Item(parameterName)
+            Return L(Ix(parameterName))
         End Function
         Public Overrides Function IndexOf(value As Object) As Integer
             Return L.IndexOf(TryCast(value, OracleParameter))
@@ -368,26 +319,10 @@ Namespace Oracle.ManagedDataAccess.Client
         Protected Overrides Sub SetParameter(parameterName As String, value As DbParameter)
             L(Ix(parameterName)) = DirectCast(value, OracleParameter)
         End Sub
-        Public Overrides ReadOnly Property SyncRoot As Object
-            Get
-                Return L
-            End Get
-        End Property
     End Class
 
     Public NotInheritable Class OracleCommand
         Inherits DbCommand
-        Private ReadOnly _p As New OracleParameterCollection
-
-        Public Sub New()
-        End Sub
-        Public Sub New(commandText As String)
-            Me.CommandText = commandText
-        End Sub
-        Public Sub New(commandText As String, connection As OracleConnection)
-            Me.CommandText = commandText : Me.Connection = connection
-        End Sub
-
         Public Overrides Property CommandText As String = ""
         Public Overrides Property CommandTimeout As Integer
         Public Overrides Property CommandType As CommandType = CommandType.Text
@@ -396,11 +331,14 @@ Namespace Oracle.ManagedDataAccess.Client
         Public Property BindByName As Boolean
         Public Shadows Property Connection As OracleConnection
         Public Shadows Property Transaction As OracleTransaction
-        Public Shadows ReadOnly Property Parameters As OracleParameterCollection
-            Get
-                Return _p
-            End Get
-        End Property
+        Public Shadows ReadOnly Property Parameters As New OracleParameterCollection
+
+        Public Sub New()
+        End Sub
+        Public Sub New(commandText As String, Optional connection As OracleConnection = Nothing)
+            Me.CommandText = commandText : Me.Connection = connection
+        End Sub
+
         Protected Overrides Property DbConnection As DbConnection
             Get
                 Return Connection
@@ -411,7 +349,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Property
         Protected Overrides ReadOnly Property DbParameterCollection As DbParameterCollection
             Get
-                Return _p
+                Return Parameters
             End Get
         End Property
         Protected Overrides Property DbTransaction As DbTransaction
@@ -435,7 +373,6 @@ Namespace Oracle.ManagedDataAccess.Client
             If Connection Is Nothing OrElse Connection.Session Is Nothing Then Throw New InvalidOperationException("Connection must be open for this operation")
             Return Connection.Session.Run(Me)
         End Function
-
         Public Overrides Function ExecuteNonQuery() As Integer
             Return Run().Affected
         End Function
@@ -443,10 +380,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Dim r = Run()
             Return If(r.Rows.Count > 0 AndAlso r.Names.Count > 0, r.Rows(0)(0), Nothing)
         End Function
-        Public Shadows Function ExecuteReader() As OracleDataReader
-            Return ExecuteReader(CommandBehavior.Default)
-        End Function
-        Public Shadows Function ExecuteReader(behavior As CommandBehavior) As OracleDataReader
+        Public Shadows Function ExecuteReader(Optional behavior As CommandBehavior = CommandBehavior.Default) As OracleDataReader
             Return New OracleDataReader(Run()) With {.CloseConn = If((behavior And CommandBehavior.CloseConnection) <> 0, Connection, Nothing)}
         End Function
         Protected Overrides Function ExecuteDbDataReader(behavior As CommandBehavior) As DbDataReader
@@ -454,11 +388,13 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
     End Class
 
+    ' Reads a result that was read in full when the command ran.
     Public NotInheritable Class OracleDataReader
         Inherits DbDataReader
         Private ReadOnly R As Rs
         Private _i As Integer = -1, _closed As Boolean
         Friend CloseConn As OracleConnection
+        Public Overrides ReadOnly Property Depth As Integer = 0
 
         Friend Sub New(rs As Rs)
             R = rs
@@ -466,15 +402,8 @@ Namespace Oracle.ManagedDataAccess.Client
 
         Private ReadOnly Property Row As Object()
             Get
-                If _closed Then Throw New InvalidOperationException("Invalid operation. The OracleDataReader is closed")
-                If _i < 0 OrElse _i >= R.Rows.Count Then Throw New InvalidOperationException("Operation is not valid due to the current state of the object")
+                If _closed OrElse _i < 0 OrElse _i >= R.Rows.Count Then Throw New InvalidOperationException("Operation is not valid due to the current state of the object")
                 Return R.Rows(_i)
-            End Get
-        End Property
-
-        Public Overrides ReadOnly Property Depth As Integer
-            Get
-                Return 0
             End Get
         End Property
         Public Overrides ReadOnly Property FieldCount As Integer
@@ -499,12 +428,12 @@ Namespace Oracle.ManagedDataAccess.Client
         End Property
         Default Public Overrides ReadOnly Property Item(ordinal As Integer) As Object
             Get
-                Return GetValue(ordinal)
+                Return Row(ordinal)
             End Get
         End Property
         Default Public Overrides ReadOnly Property Item(name As String) As Object
             Get
-                Return GetValue(GetOrdinal(name))
+                Return Row(GetOrdinal(name))
             End Get
         End Property
 
@@ -532,8 +461,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return R.Types(ordinal)
         End Function
         Public Overrides Function GetDataTypeName(ordinal As Integer) As String
-            Dim t = R.Types(ordinal)
-            Return If(t Is GetType(Decimal), "Decimal", If(t Is GetType(DateTime), "Date", "Varchar2"))
+            Return If(R.Types(ordinal) Is GetType(Decimal), "Decimal", If(R.Types(ordinal) Is GetType(DateTime), "Date", "Varchar2"))
         End Function
         Public Overrides Function GetValue(ordinal As Integer) As Object
             Return Row(ordinal)
@@ -558,58 +486,53 @@ Namespace Oracle.ManagedDataAccess.Client
             Return GetString(ordinal)(0)
         End Function
         Public Overrides Function GetChars(ordinal As Integer, dataOffset As Long, buffer() As Char, bufferOffset As Integer, length As Integer) As Long
-            Dim s = GetString(ordinal), n = CInt(Math.Max(0, Math.Min(length, s.Length - dataOffset)))
-            If buffer IsNot Nothing Then s.CopyTo(CInt(dataOffset), buffer, bufferOffset, n)
-            Return If(buffer Is Nothing, s.Length, n)
+            Throw New NotSupportedException()
         End Function
         Public Overrides Function GetDateTime(ordinal As Integer) As DateTime
-            Return CDate(Row(ordinal))
+            Return F.Dt_(Row(ordinal))
         End Function
         Public Overrides Function GetDecimal(ordinal As Integer) As Decimal
-            Return Convert.ToDecimal(Row(ordinal), CultureInfo.InvariantCulture)
+            Return F.Num(Row(ordinal))
         End Function
         Public Overrides Function GetDouble(ordinal As Integer) As Double
-            Return Convert.ToDouble(Row(ordinal), CultureInfo.InvariantCulture)
+            Return F.Dbl(Row(ordinal))
         End Function
         Public Overrides Function GetFloat(ordinal As Integer) As Single
-            Return Convert.ToSingle(Row(ordinal), CultureInfo.InvariantCulture)
+            Return CSng(F.Dbl(Row(ordinal)))
         End Function
         Public Overrides Function GetGuid(ordinal As Integer) As Guid
             Return New Guid(GetString(ordinal))
         End Function
         Public Overrides Function GetInt16(ordinal As Integer) As Short
-            Return Convert.ToInt16(Row(ordinal), CultureInfo.InvariantCulture)
+            Return CShort(F.Num(Row(ordinal)))
         End Function
         Public Overrides Function GetInt32(ordinal As Integer) As Integer
-            Return Convert.ToInt32(Row(ordinal), CultureInfo.InvariantCulture)
+            Return CInt(F.Num(Row(ordinal)))
         End Function
         Public Overrides Function GetInt64(ordinal As Integer) As Long
-            Return Convert.ToInt64(Row(ordinal), CultureInfo.InvariantCulture)
+            Return CLng(F.Num(Row(ordinal)))
         End Function
         Public Overrides Function GetString(ordinal As Integer) As String
             Return F.Str(Row(ordinal))
         End Function
         Public Function GetOracleDate(ordinal As Integer) As Types.OracleDate
-            Dim v = Row(ordinal)
-            Return If(TypeOf v Is DBNull, Types.OracleDate.Null, New Types.OracleDate(If(TypeOf v Is DateTime, CDate(v), F.ParseDT(F.Str(v)))))
+            Return If(IsDBNull(ordinal), Types.OracleDate.Null, New Types.OracleDate(GetDateTime(ordinal)))
         End Function
         Public Overrides Function GetEnumerator() As IEnumerator
             Return New DbEnumerator(Me)
         End Function
 
+        ' ODP.NET's schema table column order (DataType is column 11).
         Public Overrides Function GetSchemaTable() As DataTable
             Dim t As New DataTable("SchemaTable")
-            For Each c In {"ColumnName:S", "ColumnOrdinal:I", "ColumnSize:I", "NumericPrecision:H", "NumericScale:H", "IsUnique:B", "IsKey:B", "IsRowID:B",
-                           "BaseColumnName:S", "BaseSchemaName:S", "BaseTableName:S", "DataType:T", "ProviderType:I", "AllowDBNull:B", "IsAliased:B",
-                           "IsByteSemantic:B", "IsExpression:B", "IsHidden:B", "IsReadOnly:B", "IsLong:B", "IsAutoIncrement:B", "IsRowVersion:B"}
+            For Each c In "ColumnName:S ColumnOrdinal:I ColumnSize:I NumericPrecision:H NumericScale:H IsUnique:B IsKey:B IsRowID:B BaseColumnName:S BaseSchemaName:S BaseTableName:S DataType:T ProviderType:I AllowDBNull:B IsAliased:B IsByteSemantic:B IsExpression:B IsHidden:B IsReadOnly:B IsLong:B IsAutoIncrement:B IsRowVersion:B".Split(" "c)
                 Dim p = c.Split(":"c)
                 t.Columns.Add(p(0), If(p(1) = "S", GetType(String), If(p(1) = "I", GetType(Integer), If(p(1) = "H", GetType(Short), If(p(1) = "T", GetType(Type), GetType(Boolean))))))
             Next
             For i = 0 To FieldCount - 1
-                Dim ty = R.Types(i)
-                t.Rows.Add(R.Names(i), i, If(ty Is GetType(String), 4000, If(ty Is GetType(DateTime), 7, 22)), DBNull.Value, DBNull.Value, False, False, False,
-                           R.Names(i), DBNull.Value, DBNull.Value, ty, If(ty Is GetType(String), CInt(OracleDbType.Varchar2), If(ty Is GetType(DateTime), CInt(OracleDbType.Date), 107)),
-                           True, False, False, False, False, False, False, False, False)
+                Dim ty = R.Types(i), s = ty Is GetType(String), d = ty Is GetType(DateTime)
+                t.Rows.Add(R.Names(i), i, If(s, 4000, If(d, 7, 22)), DBNull.Value, DBNull.Value, False, False, False, R.Names(i), DBNull.Value, DBNull.Value, ty,
+                           If(s, OracleDbType.Varchar2, If(d, OracleDbType.Date, 107)), True, False, False, False, False, False, False, False, False)
             Next
             Return t
         End Function
@@ -678,13 +601,9 @@ Namespace Oracle.ManagedDataAccess.Types
         End Property
         Public ReadOnly Property Value As DateTime
             Get
-                If Not _v.HasValue Then Throw New InvalidOperationException("OracleDate is null")
                 Return _v.Value
             End Get
         End Property
-        Public Overrides Function ToString() As String
-            Return If(_v.HasValue, _v.Value.ToString(), "null")
-        End Function
     End Structure
 
     ' A cursor opened by PL/SQL; its rows were fixed when it was opened.

@@ -10,96 +10,74 @@ Namespace Oracle.ManagedDataAccess.Client
         Public K As Char, T As String   ' I ident (upper), Q quoted ident, S string, N number, B bind, O operator, E end
     End Class
 
+    ' Expression node (K: s n null b id f op u case q list cast star isnull in between like exists pct named over).
     Friend Class Nd
-        Public K As String, S As String
-        Public A As New List(Of Nd)
-        Public Nm As List(Of String)
-        Public Neg, Dist As Boolean
-        Public Q As Sel
-        Public B As Nd
-        Public Wg As List(Of Ob)
-        Public Ov As Nd
-        Public Ix As Integer
+        Public K, S As String, A As New List(Of Nd), Nm As List(Of String), Neg, Dist As Boolean
+        Public Q As Sel, B, Ov As Nd, Wg As List(Of Ob), Ix As Integer
     End Class
 
     Friend Class Ob
         Public E As Nd, Desc As Boolean, Nulls As String
     End Class
 
+    ' A query: a compound (Subs joined by Ops) or one SELECT.
     Friend Class Sel
-        Public Subs As List(Of Sel), Ops As List(Of String)
-        Public Dist As Boolean
-        Public Items As New List(Of Nd), Als As New List(Of String)
-        Public Into As List(Of Nd)
-        Public From As New List(Of Src)
-        Public Where, Having, Lim, Off As Nd
-        Public Group As List(Of Nd)
-        Public Order As List(Of Ob)
-        Public Withs As List(Of KeyValuePair(Of String, Sel))
+        Public Subs As List(Of Sel), Ops As List(Of String), Dist As Boolean
+        Public Items As New List(Of Nd), Als As New List(Of String), Into As List(Of Nd), From As New List(Of Src)
+        Public Where, Having As Nd, Group As List(Of Nd), Order As List(Of Ob)
     End Class
 
-    Friend Class Src
-        Public K As Char, Nm As List(Of String), Al As String, Q As Sel
-        Public L, R As Src, JT As String, On_ As Nd, Cols As List(Of String)
+    Friend Class Src   ' K: T table, Q subquery, J join
+        Public K As Char, Nm As List(Of String), Al As String, Q As Sel, L, R As Src, JT As String, On_ As Nd
     End Class
 
     Friend Class St
-        Public K As String, Q As Sel, T As Src, U As Src
-        Public Cols, SetL, ICols As List(Of String)
-        Public Vals, SetV, IVals, RetE, RetInto As List(Of Nd)
-        Public Where, On_, UWhere, IWhere As Nd
+        Public K As String, Q As Sel, T, U As Src, Cols, SetL, ICols As List(Of String), Vals, SetV, IVals As List(Of Nd), Where, On_, UWhere, IWhere As Nd
     End Class
 
     Friend Module Lexer
         Function Lex(s As String) As List(Of Tk)
             Dim r As New List(Of Tk), i = 0, n = s.Length
+            Dim at = Function(k As Integer) If(k < n, s(k), ChrW(0))
+            Dim word = Function(k As Integer)
+                           While k < n AndAlso (Char.IsLetterOrDigit(s(k)) OrElse "_$#".IndexOf(s(k)) >= 0) : k += 1 : End While
+                           Return k
+                       End Function
             While i < n
-                Dim c = s(i), st = i
+                Dim c = s(i), st = i, t As New Tk
                 If Char.IsWhiteSpace(c) Then
                     i += 1 : Continue While
-                ElseIf c = "-"c AndAlso i + 1 < n AndAlso s(i + 1) = "-"c Then
-                    While i < n AndAlso s(i) <> vbLf : i += 1 : End While
+                ElseIf c = "-"c AndAlso at(i + 1) = "-"c Then
+                    i = s.IndexOf(vbLf, i) : If i < 0 Then i = n
                     Continue While
-                ElseIf c = "/"c AndAlso i + 1 < n AndAlso s(i + 1) = "*"c Then
-                    Dim j = s.IndexOf("*/", i + 2) : i = If(j < 0, n, j + 2) : Continue While
-                End If
-                Dim t As New Tk
-                If Char.IsLetter(c) Then
-                    While i < n AndAlso (Char.IsLetterOrDigit(s(i)) OrElse "_$#".IndexOf(s(i)) >= 0) : i += 1 : End While
-                    t.K = "I"c : t.T = s.Substring(st, i - st).ToUpperInvariant()
-                ElseIf c = """"c Then
+                ElseIf c = "/"c AndAlso at(i + 1) = "*"c Then
+                    i = s.IndexOf("*/", i + 2) : i = If(i < 0, n, i + 2) : Continue While
+                ElseIf Char.IsLetter(c) Then
+                    i = word(i) : t.K = "I"c : t.T = s.Substring(st, i - st).ToUpperInvariant()
+                ElseIf c = """"c OrElse (c = ":"c AndAlso at(i + 1) = """"c) Then
+                    If c = ":"c Then i += 1
                     Dim j = s.IndexOf(""""c, i + 1) : If j < 0 Then Throw Ora(1740, "missing double quote in identifier")
-                    t.K = "Q"c : t.T = s.Substring(i + 1, j - i - 1) : i = j + 1
+                    t.K = If(c = ":"c, "B"c, "Q"c) : t.T = s.Substring(i + 1, j - i - 1) : i = j + 1
                 ElseIf c = "'"c Then
-                    Dim sb As New StringBuilder : i += 1
+                    Dim j = i
                     Do
-                        If i >= n Then Throw Ora(1756, "quoted string not properly terminated")
-                        If s(i) = "'"c Then
-                            If i + 1 < n AndAlso s(i + 1) = "'"c Then sb.Append("'"c) : i += 2 : Continue Do
-                            i += 1 : Exit Do
-                        End If
-                        sb.Append(s(i)) : i += 1
+                        j = s.IndexOf("'"c, j + 1) : If j < 0 Then Throw Ora(1756, "quoted string not properly terminated")
+                        If at(j + 1) <> "'"c Then Exit Do
+                        j += 1
                     Loop
-                    t.K = "S"c : t.T = sb.ToString()
-                ElseIf Char.IsDigit(c) OrElse (c = "."c AndAlso i + 1 < n AndAlso Char.IsDigit(s(i + 1))) Then
-                    While i < n AndAlso (Char.IsDigit(s(i)) OrElse (s(i) = "."c AndAlso Not (i + 1 < n AndAlso s(i + 1) = "."c))) : i += 1 : End While
-                    If i < n AndAlso (s(i) = "e"c OrElse s(i) = "E"c) AndAlso i + 1 < n AndAlso (Char.IsDigit(s(i + 1)) OrElse "+-".IndexOf(s(i + 1)) >= 0) Then
-                        i += 2 : While i < n AndAlso Char.IsDigit(s(i)) : i += 1 : End While
+                    t.K = "S"c : t.T = s.Substring(i + 1, j - i - 1).Replace("''", "'") : i = j + 1
+                ElseIf Char.IsDigit(c) OrElse (c = "."c AndAlso Char.IsDigit(at(i + 1))) Then
+                    While Char.IsDigit(at(i)) OrElse (at(i) = "."c AndAlso at(i + 1) <> "."c) : i += 1 : End While
+                    If (at(i) = "e"c OrElse at(i) = "E"c) AndAlso (Char.IsDigit(at(i + 1)) OrElse "+-".IndexOf(at(i + 1)) >= 0) Then
+                        i += 2 : While Char.IsDigit(at(i)) : i += 1 : End While
                     End If
                     t.K = "N"c : t.T = s.Substring(st, i - st)
-                ElseIf c = ":"c AndAlso i + 1 < n AndAlso (Char.IsLetterOrDigit(s(i + 1)) OrElse s(i + 1) = """"c) Then
-                    i += 1
-                    If s(i) = """"c Then
-                        Dim j = s.IndexOf(""""c, i + 1) : t.T = s.Substring(i + 1, j - i - 1) : i = j + 1
-                    Else
-                        While i < n AndAlso (Char.IsLetterOrDigit(s(i)) OrElse "_$#".IndexOf(s(i)) >= 0) : i += 1 : End While
-                        t.T = s.Substring(st + 1, i - st - 1).ToUpperInvariant()
-                    End If
-                    t.K = "B"c
+                ElseIf c = ":"c AndAlso Char.IsLetterOrDigit(at(i + 1)) Then
+                    i = word(i + 1) : t.K = "B"c : t.T = s.Substring(st + 1, i - st - 1).ToUpperInvariant()
                 Else
-                    t.K = "O"c
                     Dim two = If(i + 1 < n, s.Substring(i, 2), "")
-                    If Array.IndexOf({"||", "<=", ">=", "<>", "!=", "^=", ":=", "=>", ".."}, two) >= 0 Then t.T = two : i += 2 Else t.T = c : i += 1
+                    t.K = "O"c : t.T = If(Array.IndexOf({"||", "<=", ">=", "<>", "!=", "^=", ":=", "=>", ".."}, two) >= 0, two, c)
+                    i += t.T.Length
                 End If
                 r.Add(t)
             End While
@@ -114,10 +92,9 @@ Namespace Oracle.ManagedDataAccess.Client
 
     ' Recursive-descent parser for the Oracle SQL forms in use.
     Friend Class SqlParser
-        Friend Tks As List(Of Tk), P As Integer, NB As Integer
-        Shared ReadOnly Reserved As New HashSet(Of String)(("FROM WHERE GROUP ORDER HAVING UNION MINUS INTERSECT EXCEPT JOIN INNER LEFT RIGHT FULL CROSS NATURAL ON AND OR NOT AS " &
-            "INTO THEN ELSE END WHEN CONNECT START FOR USING SET VALUES RETURNING RETURN LOOP IS IN LIKE BETWEEN WITHIN OVER SELECT WITH BULK OUTER " &
-            "OFFSET FETCH EXCEPTION BEGIN DECLARE IF ELSIF MERGE MATCHED LIMIT").Split(" "c))
+        Friend Tks As List(Of Tk), P, NB As Integer
+        Shared ReadOnly Reserved As New HashSet(Of String)(("FROM WHERE GROUP ORDER HAVING UNION MINUS INTERSECT JOIN INNER LEFT RIGHT FULL CROSS ON AND OR NOT AS " &
+            "INTO THEN ELSE END WHEN CONNECT START FOR USING SET VALUES RETURN LOOP IS IN LIKE BETWEEN WITHIN OVER SELECT WITH BULK OUTER EXCEPTION BEGIN IF ELSIF").Split(" "c))
 
         Sub New(t As List(Of Tk))
             Tks = t
@@ -125,30 +102,20 @@ Namespace Oracle.ManagedDataAccess.Client
         Function Pk(Optional o As Integer = 0) As Tk
             Return Tks(Math.Min(P + o, Tks.Count - 1))
         End Function
-        Function IsW(w As String, Optional o As Integer = 0) As Boolean
-            Dim t = Pk(o) : Return t.K = "I"c AndAlso t.T = w
+        ' Is the token at P+o the keyword or operator w?
+        Function Iz(w As String, Optional o As Integer = 0) As Boolean
+            Dim t = Pk(o) : Return (t.K = "I"c OrElse t.K = "O"c) AndAlso t.T = w
         End Function
-        Function IsO(w As String, Optional o As Integer = 0) As Boolean
-            Dim t = Pk(o) : Return t.K = "O"c AndAlso t.T = w
+        Function Eat(w As String) As Boolean
+            If Not Iz(w) Then Return False
+            P += 1 : Return True
         End Function
-        Function EatW(w As String) As Boolean
-            If IsW(w) Then P += 1 : Return True
-            Return False
-        End Function
-        Function EatO(w As String) As Boolean
-            If IsO(w) Then P += 1 : Return True
-            Return False
-        End Function
-        Sub NeedW(w As String)
-            If Not EatW(w) Then Throw Bad(w)
-        End Sub
-        Sub NeedO(w As String)
-            If Not EatO(w) Then Throw If(w = ")", Ora(907, "missing right parenthesis"), Bad(w))
+        Sub Need(w As String)
+            If Not Eat(w) Then Throw If(w = ")", Ora(907, "missing right parenthesis"), Bad(w))
         End Sub
         Function Bad(Optional w As String = Nothing) As OracleException
-            Dim t = Pk()
-            If t.K = "E"c Then Return Ora(921, "unexpected end of SQL command")
-            Return Ora(933, "SQL command not properly ended" & If(w Is Nothing, "", " (expected " & w & " near '" & t.T & "')"))
+            If Pk().K = "E"c Then Return Ora(921, "unexpected end of SQL command")
+            Return Ora(933, "SQL command not properly ended" & If(w Is Nothing, "", " (expected " & w & " near '" & Pk().T & "')"))
         End Function
         Function Ident() As String
             Dim t = Pk()
@@ -160,42 +127,46 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
         Function Name() As List(Of String)
             Dim l As New List(Of String) From {Ident()}
-            While IsO(".") AndAlso Pk(1).K <> "O"c : P += 1 : l.Add(Ident()) : End While
+            While Iz(".") AndAlso Pk(1).K <> "O"c : P += 1 : l.Add(Ident()) : End While
             Return l
         End Function
-        Function IsQueryStart(Optional o As Integer = 0) As Boolean
-            Return IsW("SELECT", o) OrElse IsW("WITH", o) OrElse (IsO("(", o) AndAlso IsQueryStart(o + 1))
+        Function IsQuery(Optional o As Integer = 0) As Boolean
+            Return Iz("SELECT", o) OrElse Iz("WITH", o) OrElse (Iz("(", o) AndAlso IsQuery(o + 1))
+        End Function
+        Function Lst(f As Func(Of Nd)) As List(Of Nd)
+            Dim l As New List(Of Nd)
+            Do : l.Add(f()) : Loop While Eat(",")
+            Return l
+        End Function
+        Function Par(Of T)(f As Func(Of T)) As T
+            Need("(") : Dim r = f() : Need(")") : Return r
         End Function
 
         Function Stmt() As St
             Dim s As New St
-            If IsQueryStart() Then
+            If IsQuery() Then
                 s.K = "SELECT" : s.Q = Query()
-            ElseIf EatW("INSERT") Then
-                NeedW("INTO") : s.K = "INSERT" : s.T = Tbl()
-                If IsO("(") AndAlso Not IsQueryStart(1) Then s.Cols = ColList()
-                If EatW("VALUES") Then NeedO("(") : s.Vals = ExprList() : NeedO(")") Else s.Q = Query()
-                Returning(s)
-            ElseIf EatW("UPDATE") Then
-                s.K = "UPDATE" : s.T = Tbl() : NeedW("SET") : SetList(s)
-                If EatW("WHERE") Then s.Where = Expr()
-                Returning(s)
-            ElseIf EatW("DELETE") Then
-                EatW("FROM") : s.K = "DELETE" : s.T = Tbl()
-                If EatW("WHERE") Then s.Where = Expr()
-                Returning(s)
-            ElseIf EatW("MERGE") Then
-                NeedW("INTO") : s.K = "MERGE" : s.T = Tbl() : NeedW("USING") : s.U = SrcPrim()
-                NeedW("ON") : NeedO("(") : s.On_ = Expr() : NeedO(")")
-                While EatW("WHEN")
-                    If EatW("MATCHED") Then
-                        NeedW("THEN") : NeedW("UPDATE") : NeedW("SET") : SetList(s)
-                        If EatW("WHERE") Then s.UWhere = Expr()
+            ElseIf Eat("INSERT") Then
+                Need("INTO") : s.K = "INSERT" : s.T = Tbl()
+                If Iz("(") AndAlso Not IsQuery(1) Then s.Cols = Cols()
+                If Eat("VALUES") Then s.Vals = Par(Function() Lst(AddressOf Expr)) Else s.Q = Query()
+            ElseIf Eat("UPDATE") Then
+                s.K = "UPDATE" : s.T = Tbl() : Need("SET") : SetList(s)
+                If Eat("WHERE") Then s.Where = Expr()
+            ElseIf Eat("DELETE") Then
+                Eat("FROM") : s.K = "DELETE" : s.T = Tbl()
+                If Eat("WHERE") Then s.Where = Expr()
+            ElseIf Eat("MERGE") Then
+                Need("INTO") : s.K = "MERGE" : s.T = Tbl() : Need("USING") : s.U = SrcPrim() : Need("ON") : s.On_ = Par(AddressOf Expr)
+                While Eat("WHEN")
+                    If Eat("MATCHED") Then
+                        Need("THEN") : Need("UPDATE") : Need("SET") : SetList(s)
+                        If Eat("WHERE") Then s.UWhere = Expr()
                     Else
-                        NeedW("NOT") : NeedW("MATCHED") : NeedW("THEN") : NeedW("INSERT")
-                        If IsO("(") Then s.ICols = ColList()
-                        NeedW("VALUES") : NeedO("(") : s.IVals = ExprList() : NeedO(")")
-                        If EatW("WHERE") Then s.IWhere = Expr()
+                        Need("NOT") : Need("MATCHED") : Need("THEN") : Need("INSERT")
+                        If Iz("(") Then s.ICols = Cols()
+                        Need("VALUES") : s.IVals = Par(Function() Lst(AddressOf Expr))
+                        If Eat("WHERE") Then s.IWhere = Expr()
                     End If
                 End While
             Else
@@ -204,103 +175,63 @@ Namespace Oracle.ManagedDataAccess.Client
             Return s
         End Function
 
-        Sub Returning(s As St)
-            If EatW("RETURNING") OrElse EatW("RETURN") Then
-                s.RetE = ExprList() : NeedW("INTO") : s.RetInto = ExprList()
-            End If
-        End Sub
         Sub SetList(s As St)
             s.SetL = New List(Of String) : s.SetV = New List(Of Nd)
-            Do
-                Dim n = Name() : NeedO("=") : s.SetL.Add(n.Last) : s.SetV.Add(Expr())
-            Loop While EatO(",")
+            Do : s.SetL.Add(Name().Last) : Need("=") : s.SetV.Add(Expr()) : Loop While Eat(",")
         End Sub
-        Function ColList() As List(Of String)
-            Dim l As New List(Of String) : NeedO("(")
-            Do : l.Add(Name().Last) : Loop While EatO(",")
-            NeedO(")") : Return l
+        Function Cols() As List(Of String)
+            Return Par(Function() Lst(Function() New Nd With {.S = Name().Last}).Select(Function(x) x.S).ToList())
         End Function
         Function Tbl() As Src
-            Dim s As New Src With {.K = "T"c, .Nm = Name()}
-            If IsAlias() Then s.Al = Ident()
-            Return s
+            Return New Src With {.K = "T"c, .Nm = Name(), .Al = If(IsAlias(), Ident(), Nothing)}
         End Function
 
         Function Query() As Sel
-            Dim withs As List(Of KeyValuePair(Of String, Sel)) = Nothing
-            If EatW("WITH") Then
-                withs = New List(Of KeyValuePair(Of String, Sel))
-                Do
-                    Dim n = Ident() : NeedW("AS") : NeedO("(") : withs.Add(New KeyValuePair(Of String, Sel)(n, Query())) : NeedO(")")
-                Loop While EatO(",")
-            End If
             Dim q = QTerm()
-            If IsW("UNION") OrElse IsW("MINUS") OrElse IsW("INTERSECT") OrElse IsW("EXCEPT") Then
-                Dim c As New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)}
-                While IsW("UNION") OrElse IsW("MINUS") OrElse IsW("INTERSECT") OrElse IsW("EXCEPT")
+            If Iz("UNION") OrElse Iz("MINUS") OrElse Iz("INTERSECT") Then
+                q = New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)}
+                While Iz("UNION") OrElse Iz("MINUS") OrElse Iz("INTERSECT")
                     Dim op = Pk().T : P += 1
-                    If op = "MINUS" Then op = "EXCEPT"
-                    If op = "UNION" AndAlso EatW("ALL") Then op = "UNION ALL"
-                    c.Ops.Add(op) : c.Subs.Add(QTerm())
+                    q.Ops.Add(If(op = "MINUS", "EXCEPT", If(op = "UNION" AndAlso Eat("ALL"), "UNION ALL", op))) : q.Subs.Add(QTerm())
                 End While
-                q = c
             End If
-            If IsW("ORDER") Then
+            If Iz("ORDER") Then
                 If q.Order IsNot Nothing Then q = New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)}
                 q.Order = OrderBy()
-            End If
-            If EatW("OFFSET") Then q.Off = Expr() : If Not EatW("ROWS") Then EatW("ROW")
-            If EatW("FETCH") Then
-                If Not EatW("FIRST") Then NeedW("NEXT")
-                q.Lim = Expr() : If Not EatW("ROWS") Then NeedW("ROW")
-                NeedW("ONLY")
-            End If
-            If IsW("FOR") AndAlso IsW("UPDATE", 1) Then
-                P += 2 : If EatW("OF") Then Name() : While EatO(",") : Name() : End While
-                EatW("NOWAIT")
-            End If
-            If withs IsNot Nothing Then
-                If q.Withs IsNot Nothing Then q = New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)}
-                q.Withs = withs
             End If
             Return q
         End Function
 
         Function QTerm() As Sel
-            If EatO("(") Then
-                Dim q = Query() : NeedO(")")
+            If Iz("(") Then
+                Dim q = Par(AddressOf Query)
                 Return If(q.Subs Is Nothing AndAlso q.Order Is Nothing, q, New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)})
             End If
-            NeedW("SELECT")
-            Dim s As New Sel
-            s.Dist = EatW("DISTINCT") OrElse EatW("UNIQUE") : EatW("ALL")
+            Need("SELECT")
+            Dim s As New Sel With {.Dist = Eat("DISTINCT") OrElse Eat("UNIQUE")}
+            Eat("ALL")
             Do
-                If IsO("*") Then
-                    P += 1 : s.Items.Add(New Nd With {.K = "star", .S = ""}) : s.Als.Add(Nothing)
-                Else
-                    Dim st = P, e = Expr(), al As String = Nothing
-                    If EatW("AS") Then
-                        al = Ident()
-                    ElseIf IsAlias() Then
-                        al = Ident()
-                    ElseIf e.K = "id" Then
-                        al = e.Nm.Last
-                    ElseIf e.K <> "star" Then
-                        al = String.Concat(Tks.Skip(st).Take(P - st).Select(Function(t) If(t.K = "S"c, "'" & t.T & "'", If(t.K = "B"c, ":" & t.T, t.T)))).ToUpperInvariant()
-                        If al.Length > 128 Then al = al.Substring(0, 128)
-                    End If
-                    s.Items.Add(e) : s.Als.Add(al)
+                If Eat("*") Then s.Items.Add(New Nd With {.K = "star", .S = ""}) : s.Als.Add(Nothing) : Continue Do
+                Dim st = P, e = Expr(), al As String = Nothing
+                If Eat("AS") OrElse IsAlias() Then
+                    al = Ident()
+                ElseIf e.K = "id" Then
+                    al = e.Nm.Last
+                ElseIf e.K <> "star" Then
+                    al = String.Concat(Tks.Skip(st).Take(P - st).Select(Function(t) If(t.K = "S"c, "'" & t.T & "'", If(t.K = "B"c, ":", "") & t.T))).ToUpperInvariant()
+                    If al.Length > 128 Then al = al.Substring(0, 128)
                 End If
-            Loop While EatO(",")
-            If EatW("BULK") Then Throw Ora(3001, "unimplemented feature: BULK COLLECT")
-            If EatW("INTO") Then s.Into = ExprList()
-            If EatW("FROM") Then
-                Do : s.From.Add(JoinChain()) : Loop While EatO(",")
+                s.Items.Add(e) : s.Als.Add(al)
+            Loop While Eat(",")
+            If Eat("BULK") Then Throw Ora(3001, "unimplemented feature: BULK COLLECT")
+            If Eat("INTO") Then s.Into = Lst(AddressOf Expr)
+            If Eat("FROM") Then
+                Do : s.From.Add(JoinChain()) : Loop While Eat(",")
             End If
-            If EatW("WHERE") Then s.Where = Expr()
-            If IsW("CONNECT") OrElse IsW("START") Then Throw Ora(3001, "unimplemented feature: CONNECT BY")
-            If EatW("GROUP") Then NeedW("BY") : s.Group = ExprList()
-            If EatW("HAVING") Then s.Having = Expr()
+            If Eat("WHERE") Then s.Where = Expr()
+            If Iz("CONNECT") OrElse Iz("START") Then Throw Ora(3001, "unimplemented feature: CONNECT BY")
+            If Eat("GROUP") Then Need("BY") : s.Group = Lst(AddressOf Expr)
+            If Eat("HAVING") Then s.Having = Expr()
             Return s
         End Function
 
@@ -308,107 +239,78 @@ Namespace Oracle.ManagedDataAccess.Client
             Dim l = SrcPrim()
             Do
                 Dim jt As String = Nothing
-                If EatW("JOIN") Then
+                If Eat("JOIN") Then
                     jt = "INNER"
-                ElseIf IsW("INNER") AndAlso IsW("JOIN", 1) Then
-                    P += 2 : jt = "INNER"
-                ElseIf IsW("CROSS") AndAlso IsW("JOIN", 1) Then
-                    P += 2 : jt = "CROSS"
-                ElseIf (IsW("LEFT") OrElse IsW("RIGHT") OrElse IsW("FULL")) AndAlso (IsW("JOIN", 1) OrElse (IsW("OUTER", 1) AndAlso IsW("JOIN", 2))) Then
-                    jt = Pk().T & " OUTER" : P += If(IsW("OUTER", 1), 3, 2)
+                ElseIf (Iz("INNER") OrElse Iz("CROSS")) AndAlso Iz("JOIN", 1) Then
+                    jt = Pk().T : P += 2
+                ElseIf (Iz("LEFT") OrElse Iz("RIGHT") OrElse Iz("FULL")) AndAlso (Iz("JOIN", 1) OrElse (Iz("OUTER", 1) AndAlso Iz("JOIN", 2))) Then
+                    jt = Pk().T & " OUTER" : P += If(Iz("OUTER", 1), 3, 2)
                 Else
                     Return l
                 End If
-                Dim j As New Src With {.K = "J"c, .L = l, .JT = jt, .R = SrcPrim()}
-                If jt <> "CROSS" Then
-                    If EatW("ON") Then
-                        j.On_ = Expr()
-                    ElseIf EatW("USING") Then
-                        j.Cols = ColList()
-                    Else
-                        Throw Bad("ON")
-                    End If
-                End If
-                l = j
+                l = New Src With {.K = "J"c, .L = l, .JT = jt, .R = SrcPrim()}
+                If jt <> "CROSS" Then Need("ON") : l.On_ = Expr()
             Loop
         End Function
 
         Function SrcPrim() As Src
             Dim s As Src
-            If IsO("(") Then
-                If IsQueryStart(1) Then
-                    P += 1 : s = New Src With {.K = "Q"c, .Q = Query()} : NeedO(")")
-                Else
-                    P += 1 : s = JoinChain() : NeedO(")") : Return s
-                End If
-            Else
-                s = New Src With {.K = "T"c, .Nm = Name()}
-            End If
-            EatW("AS")
+            If Iz("(") AndAlso Not IsQuery(1) Then Return Par(AddressOf JoinChain)
+            s = If(Iz("("), New Src With {.K = "Q"c, .Q = Par(AddressOf Query)}, New Src With {.K = "T"c, .Nm = Name()})
+            Eat("AS")
             If IsAlias() Then s.Al = Ident()
             Return s
         End Function
 
         Function OrderBy() As List(Of Ob)
-            NeedW("ORDER") : EatW("SIBLINGS") : NeedW("BY")
+            Need("ORDER") : Need("BY")
             Dim l As New List(Of Ob)
             Do
-                Dim o As New Ob With {.E = Expr()}
-                If EatW("DESC") Then o.Desc = True Else EatW("ASC")
-                If EatW("NULLS") Then o.Nulls = Ident()
+                Dim o As New Ob With {.E = Expr(), .Desc = Eat("DESC")}
+                Eat("ASC")
+                If Eat("NULLS") Then o.Nulls = Ident()
                 l.Add(o)
-            Loop While EatO(",")
+            Loop While Eat(",")
             Return l
         End Function
 
-        Function ExprList() As List(Of Nd)
-            Dim l As New List(Of Nd)
-            Do : l.Add(Expr()) : Loop While EatO(",")
-            Return l
-        End Function
-
-        Shared Function Bin(op As String, l As Nd, r As Nd) As Nd
-            Dim n As New Nd With {.K = "op", .S = op} : n.A.Add(l) : n.A.Add(r) : Return n
+        Shared Function Mk(k As String, s As String, ParamArray a() As Nd) As Nd
+            Dim n As New Nd With {.K = k, .S = s} : n.A.AddRange(a) : Return n
         End Function
 
         Function Expr() As Nd
             Dim l = AndE()
-            While EatW("OR") : l = Bin("OR", l, AndE()) : End While
+            While Eat("OR") : l = Mk("op", "OR", l, AndE()) : End While
             Return l
         End Function
         Function AndE() As Nd
             Dim l = NotE()
-            While EatW("AND") : l = Bin("AND", l, NotE()) : End While
+            While Eat("AND") : l = Mk("op", "AND", l, NotE()) : End While
             Return l
         End Function
         Function NotE() As Nd
-            If EatW("NOT") Then Dim n As New Nd With {.K = "u", .S = "NOT"} : n.A.Add(NotE()) : Return n
-            Return Cmp()
-        End Function
-        Function Cmp() As Nd
-            If IsW("EXISTS") AndAlso IsO("(", 1) Then
-                P += 2 : Dim n As New Nd With {.K = "exists", .Q = Query()} : NeedO(")") : Return n
-            End If
+            If Eat("NOT") Then Return Mk("u", "NOT", NotE())
+            If Iz("EXISTS") AndAlso Iz("(", 1) Then P += 1 : Return New Nd With {.K = "exists", .Q = Par(AddressOf Query)}
             Dim l = Add()
             Do
                 Dim t = Pk()
                 If t.K = "O"c AndAlso Array.IndexOf({"=", "<>", "!=", "^=", "<", ">", "<=", ">="}, t.T) >= 0 Then
-                    P += 1 : l = Bin(If(t.T = "!=" OrElse t.T = "^=", "<>", t.T), l, Add())
-                ElseIf EatW("IS") Then
-                    Dim n As New Nd With {.K = "isnull", .Neg = EatW("NOT")} : NeedW("NULL") : n.A.Add(l) : l = n
+                    P += 1 : l = Mk("op", If(t.T = "!=" OrElse t.T = "^=", "<>", t.T), l, Add())
+                ElseIf Eat("IS") Then
+                    l = Mk("isnull", Nothing, l) : l.Neg = Eat("NOT") : Need("NULL")
                 Else
-                    Dim neg = False
-                    If IsW("NOT") AndAlso (IsW("IN", 1) OrElse IsW("LIKE", 1) OrElse IsW("BETWEEN", 1)) Then P += 1 : neg = True
-                    Dim n As New Nd With {.Neg = neg} : n.A.Add(l)
-                    If EatW("IN") Then
-                        n.K = "in" : NeedO("(")
-                        If IsQueryStart() Then n.Q = Query() Else n.A.AddRange(ExprList())
-                        NeedO(")")
-                    ElseIf EatW("LIKE") Then
+                    Dim neg = Iz("NOT") AndAlso (Iz("IN", 1) OrElse Iz("LIKE", 1) OrElse Iz("BETWEEN", 1))
+                    If neg Then P += 1
+                    Dim n = Mk(Nothing, Nothing, l) : n.Neg = neg
+                    If Eat("IN") Then
+                        n.K = "in" : Need("(")
+                        If IsQuery() Then n.Q = Query() Else n.A.AddRange(Lst(AddressOf Expr))
+                        Need(")")
+                    ElseIf Eat("LIKE") Then
                         n.K = "like" : n.A.Add(Add())
-                        If EatW("ESCAPE") Then n.B = Add()
-                    ElseIf EatW("BETWEEN") Then
-                        n.K = "between" : n.A.Add(Add()) : NeedW("AND") : n.A.Add(Add())
+                        If Eat("ESCAPE") Then n.B = Add()
+                    ElseIf Eat("BETWEEN") Then
+                        n.K = "between" : n.A.Add(Add()) : Need("AND") : n.A.Add(Add())
                     Else
                         Return l
                     End If
@@ -418,21 +320,17 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
         Function Add() As Nd
             Dim l = Mul()
-            While IsO("+") OrElse IsO("-") OrElse IsO("||")
-                Dim op = Pk().T : P += 1 : l = Bin(op, l, Mul())
-            End While
+            While Iz("+") OrElse Iz("-") OrElse Iz("||") : P += 1 : l = Mk("op", Pk(-1).T, l, Mul()) : End While
             Return l
         End Function
         Function Mul() As Nd
             Dim l = Un()
-            While IsO("*") OrElse IsO("/")
-                Dim op = Pk().T : P += 1 : l = Bin(op, l, Un())
-            End While
+            While Iz("*") OrElse Iz("/") : P += 1 : l = Mk("op", Pk(-1).T, l, Un()) : End While
             Return l
         End Function
         Function Un() As Nd
-            If EatO("-") Then Dim n As New Nd With {.K = "u", .S = "-"} : n.A.Add(Un()) : Return n
-            If EatO("+") Then Return Un()
+            If Eat("-") Then Return Mk("u", "-", Un())
+            If Eat("+") Then Return Un()
             Return Prim()
         End Function
 
@@ -443,99 +341,67 @@ Namespace Oracle.ManagedDataAccess.Client
                 Case "N"c : P += 1 : Return New Nd With {.K = "n", .S = t.T}
                 Case "B"c : P += 1 : NB += 1 : Return New Nd With {.K = "b", .S = t.T, .Ix = NB - 1}
                 Case "O"c
-                    If EatO("(") Then
-                        If IsQueryStart() Then
-                            Dim q As New Nd With {.K = "q", .Q = Query()} : NeedO(")") : Return q
-                        End If
-                        Dim e = Expr()
-                        If IsO(",") Then
-                            Dim l As New Nd With {.K = "list"} : l.A.Add(e)
-                            While EatO(",") : l.A.Add(Expr()) : End While
-                            e = l
-                        End If
-                        NeedO(")") : Return e
+                    If Eat("*") Then Return New Nd With {.K = "star", .S = ""}
+                    If Not Eat("(") Then Exit Select
+                    If IsQuery() Then
+                        Dim q As New Nd With {.K = "q", .Q = Query()} : Need(")") : Return q
                     End If
-                    If EatO("*") Then Return New Nd With {.K = "star", .S = ""}
-                    Throw Ora(936, "missing expression")
+                    Dim l = Lst(AddressOf Expr) : Need(")")
+                    Return If(l.Count = 1, l(0), Mk("list", Nothing, l.ToArray()))
                 Case "I"c, "Q"c
                     If t.K = "I"c Then
-                        Select Case t.T
-                            Case "NULL" : P += 1 : Return New Nd With {.K = "null"}
-                            Case "CASE" : P += 1 : Return CaseE()
-                            Case "CAST"
-                                If IsO("(", 1) Then
-                                    P += 2 : Dim n As New Nd With {.K = "cast"} : n.A.Add(Expr()) : NeedW("AS")
-                                    Dim sb As New StringBuilder, d = 0
-                                    While d > 0 OrElse Not IsO(")")
-                                        If Pk().K = "E"c Then Throw Ora(907, "missing right parenthesis")
-                                        If IsO("(") Then d += 1
-                                        If IsO(")") Then d -= 1
-                                        sb.Append(Pk().T) : P += 1
-                                    End While
-                                    P += 1 : n.S = sb.ToString() : Return n
-                                End If
-                            Case "DATE", "TIMESTAMP"
-                                If Pk(1).K = "S"c Then P += 2 : Return New Nd With {.K = "dt", .S = Pk(-1).T}
-                        End Select
-                        If Reserved.Contains(t.T) AndAlso t.T <> "SET" Then Throw Ora(936, "missing expression")
+                        If Eat("NULL") Then Return New Nd With {.K = "null"}
+                        If Eat("CASE") Then
+                            Dim n = Mk("case", Nothing, If(Iz("WHEN"), Nothing, Expr()))
+                            While Eat("WHEN") : n.A.Add(Expr()) : Need("THEN") : n.A.Add(Expr()) : End While
+                            If Eat("ELSE") Then n.B = Expr()
+                            Need("END") : Return n
+                        End If
+                        If Iz("CAST") AndAlso Iz("(", 1) Then
+                            P += 2 : Dim n = Mk("cast", Nothing, Expr()) : Need("AS") : n.S = Ident() : If Iz("(") Then Par(Function() Lst(AddressOf Expr))
+                            Need(")") : Return n
+                        End If
+                        If Reserved.Contains(t.T) AndAlso t.T <> "SET" Then Exit Select
                     End If
                     Dim nm As New List(Of String) From {Ident()}
-                    While IsO(".")
-                        P += 1
-                        If EatO("*") Then Return New Nd With {.K = "star", .S = String.Join(".", nm), .Nm = nm}
+                    While Eat(".")
+                        If Eat("*") Then Return New Nd With {.K = "star", .S = String.Join(".", nm), .Nm = nm}
                         nm.Add(Ident())
                     End While
-                    If IsO("(") Then Return Call_(nm)
-                    If IsO("%") AndAlso Pk(1).K = "I"c Then
-                        P += 2 : Return New Nd With {.K = "pct", .Nm = nm, .S = Pk(-1).T}
-                    End If
+                    If Iz("(") Then Return Call_(nm)
+                    If Iz("%") AndAlso Pk(1).K = "I"c Then P += 2 : Return New Nd With {.K = "pct", .Nm = nm, .S = Pk(-1).T}
                     Return New Nd With {.K = "id", .Nm = nm}
             End Select
             Throw Ora(936, "missing expression")
         End Function
 
         Function Call_(nm As List(Of String)) As Nd
-            P += 1
             Dim f As New Nd With {.K = "f", .Nm = nm, .S = String.Join(".", nm)}
             If f.S.StartsWith("SYS.") Then f.S = f.S.Substring(4)
-            f.Dist = EatW("DISTINCT") : EatW("ALL")
-            If Not IsO(")") Then
-                Do
-                    If IsO("*") AndAlso IsO(")", 1) Then
-                        P += 1 : f.A.Add(New Nd With {.K = "star", .S = ""})
-                    ElseIf (Pk().K = "I"c OrElse Pk().K = "Q"c) AndAlso IsO("=>", 1) Then
-                        Dim n As New Nd With {.K = "named", .S = Ident()} : P += 1 : n.A.Add(Expr()) : f.A.Add(n)
-                    Else
-                        f.A.Add(Expr())
-                    End If
-                Loop While EatO(",")
+            P += 1 : f.Dist = Eat("DISTINCT")
+            If Not Iz(")") Then
+                f.A = Lst(Function()
+                              If Iz("*") AndAlso Iz(")", 1) Then P += 1 : Return New Nd With {.K = "star", .S = ""}
+                              If Pk().K <> "I"c OrElse Not Iz("=>", 1) Then Return Expr()
+                              Dim n As New Nd With {.K = "named", .S = Ident()} : P += 1 : n.A.Add(Expr()) : Return n
+                          End Function)
             End If
-            NeedO(")")
-            If IsW("WITHIN") AndAlso IsW("GROUP", 1) Then P += 2 : NeedO("(") : f.Wg = OrderBy() : NeedO(")")
-            If EatW("OVER") Then
-                NeedO("(") : Dim o As New Nd With {.K = "over"}
-                If EatW("PARTITION") Then NeedW("BY") : o.A = ExprList()
-                If IsW("ORDER") Then o.Wg = OrderBy()
-                Dim sb As New StringBuilder
-                While Not IsO(")")
+            Need(")")
+            If Iz("WITHIN") Then P += 1 : Need("GROUP") : f.Wg = Par(AddressOf OrderBy)
+            If Eat("OVER") Then
+                Need("(") : f.Ov = New Nd With {.K = "over", .S = ""}
+                If Eat("PARTITION") Then Need("BY") : f.Ov.A = Lst(AddressOf Expr)
+                If Iz("ORDER") Then f.Ov.Wg = OrderBy()
+                While Not Eat(")")
                     If Pk().K = "E"c Then Throw Ora(907, "missing right parenthesis")
-                    sb.Append(" " & Pk().T) : P += 1
+                    f.Ov.S &= " " & Pk().T : P += 1
                 End While
-                P += 1 : o.S = sb.ToString() : f.Ov = o
             End If
             Return f
         End Function
-
-        Function CaseE() As Nd
-            Dim n As New Nd With {.K = "case"}
-            n.A.Add(If(IsW("WHEN"), Nothing, Expr()))
-            While EatW("WHEN") : n.A.Add(Expr()) : NeedW("THEN") : n.A.Add(Expr()) : End While
-            If EatW("ELSE") Then n.B = Expr()
-            NeedW("END") : Return n
-        End Function
     End Class
 
-    ' Resolves what is not a column: binds, PL/SQL variables, cursor attributes, stored functions.
+    ' Resolves what is not a column: binds, PL/SQL variables, cursor attributes, the package's own functions.
     Friend Class Resolver
         Overridable Function BindVal(b As Nd) As Object
             Throw Ora(1008, "not all variables bound")
@@ -546,93 +412,178 @@ Namespace Oracle.ManagedDataAccess.Client
         Overridable Function Attr(e As Nd) As Object
             Throw Ora(904, """" & String.Join(".", e.Nm) & "%" & e.S & """: invalid identifier")
         End Function
-        Overridable Function TryCall(f As Nd, em As Em, ByRef sql As String) As Boolean
-            Return False
+        Overridable Function LocalFn(f As Nd) As String
+            Return Nothing
         End Function
-        Overridable ReadOnly Property HasVars As Boolean
-            Get
-                Return False
-            End Get
-        End Property
     End Class
 
     ' Writes a parsed statement as SQLite SQL; values go into parameters @p0, @p1, ...
     Friend Class Em
-        Public Ss As OracleSession, Schema As String, R As Resolver
-        Public Prm As New List(Of Object)
-        Public Hints As String
-        Private ReadOnly Sc As New List(Of Dictionary(Of String, Object))
-        Shared ReadOnly Native As New HashSet(Of String)("COUNT SUM AVG MIN MAX ROW_NUMBER RANK DENSE_RANK LAG LEAD FIRST_VALUE LAST_VALUE NTILE PERCENT_RANK CUME_DIST ABS UPPER LOWER NULLIF LENGTH COALESCE".Split(" "c))
-        Shared ReadOnly Custom As New HashSet(Of String)(("SUBSTR INSTR REPLACE TRIM LTRIM RTRIM LPAD RPAD REGEXP_SUBSTR REGEXP_INSTR REGEXP_REPLACE REGEXP_LIKE REGEXP_COUNT TO_CHAR TO_DATE " &
-            "TO_TIMESTAMP TO_NUMBER TRUNC ROUND ADD_MONTHS MONTHS_BETWEEN LAST_DAY INITCAP CONCAT CEIL FLOOR POWER SIGN SQRT MOD SIMPLE_SQL_NAME").Split(" "c))
+        Public Ss As OracleSession, Schema As String, R As Resolver, Prm As New List(Of Object), Hints As String
+        Private ReadOnly Sc As New List(Of Dictionary(Of String, Object)), Vars As Boolean
+        Shared ReadOnly Native As New HashSet(Of String)("COUNT SUM AVG MIN MAX ROW_NUMBER RANK DENSE_RANK LAG LEAD FIRST_VALUE LAST_VALUE ABS UPPER LOWER NULLIF LENGTH COALESCE".Split(" "c))
+        Shared ReadOnly Custom As New HashSet(Of String)("SUBSTR INSTR REPLACE TRIM LTRIM RTRIM REGEXP_SUBSTR REGEXP_INSTR TO_CHAR TO_DATE TO_TIMESTAMP TO_NUMBER TRUNC ROUND SIMPLE_SQL_NAME".Split(" "c))
 
-        Sub New(s As OracleSession, r As Resolver)
-            Ss = s : Schema = s.CurrentSchema : Me.R = If(r, New Resolver)
+        Sub New(s As OracleSession, r As Resolver, Optional schema As String = Nothing)
+            Ss = s : Me.Schema = If(schema, s.CurrentSchema) : Me.R = If(r, New Resolver) : Vars = TypeOf Me.R Is Env
         End Sub
 
         Function P(v As Object) As String
             Prm.Add(Norm(v)) : Return "@p" & (Prm.Count - 1)
         End Function
 
+        ' A .NET value as SQLite stores it: Long, Double, text ('' is NULL), dates as 'yyyy-MM-dd HH:mm:ss'.
         Shared Function Norm(v As Object) As Object
             If v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
             Select Case Type.GetTypeCode(v.GetType())
                 Case TypeCode.String : Return If(CStr(v) = "", DBNull.Value, v)
                 Case TypeCode.Decimal
                     Dim d = CDec(v)
-                    If d = Decimal.Truncate(d) AndAlso Math.Abs(d) < 9.2E+18D Then Return CLng(d)
-                    Return CDbl(d)
-                Case TypeCode.Int16, TypeCode.Int32, TypeCode.Int64, TypeCode.Byte, TypeCode.SByte, TypeCode.UInt16, TypeCode.UInt32 : Return CLng(v)
+                    Return If(d = Decimal.Truncate(d) AndAlso Math.Abs(d) < 9.2E+18D, CObj(CLng(d)), CDbl(d))
                 Case TypeCode.Single, TypeCode.Double : Return CDbl(v)
                 Case TypeCode.Boolean : Return If(CBool(v), 1L, 0L)
                 Case TypeCode.DateTime : Return F.DT(CDate(v))
+                Case TypeCode.Object : Throw Ora(932, "inconsistent datatypes: unexpected " & v.GetType().Name)
             End Select
-            If TypeOf v Is Types.OracleDate Then Return F.DT(DirectCast(v, Types.OracleDate).Value)
-            Throw Ora(932, "inconsistent datatypes: unexpected " & v.GetType().Name)
+            Return Convert.ToInt64(v)
         End Function
 
         Shared Function Br(n As String) As String
             Return "[" & n & "]"
         End Function
+        Function Lst(l As IEnumerable(Of Nd)) As String
+            Return String.Join(", ", l.Select(Function(x) E(x)))
+        End Function
+        Function Als(t As Src) As String
+            Return Br(If(t.Al, t.Nm.Last))
+        End Function
 
-        ' ---- statements ----
         Function Stmt(s As St) As String
+            Dim t = If(s.T Is Nothing, Nothing, Table(s.T.Nm)), sql As String
             Select Case s.K
                 Case "SELECT"
-                    Dim sql = Query(s.Q)
-                    Hints = HintsOf(s.Q)
-                    Return sql
+                    sql = Query(s.Q) : Hints = HintsOf(s.Q) : Return sql
                 Case "INSERT"
-                    Dim t = Table(s.T.Nm, Nothing)
-                    Dim c = If(s.Cols Is Nothing, "", " (" & String.Join(", ", s.Cols.Select(AddressOf Br)) & ")")
-                    If s.Vals IsNot Nothing Then Return "INSERT INTO " & t & c & " VALUES (" & Lst(s.Vals) & ")" & Ret(s)
-                    Return "INSERT INTO " & t & c & " " & Query(s.Q) & Ret(s)
-                Case "UPDATE", "DELETE"
-                    Dim al = If(s.T.Al, s.T.Nm.Last), t = Table(s.T.Nm, Nothing) & " AS " & Br(al)
-                    Push(New List(Of Src) From {s.T})
-                    Dim sql = If(s.K = "DELETE", "DELETE FROM " & t, "UPDATE " & t & " SET " & String.Join(", ", s.SetL.Select(Function(c, i) Br(c) & " = " & E(s.SetV(i)))))
-                    If s.Where IsNot Nothing Then sql &= " WHERE " & E(s.Where)
-                    sql &= Ret(s) : Sc.RemoveAt(Sc.Count - 1) : Return sql
+                    Return "INSERT INTO " & t & If(s.Cols Is Nothing, "", " (" & String.Join(", ", s.Cols.Select(AddressOf Br)) & ")") & If(s.Vals IsNot Nothing, " VALUES (" & Lst(s.Vals) & ")", " " & Query(s.Q))
                 Case "MERGE"
-                    Dim ta = If(s.T.Al, s.T.Nm.Last), t = Table(s.T.Nm, Nothing)
-                    Dim src = FromSrc(s.U)
-                    Push(New List(Of Src) From {s.T, s.U})
-                    Dim o = E(s.On_), parts As New List(Of String)
+                    ' WHEN MATCHED: an UPDATE of the target rows the ON condition matches; WHEN NOT MATCHED: an INSERT of the other source rows.
+                    Dim src = FromSrc(s.U), parts As New List(Of String)
+                    Push({s.T, s.U})
+                    Dim o = E(s.On_)
                     If s.SetL IsNot Nothing Then
-                        parts.Add("UPDATE " & t & " AS " & Br(ta) & " SET " & String.Join(", ", s.SetL.Select(Function(c, i) Br(c) & " = (SELECT " & E(s.SetV(i)) & " FROM " & src & " WHERE " & o & " LIMIT 1)")) &
+                        parts.Add("UPDATE " & t & " AS " & Als(s.T) & " SET " & String.Join(", ", s.SetL.Select(Function(c, i) Br(c) & " = (SELECT " & E(s.SetV(i)) & " FROM " & src & " WHERE " & o & " LIMIT 1)")) &
                                   " WHERE EXISTS (SELECT 1 FROM " & src & " WHERE " & o & If(s.UWhere Is Nothing, "", " AND " & E(s.UWhere)) & ")")
                     End If
                     If s.IVals IsNot Nothing Then
                         parts.Add("INSERT INTO " & t & If(s.ICols Is Nothing, "", " (" & String.Join(", ", s.ICols.Select(AddressOf Br)) & ")") & " SELECT " & Lst(s.IVals) & " FROM " & src &
-                                  " WHERE NOT EXISTS (SELECT 1 FROM " & t & " AS " & Br(ta) & " WHERE " & o & ")" & If(s.IWhere Is Nothing, "", " AND " & E(s.IWhere)))
+                                  " WHERE NOT EXISTS (SELECT 1 FROM " & t & " AS " & Als(s.T) & " WHERE " & o & ")" & If(s.IWhere Is Nothing, "", " AND " & E(s.IWhere)))
                     End If
-                    Sc.RemoveAt(Sc.Count - 1)
-                    Return String.Join("; ", parts)
+                    sql = String.Join("; ", parts)
+                Case Else
+                    Push({s.T})
+                    sql = If(s.K = "DELETE", "DELETE FROM ", "UPDATE ") & t & " AS " & Als(s.T)
+                    If s.K = "UPDATE" Then sql &= " SET " & String.Join(", ", s.SetL.Select(Function(c, i) Br(c) & " = " & E(s.SetV(i))))
+                    If s.Where IsNot Nothing Then sql &= " WHERE " & E(s.Where)
             End Select
-            Throw Ora(900, "invalid SQL statement")
+            Sc.RemoveAt(Sc.Count - 1)
+            Return sql
         End Function
 
-        ' Expected column kinds (N, S, D or ?) of a query's result, through * of subqueries.
+        ' SCHEMA.NAME or NAME in the current schema, else a dictionary object; DUAL is a one-row subquery.
+        Function Table(nm As List(Of String)) As String
+            Dim n = nm.Last, own = If(nm.Count > 1, nm(nm.Count - 2), Schema), sys = nm.Count = 1 OrElse own = "SYS" OrElse own = "PUBLIC"
+            If n = "DUAL" AndAlso sys Then Return "(SELECT 'X' AS DUMMY)"
+            If Not Ss.ObjExists(own & "." & n) AndAlso sys AndAlso Ss.ObjExists(n) Then Return Br(n)
+            Return Br(own & "." & n)
+        End Function
+
+        ' A new name scope: alias -> its columns (a set) or its table (Src, columns looked up when needed).
+        Sub Push(srcs As IEnumerable(Of Src))
+            Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            Dim add As Action(Of Src) = Nothing
+            add = Sub(s)
+                      If s.K = "J"c Then
+                          add(s.L) : add(s.R)
+                      ElseIf s.K = "T"c Then
+                          d(If(s.Al, s.Nm.Last)) = s
+                      ElseIf s.Al IsNot Nothing Then
+                          d(s.Al) = If(s.Q.Subs Is Nothing AndAlso Not s.Q.Items.Any(Function(i) i.K = "star"), New HashSet(Of String)(s.Q.Als.Where(Function(a) a IsNot Nothing), StringComparer.OrdinalIgnoreCase), Nothing)
+                      End If
+                  End Sub
+            For Each s In srcs : add(s) : Next
+            Sc.Add(d)
+        End Sub
+
+        Function IsAlias(a As String) As Boolean
+            Return Sc.Any(Function(d) d.ContainsKey(a))
+        End Function
+        Function IsColumn(c As String) As Boolean
+            Return Sc.Any(Function(d) d.Values.Any(Function(v) If(TypeOf v Is Src, Ss.Columns(Table(DirectCast(v, Src).Nm)).Contains(c), v IsNot Nothing AndAlso DirectCast(v, HashSet(Of String)).Contains(c))))
+        End Function
+
+        Function Query(q As Sel) As String
+            If q.Subs Is Nothing Then Return Core(q, True)
+            Dim sb As New StringBuilder
+            For i = 0 To q.Subs.Count - 1
+                Dim s = q.Subs(i)
+                If i > 0 Then sb.Append(" " & q.Ops(i - 1) & " ")
+                Dim w = s.Where
+                sb.Append(If(s.Subs IsNot Nothing OrElse s.Order IsNot Nothing OrElse Take(w, Nothing) IsNot Nothing, "SELECT * FROM (" & Query(s) & ")", Core(s, False)))
+            Next
+            If q.Order IsNot Nothing Then sb.Append(" ORDER BY " & Ords(q.Order))
+            Return sb.ToString()
+        End Function
+
+        ' Takes "ROWNUM < n" style conjuncts out of a WHERE clause (ByRef); returns the row limit (em Nothing: only tells).
+        Shared Function Take(ByRef w As Nd, em As Em) As String
+            If w Is Nothing Then Return Nothing
+            If w.K = "op" AndAlso w.S = "AND" Then
+                Dim l = w.A(0), r = w.A(1), a = Take(l, em), b = Take(r, em)
+                If em Is Nothing Then Return If(a, b)
+                w = If(l Is Nothing, r, If(r Is Nothing, l, SqlParser.Mk("op", "AND", l, r)))
+                Return If(a IsNot Nothing AndAlso b IsNot Nothing, "min(" & a & ", " & b & ")", If(a, b))
+            End If
+            If w.K <> "op" Then Return Nothing
+            Dim rn = Function(y As Nd) y.K = "id" AndAlso y.Nm.Count = 1 AndAlso y.Nm(0) = "ROWNUM"
+            Dim op = w.S, v As Nd = Nothing
+            If rn(w.A(0)) Then
+                v = w.A(1)
+            ElseIf rn(w.A(1)) Then
+                v = w.A(0) : op = If(op = ">", "<", If(op = ">=", "<=", op))
+            End If
+            If v Is Nothing OrElse Array.IndexOf({"<", "<=", "="}, op) < 0 Then Return Nothing
+            If em Is Nothing Then Return ""
+            Dim x = em.E(v) : w = Nothing
+            Return If(op = "<", "((" & x & ") - 1)", If(op = "<=", "(" & x & ")", "(CASE WHEN (" & x & ") = 1 THEN 1 ELSE 0 END)"))
+        End Function
+
+        Function Core(q As Sel, withOrder As Boolean) As String
+            Push(q.From)
+            Dim sb As New StringBuilder("SELECT " & If(q.Dist, "DISTINCT ", ""))
+            sb.Append(String.Join(", ", q.Items.Select(Function(it, i) If(it.K = "star", E(it), E(it) & " AS " & Br(q.Als(i))))))
+            If q.From.Count > 0 Then sb.Append(" FROM " & String.Join(", ", q.From.Select(AddressOf FromSrc)))
+            Dim w = q.Where, lim = Take(w, Me)
+            If w IsNot Nothing Then sb.Append(" WHERE " & E(w))
+            If q.Group IsNot Nothing Then sb.Append(" GROUP BY " & Lst(q.Group))
+            If q.Having IsNot Nothing Then sb.Append(" HAVING " & E(q.Having))
+            If withOrder AndAlso q.Order IsNot Nothing Then sb.Append(" ORDER BY " & Ords(q.Order))
+            If lim IsNot Nothing Then sb.Append(" LIMIT " & lim)
+            Sc.RemoveAt(Sc.Count - 1)
+            Return sb.ToString()
+        End Function
+
+        ' Oracle sorts NULLs last ascending and first descending.
+        Function Ords(l As List(Of Ob)) As String
+            Return String.Join(", ", l.Select(Function(o) E(o.E) & If(o.Desc, " DESC", "") & " NULLS " & If(o.Nulls, If(o.Desc, "FIRST", "LAST"))))
+        End Function
+
+        Function FromSrc(s As Src) As String
+            If s.K = "J"c Then Return FromSrc(s.L) & " " & s.JT & " JOIN " & FromSrc(s.R) & If(s.On_ Is Nothing, "", " ON " & E(s.On_))
+            If s.K = "Q"c Then Return "(" & Query(s.Q) & ")" & If(s.Al Is Nothing, "", " AS " & Br(s.Al))
+            Return Table(s.Nm) & " AS " & Als(s)
+        End Function
+
+        ' Expected kinds (N, S, D or ?) of a query's result columns, through * of subqueries.
         Function HintsOf(q As Sel) As String
             While q.Subs IsNot Nothing : q = q.Subs(0) : End While
             Dim sb As New StringBuilder, leaves As New List(Of Src)
@@ -643,362 +594,158 @@ Namespace Oracle.ManagedDataAccess.Client
             For Each it In q.Items
                 If it.K <> "star" Then sb.Append(Ty(it)) : Continue For
                 For Each x In leaves.Where(Function(l) it.S = "" OrElse String.Equals(If(l.Al, If(l.Nm Is Nothing, "", l.Nm.Last)), it.Nm.Last, StringComparison.OrdinalIgnoreCase))
-                    sb.Append(If(x.K = "Q"c, HintsOf(x.Q), New String("?"c, Ss.Columns(Table(x.Nm, Nothing)).Count)))
+                    sb.Append(If(x.K = "Q"c, HintsOf(x.Q), New String("?"c, Ss.Columns(Table(x.Nm)).Count)))
                 Next
             Next
             Return sb.ToString()
         End Function
 
-        Function Ret(s As St) As String
-            Return If(s.RetE Is Nothing, "", " RETURNING " & Lst(s.RetE))
-        End Function
-
-        Function Lst(l As IEnumerable(Of Nd)) As String
-            Return String.Join(", ", l.Select(Function(x) E(x)))
-        End Function
-
-        Function Table(nm As List(Of String), ByRef dualAlias As Boolean) As String
-            Dim n = nm.Last, own = If(nm.Count > 1, nm(nm.Count - 2), Schema)
-            If n = "DUAL" AndAlso (nm.Count = 1 OrElse own = "SYS" OrElse own = "PUBLIC") Then dualAlias = True : Return "(SELECT 'X' AS DUMMY)"
-            If Ss.ObjExists(own & "." & n) Then Return Br(own & "." & n)
-            If (nm.Count = 1 OrElse own = "SYS" OrElse own = "PUBLIC") AndAlso Ss.ObjExists(n) Then Return Br(n)
-            Return Br(own & "." & n)
-        End Function
-
-        Sub Push(srcs As IEnumerable(Of Src))
-            Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-            Dim add As Action(Of Src) = Nothing
-            add = Sub(s)
-                      If s Is Nothing Then Return
-                      If s.K = "J"c Then add(s.L) : add(s.R) : Return
-                      If s.K = "Q"c Then
-                          If s.Al IsNot Nothing Then d(s.Al) = If(s.Q.Subs Is Nothing AndAlso Not s.Q.Items.Any(Function(i) i.K = "star"), New HashSet(Of String)(s.Q.Als.Where(Function(a) a IsNot Nothing), StringComparer.OrdinalIgnoreCase), Nothing)
-                      Else
-                          d(If(s.Al, s.Nm.Last)) = s
-                      End If
-                  End Sub
-            For Each s In srcs : add(s) : Next
-            Sc.Add(d)
-        End Sub
-
-        Function IsAlias(a As String) As Boolean
-            Return Sc.Any(Function(d) d.ContainsKey(a))
-        End Function
-
-        Function IsColumn(c As String) As Boolean
-            For Each d In Sc
-                For Each v In d.Values
-                    Dim hs = TryCast(v, HashSet(Of String))
-                    If hs IsNot Nothing AndAlso hs.Contains(c) Then Return True
-                    Dim s = TryCast(v, Src)
-                    If s IsNot Nothing AndAlso Ss.Columns(Table(s.Nm, Nothing)).Contains(c) Then Return True
-                Next
-            Next
-            Return False
-        End Function
-
-        Function Query(q As Sel) As String
-            Dim sb As New StringBuilder
-            If q.Withs IsNot Nothing Then sb.Append("WITH " & String.Join(", ", q.Withs.Select(Function(w) Br(w.Key) & " AS (" & Query(w.Value) & ")")) & " ")
-            If q.Subs Is Nothing Then
-                sb.Append(Core(q, True))
-            Else
-                For i = 0 To q.Subs.Count - 1
-                    If i > 0 Then sb.Append(" " & q.Ops(i - 1) & " ")
-                    Dim s = q.Subs(i)
-                    If s.Subs IsNot Nothing OrElse s.Order IsNot Nothing OrElse s.Withs IsNot Nothing OrElse s.Lim IsNot Nothing OrElse HasRownumLimit(s) Then
-                        sb.Append("SELECT * FROM (" & Query(s) & ")")
-                    Else
-                        sb.Append(Core(s, False))
-                    End If
-                Next
-                If q.Order IsNot Nothing Then sb.Append(" ORDER BY " & Ords(q.Order))
-                sb.Append(LimitSql(q, Nothing))
-            End If
-            Return sb.ToString()
-        End Function
-
-        Shared Function HasRownumLimit(s As Sel) As Boolean
-            Dim w = s.Where
-            Return w IsNot Nothing AndAlso Take(w, Nothing, True) IsNot Nothing
-        End Function
-
-        Function LimitSql(q As Sel, rl As String) As String
-            Dim lim = If(q.Lim Is Nothing, Nothing, E(q.Lim))
-            If rl IsNot Nothing Then lim = If(lim Is Nothing, rl, "min(" & lim & ", " & rl & ")")
-            If lim Is Nothing AndAlso q.Off Is Nothing Then Return ""
-            Return " LIMIT " & If(lim, "-1") & If(q.Off Is Nothing, "", " OFFSET " & E(q.Off))
-        End Function
-
-        ' Takes "ROWNUM < n" style conjuncts out of a WHERE clause; returns the row limit.
-        Shared Function Take(ByRef w As Nd, em As Em, Optional probe As Boolean = False) As String
-            If w Is Nothing Then Return Nothing
-            If w.K = "op" AndAlso w.S = "AND" Then
-                Dim l = w.A(0), r = w.A(1)
-                Dim a = Take(l, em, probe), b = Take(r, em, probe)
-                If probe Then Return If(a, b)
-                If l Is Nothing Then w = r Else If r Is Nothing Then w = l Else w = SqlParser.Bin("AND", l, r)
-                If a IsNot Nothing AndAlso b IsNot Nothing Then Return "min(" & a & ", " & b & ")"
-                Return If(a, b)
-            End If
-            If w.K <> "op" Then Return Nothing
-            Dim isRn = Function(x As Nd) x.K = "id" AndAlso x.Nm.Count = 1 AndAlso x.Nm(0) = "ROWNUM"
-            Dim op = w.S, v As Nd = Nothing
-            If isRn(w.A(0)) Then
-                v = w.A(1)
-            ElseIf isRn(w.A(1)) Then
-                v = w.A(0) : op = If(op = ">", "<", If(op = ">=", "<=", If(op = "=", "=", "")))
-            End If
-            If v Is Nothing OrElse (op <> "<" AndAlso op <> "<=" AndAlso op <> "=") Then Return Nothing
-            If probe Then Return ""
-            Dim ex = em.E(v)
-            Dim res = If(op = "<", "((" & ex & ") - 1)", If(op = "<=", "(" & ex & ")", "(CASE WHEN (" & ex & ") = 1 THEN 1 ELSE 0 END)"))
-            w = Nothing : Return res
-        End Function
-
-        Function Core(q As Sel, withOrder As Boolean) As String
-            Push(q.From)
-            Dim sb As New StringBuilder("SELECT ")
-            If q.Dist Then sb.Append("DISTINCT ")
-            Dim items As New List(Of String)
-            For i = 0 To q.Items.Count - 1
-                Dim it = q.Items(i)
-                If it.K = "star" Then
-                    items.Add(If(it.S = "", "*", Br(it.Nm.Last) & ".*"))
-                Else
-                    items.Add(E(it) & " AS " & Br(q.Als(i)))
-                End If
-            Next
-            sb.Append(String.Join(", ", items))
-            If q.From.Count > 0 Then sb.Append(" FROM " & String.Join(", ", q.From.Select(AddressOf FromSrc)))
-            Dim w = q.Where, rl = Take(w, Me)
-            If w IsNot Nothing Then sb.Append(" WHERE " & E(w))
-            If q.Group IsNot Nothing Then sb.Append(" GROUP BY " & Lst(q.Group))
-            If q.Having IsNot Nothing Then sb.Append(" HAVING " & E(q.Having))
-            If withOrder AndAlso q.Order IsNot Nothing Then sb.Append(" ORDER BY " & Ords(q.Order))
-            If withOrder OrElse rl IsNot Nothing Then sb.Append(LimitSql(q, rl))
-            Sc.RemoveAt(Sc.Count - 1)
-            Return sb.ToString()
-        End Function
-
-        Function Ords(l As List(Of Ob)) As String
-            Return String.Join(", ", l.Select(Function(o) E(o.E) & If(o.Desc, " DESC", "") & " NULLS " & If(o.Nulls, If(o.Desc, "FIRST", "LAST"))))
-        End Function
-
-        Function FromSrc(s As Src) As String
-            Select Case s.K
-                Case "J"c
-                    Dim r = FromSrc(s.L) & " " & s.JT & " JOIN " & FromSrc(s.R)
-                    If s.On_ IsNot Nothing Then r &= " ON " & E(s.On_)
-                    If s.Cols IsNot Nothing Then r &= " USING (" & String.Join(", ", s.Cols.Select(AddressOf Br)) & ")"
-                    Return r
-                Case "Q"c
-                    Return "(" & Query(s.Q) & ")" & If(s.Al Is Nothing, "", " AS " & Br(s.Al))
-                Case Else
-                    Return Table(s.Nm, Nothing) & " AS " & Br(If(s.Al, s.Nm.Last))
-            End Select
-        End Function
-
-        ' ---- expressions ----
         Function Ty(e As Nd) As Char
+            Dim v As Object = Nothing
             Select Case e.K
                 Case "s" : Return "S"c
-                Case "n" : Return "N"c
-                Case "dt" : Return "D"c
+                Case "n", "isnull", "in", "between", "like", "exists", "u" : Return "N"c
                 Case "b" : Return TyV(R.BindVal(e))
+                Case "cast" : Return CastTy(e.S)
                 Case "id"
-                    Dim v As Object = Nothing
-                    If e.Nm.Count = 1 AndAlso (e.Nm(0) = "SYSDATE" OrElse e.Nm(0) = "SYSTIMESTAMP" OrElse e.Nm(0) = "CURRENT_DATE") Then Return "D"c
+                    If e.Nm.Count = 1 AndAlso (e.Nm(0) = "SYSDATE" OrElse e.Nm(0) = "SYSTIMESTAMP") Then Return "D"c
                     If e.Nm.Count = 1 AndAlso e.Nm(0) = "ROWNUM" Then Return "N"c
-                    If R.HasVars AndAlso Not (e.Nm.Count > 1 AndAlso IsAlias(e.Nm(0))) AndAlso R.TryVar(e.Nm, v) Then Return TyV(v)
-                    Return "?"c
+                    If Vars AndAlso Not (e.Nm.Count > 1 AndAlso IsAlias(e.Nm(0))) AndAlso R.TryVar(e.Nm, v) Then Return TyV(v)
                 Case "f"
                     Select Case e.S
-                        Case "TO_DATE", "TO_TIMESTAMP", "ADD_MONTHS", "LAST_DAY" : Return "D"c
-                        Case "TRUNC", "ROUND", "NVL", "COALESCE", "MAX", "MIN", "FIRST_VALUE", "LAST_VALUE", "LAG", "LEAD", "GREATEST", "LEAST", "NULLIF"
-                            Return If(e.A.Count > 0, Ty(e.A(0)), "?"c)
-                        Case "NVL2" : Return If(e.A.Count > 1, Ty(e.A(1)), "?"c)
+                        Case "TO_DATE", "TO_TIMESTAMP" : Return "D"c
+                        Case "TRUNC", "ROUND", "NVL", "COALESCE", "MAX", "MIN", "FIRST_VALUE", "LAST_VALUE", "LAG", "LEAD", "NULLIF" : Return If(e.A.Count > 0, Ty(e.A(0)), "?"c)
                         Case "DECODE" : Return If(e.A.Count > 2, Ty(e.A(2)), "?"c)
-                        Case "COUNT", "SUM", "AVG", "ROW_NUMBER", "RANK", "DENSE_RANK", "LENGTH", "INSTR", "REGEXP_INSTR", "REGEXP_COUNT", "TO_NUMBER", "ABS", "MOD", "CEIL", "FLOOR", "POWER", "SIGN", "SQRT", "MONTHS_BETWEEN", "NTILE", "DBMS_RANDOM.VALUE"
-                            Return "N"c
-                        Case "SUBSTR", "REPLACE", "TRIM", "LTRIM", "RTRIM", "LPAD", "RPAD", "UPPER", "LOWER", "INITCAP", "TO_CHAR", "REGEXP_SUBSTR", "REGEXP_REPLACE", "LISTAGG", "CHR", "CONCAT"
-                            Return "S"c
+                        Case "COUNT", "SUM", "AVG", "ROW_NUMBER", "RANK", "DENSE_RANK", "LENGTH", "INSTR", "REGEXP_INSTR", "TO_NUMBER", "ABS", "DBMS_RANDOM.VALUE" : Return "N"c
+                        Case "SUBSTR", "REPLACE", "TRIM", "LTRIM", "RTRIM", "UPPER", "LOWER", "TO_CHAR", "REGEXP_SUBSTR", "LISTAGG", "CHR" : Return "S"c
                     End Select
-                    Return "?"c
                 Case "op"
-                    Select Case e.S
-                        Case "||" : Return "S"c
-                        Case "*", "/" : Return "N"c
-                        Case "+", "-"
-                            Dim a = Ty(e.A(0)), b = Ty(e.A(1))
-                            If a = "D"c AndAlso b = "D"c Then Return "N"c
-                            If a = "D"c OrElse b = "D"c Then Return "D"c
-                            Return If(a = "N"c AndAlso b = "N"c, "N"c, "?"c)
-                    End Select
-                    Return "N"c
-                Case "u" : Return If(e.S = "-", "N"c, "N"c)
+                    If e.S = "||" Then Return "S"c
+                    If e.S <> "+" AndAlso e.S <> "-" Then Return "N"c
+                    Dim a = Ty(e.A(0)), b = Ty(e.A(1))
+                    If a = "D"c OrElse b = "D"c Then Return If(a = b, "N"c, "D"c)
+                    Return If(a = "N"c AndAlso b = "N"c, "N"c, "?"c)
                 Case "case"
                     For i = 2 To e.A.Count - 1 Step 2
-                        Dim t = Ty(e.A(i)) : If t <> "?"c Then Return t
+                        If Ty(e.A(i)) <> "?"c Then Return Ty(e.A(i))
                     Next
                     Return If(e.B Is Nothing, "?"c, Ty(e.B))
-                Case "cast" : Return CastTy(e.S)
-                Case "isnull", "in", "between", "like", "exists" : Return "N"c
             End Select
             Return "?"c
         End Function
 
         Shared Function TyV(v As Object) As Char
-            If v Is Nothing OrElse TypeOf v Is DBNull Then Return "?"c
-            If TypeOf v Is String Then Return "S"c
-            If TypeOf v Is DateTime OrElse TypeOf v Is Types.OracleDate Then Return "D"c
-            If TypeOf v Is Boolean Then Return "?"c
-            Return "N"c
+            Return If(TypeOf v Is String, "S"c, If(TypeOf v Is DateTime, "D"c, If(v Is Nothing OrElse TypeOf v Is DBNull OrElse TypeOf v Is Boolean, "?"c, "N"c)))
         End Function
-
         Shared Function CastTy(t As String) As Char
-            Dim u = t.ToUpperInvariant()
-            If u.StartsWith("NUMBER") OrElse u.StartsWith("INT") OrElse u.StartsWith("DEC") OrElse u.StartsWith("FLOAT") OrElse u.StartsWith("NUMERIC") OrElse u.StartsWith("BINARY") Then Return "N"c
-            If u.StartsWith("DATE") OrElse u.StartsWith("TIMESTAMP") Then Return "D"c
-            Return "S"c
+            If t.StartsWith("DATE") OrElse t.StartsWith("TIMESTAMP") Then Return "D"c
+            Return If(t.Contains("CHAR") OrElse t.Contains("CLOB"), "S"c, "N"c)
         End Function
 
         Function E(x As Nd) As String
+            Dim a = x.A
             Select Case x.K
                 Case "s" : Return If(x.S = "", "NULL", "'" & x.S.Replace("'", "''") & "'")
                 Case "n" : Return x.S
                 Case "null" : Return "NULL"
-                Case "dt" : Return "'" & F.DT(F.ParseDT(x.S)) & "'"
                 Case "b" : Return P(R.BindVal(x))
                 Case "pct" : Return P(R.Attr(x))
                 Case "id" : Return Id(x)
                 Case "f" : Return Fn(x)
                 Case "star" : Return If(x.S = "", "*", Br(x.Nm.Last) & ".*")
                 Case "q" : Return "(" & Query(x.Q) & ")"
-                Case "list" : Return "(" & Lst(x.A) & ")"
+                Case "list" : Return "(" & Lst(a) & ")"
                 Case "exists" : Return "(EXISTS (" & Query(x.Q) & "))"
-                Case "isnull" : Return "(" & E(x.A(0)) & If(x.Neg, " IS NOT NULL)", " IS NULL)")
-                Case "in" : Return "(" & E(x.A(0)) & If(x.Neg, " NOT", "") & " IN (" & If(x.Q IsNot Nothing, Query(x.Q), Lst(x.A.Skip(1))) & "))"
-                Case "between" : Return "(" & E(x.A(0)) & If(x.Neg, " NOT", "") & " BETWEEN " & E(x.A(1)) & " AND " & E(x.A(2)) & ")"
-                Case "like" : Return "(" & E(x.A(0)) & If(x.Neg, " NOT", "") & " LIKE " & E(x.A(1)) & If(x.B Is Nothing, "", " ESCAPE " & E(x.B)) & ")"
-                Case "u" : Return If(x.S = "NOT", "(NOT " & E(x.A(0)) & ")", "(-" & E(x.A(0)) & ")")
-                Case "case"
-                    Dim sb As New StringBuilder("CASE")
-                    If x.A(0) IsNot Nothing Then sb.Append(" " & E(x.A(0)))
-                    For i = 1 To x.A.Count - 1 Step 2 : sb.Append(" WHEN " & E(x.A(i)) & " THEN " & E(x.A(i + 1))) : Next
-                    If x.B IsNot Nothing Then sb.Append(" ELSE " & E(x.B))
-                    Return sb.Append(" END").ToString()
+                Case "isnull" : Return "(" & E(a(0)) & If(x.Neg, " IS NOT NULL)", " IS NULL)")
+                Case "in" : Return "(" & E(a(0)) & If(x.Neg, " NOT", "") & " IN (" & If(x.Q IsNot Nothing, Query(x.Q), Lst(a.Skip(1))) & "))"
+                Case "between" : Return "(" & E(a(0)) & If(x.Neg, " NOT", "") & " BETWEEN " & E(a(1)) & " AND " & E(a(2)) & ")"
+                Case "like" : Return "(" & E(a(0)) & If(x.Neg, " NOT", "") & " LIKE " & E(a(1)) & If(x.B Is Nothing, "", " ESCAPE " & E(x.B)) & ")"
+                Case "u" : Return "(" & If(x.S = "NOT", "NOT ", "-") & E(a(0)) & ")"
                 Case "cast"
-                    If x.A(0).K = "null" Then Return "NULL"
-                    Select Case CastTy(x.S)
-                        Case "N"c : Return "ora('TO_NUMBER', " & E(x.A(0)) & ")"
-                        Case "D"c : Return "ora('TO_DATE', " & E(x.A(0)) & ")"
-                    End Select
-                    Return "ora('TO_CHAR', " & E(x.A(0)) & ")"
+                    If a(0).K = "null" Then Return "NULL"
+                    Return "ora('" & If(CastTy(x.S) = "N"c, "TO_NUMBER", If(CastTy(x.S) = "D"c, "TO_DATE", "TO_CHAR")) & "', " & E(a(0)) & ")"
+                Case "case"
+                    Dim sb As New StringBuilder("CASE" & If(a(0) Is Nothing, "", " " & E(a(0))))
+                    For i = 1 To a.Count - 1 Step 2 : sb.Append(" WHEN " & E(a(i)) & " THEN " & E(a(i + 1))) : Next
+                    Return sb.Append(If(x.B Is Nothing, "", " ELSE " & E(x.B)) & " END").ToString()
                 Case "op"
                     Select Case x.S
                         Case "||"
-                            Dim l As New List(Of Nd) : Flat(x, l)
-                            Return "ora('CAT', " & Lst(l) & ")"
+                            Dim l As New List(Of Nd)
+                            Dim flat As Action(Of Nd) = Sub(y)
+                                                            If y.K = "op" AndAlso y.S = "||" Then flat(y.A(0)) : flat(y.A(1)) Else l.Add(y)
+                                                        End Sub
+                            flat(x) : Return "ora('CAT', " & Lst(l) & ")"
                         Case "+", "-"
-                            Dim a = Ty(x.A(0)), b = Ty(x.A(1))
-                            If a = "N"c AndAlso b = "N"c Then Return "(" & E(x.A(0)) & " " & x.S & " " & E(x.A(1)) & ")"
-                            Return "ora('" & If(x.S = "+", "ADD", "SUB") & "', " & E(x.A(0)) & ", " & E(x.A(1)) & ")"
-                        Case "/" : Return "(CAST(" & E(x.A(0)) & " AS REAL) / " & E(x.A(1)) & ")"
+                            If Ty(a(0)) <> "N"c OrElse Ty(a(1)) <> "N"c Then Return "ora('" & If(x.S = "+", "ADD", "SUB") & "', " & E(a(0)) & ", " & E(a(1)) & ")"
+                        Case "/" : Return "(CAST(" & E(a(0)) & " AS REAL) / " & E(a(1)) & ")"
                     End Select
-                    Return "(" & E(x.A(0)) & " " & x.S & " " & E(x.A(1)) & ")"
-                Case "named" : Throw Ora(907, "missing right parenthesis")
+                    Return "(" & E(a(0)) & " " & x.S & " " & E(a(1)) & ")"
             End Select
             Throw Ora(936, "missing expression")
         End Function
 
-        Shared Sub Flat(e As Nd, l As List(Of Nd))
-            If e.K = "op" AndAlso e.S = "||" Then Flat(e.A(0), l) : Flat(e.A(1), l) Else l.Add(e)
-        End Sub
-
         Function Id(e As Nd) As String
             Dim nm = e.Nm, n = nm.Count, v As Object = Nothing
-            If n >= 2 AndAlso (nm(n - 1) = "NEXTVAL" OrElse nm(n - 1) = "CURRVAL") Then
-                Return "ora('" & nm(n - 1) & "', '" & If(n > 2, nm(n - 3), Schema) & "', '" & nm(n - 2) & "')"
-            End If
+            If n >= 2 AndAlso (nm(n - 1) = "NEXTVAL" OrElse nm(n - 1) = "CURRVAL") Then Return "ora('" & nm(n - 1) & "', '" & If(n > 2, nm(n - 3), Schema) & "', '" & nm(n - 2) & "')"
             If n = 1 Then
-                Dim c = nm(0)
-                If R.HasVars AndAlso Not IsColumn(c) AndAlso R.TryVar(nm, v) Then Return P(v)
-                Select Case c
-                    Case "SYSDATE", "CURRENT_DATE" : Return "ora('SYSDATE')"
-                    Case "SYSTIMESTAMP", "CURRENT_TIMESTAMP", "LOCALTIMESTAMP" : Return "ora('SYSTIMESTAMP')"
+                If Vars AndAlso Not IsColumn(nm(0)) AndAlso R.TryVar(nm, v) Then Return P(v)
+                Select Case nm(0)
+                    Case "SYSDATE" : Return "ora('SYSDATE')"
+                    Case "SYSTIMESTAMP" : Return "ora('SYSTIMESTAMP')"
                     Case "ROWNUM" : Return "row_number() OVER ()"
                     Case "USER" : Return "'" & Ss.UserName & "'"
-                    Case "TRUE" : Return "1"
-                    Case "FALSE" : Return "0"
+                    Case "TRUE", "FALSE" : Return If(nm(0) = "TRUE", "1", "0")
                 End Select
-                Return Br(c)
+                Return Br(nm(0))
             End If
             If IsAlias(nm(0)) Then Return Br(nm(0)) & "." & Br(nm(1))
             If n = 2 AndAlso nm(0) = "DBMS_RANDOM" AndAlso nm(1) = "VALUE" Then Return "((random() / 18446744073709551616.0) + 0.5)"
-            If R.HasVars AndAlso R.TryVar(nm, v) Then Return P(v)
-            If n = 3 Then Return Br(nm(1)) & "." & Br(nm(2))
-            Return Br(nm(0)) & "." & Br(nm(1))
+            If Vars AndAlso R.TryVar(nm, v) Then Return P(v)
+            Return Br(nm(n - 2)) & "." & Br(nm(n - 1))
         End Function
 
         Function Fn(f As Nd) As String
-            Dim a = f.A, nm = f.S
-            If nm.StartsWith("DBMS_ASSERT.") Then nm = nm.Substring(12)
-            Dim args = Function() If(f.Dist, "DISTINCT ", "") & Lst(a)
+            Dim a = f.A, nm = f.S.Replace("DBMS_ASSERT.", ""), args = If(f.Dist, "DISTINCT ", "") & Lst(a)
             Select Case nm
-                Case "NVL" : Return "coalesce(" & args() & ")"
-                Case "NVL2" : Return "(CASE WHEN " & E(a(0)) & " IS NOT NULL THEN " & E(a(1)) & " ELSE " & If(a.Count > 2, E(a(2)), "NULL") & " END)"
+                Case "NVL" : Return "coalesce(" & args & ")"
+                Case "CHR" : Return "char(" & args & ")"
+                Case "DBMS_RANDOM.VALUE" : Return "((random() / 18446744073709551616.0) + 0.5)"
                 Case "DECODE"
-                    Dim sb As New StringBuilder("(CASE"), x = E(a(0))
-                    For i = 1 To a.Count - 2 Step 2 : sb.Append(" WHEN " & x & " IS " & E(a(i)) & " THEN " & E(a(i + 1))) : Next
-                    If a.Count Mod 2 = 0 Then sb.Append(" ELSE " & E(a(a.Count - 1)))
-                    Return sb.Append(" END)").ToString()
-                Case "GREATEST" : Return "max(" & args() & ")"
-                Case "LEAST" : Return "min(" & args() & ")"
-                Case "CHR" : Return "char(" & args() & ")"
-                Case "ASCII" : Return "unicode(" & args() & ")"
-                Case "EMPTY_CLOB", "EMPTY_BLOB" : Return "NULL"
-                Case "TO_CLOB", "TO_NCHAR", "TO_NCLOB" : Return E(a(0))
-                Case "DBMS_LOB.GETLENGTH" : Return "length(" & args() & ")"
-                Case "DBMS_LOB.SUBSTR" : Return "ora('SUBSTR', " & E(a(0)) & ", " & If(a.Count > 2, E(a(2)), "1") & ", " & If(a.Count > 1, E(a(1)), "32767") & ")"
-                Case "DBMS_RANDOM.VALUE"
-                    Dim rnd = "((random() / 18446744073709551616.0) + 0.5)"
-                    If a.Count = 2 Then Return "(" & E(a(0)) & " + (" & E(a(1)) & " - " & E(a(0)) & ") * " & rnd & ")"
-                    Return rnd
+                    ' DECODE matches NULL to NULL, which IS does.
+                    Dim sb As New StringBuilder("(CASE"), x0 = E(a(0))
+                    For i = 1 To a.Count - 2 Step 2 : sb.Append(" WHEN " & x0 & " IS " & E(a(i)) & " THEN " & E(a(i + 1))) : Next
+                    Return sb.Append(If(a.Count Mod 2 = 0, " ELSE " & E(a.Last), "") & " END)").ToString()
                 Case "LISTAGG"
-                    Dim sep = If(a.Count > 1, E(a(1)), "''")
-                    If f.Ov IsNot Nothing Then
-                        Return "group_concat(" & E(a(0)) & ", " & sep & ") OVER (" & If(f.Ov.A.Count > 0, "PARTITION BY " & Lst(f.Ov.A) & " ", "") &
-                            If(f.Wg IsNot Nothing, "ORDER BY " & Ords(f.Wg) & " ", "") & "ROWS BETWEEN UNBOUNDED PRECEDING AND UNBOUNDED FOLLOWING)"
-                    End If
-                    Dim keys = If(f.Wg, New List(Of Ob))
-                    Return "olistagg(" & E(a(0)) & ", " & sep & ", '" & String.Concat(keys.Select(Function(o) If(o.Desc, "D", "A"))) & "'" & String.Concat(keys.Select(Function(o) ", " & E(o.E))) & ")"
+                    Dim sep = If(a.Count > 1, E(a(1)), "''"), keys = If(f.Wg, New List(Of Ob))
+                    If f.Ov Is Nothing Then Return "olistagg(" & E(a(0)) & ", " & sep & ", '" & String.Concat(keys.Select(Function(o) If(o.Desc, "D", "A"))) & "'" & String.Concat(keys.Select(Function(o) ", " & E(o.E))) & ")"
+                    Return "group_concat(" & E(a(0)) & ", " & sep & ") OVER (" & If(f.Ov.A.Count > 0, "PARTITION BY " & Lst(f.Ov.A) & " ", "") &
+                        If(f.Wg Is Nothing, "", "ORDER BY " & Ords(f.Wg) & " ") & "ROWS BETWEEN UNBOUNDED PRECEDING AND UNBOUNDED FOLLOWING)"
             End Select
-            If Native.Contains(nm) OrElse nm = "COUNT" Then Return nm & "(" & args() & ")" & Over(f)
+            If Native.Contains(nm) Then
+                Dim o = f.Ov, parts As New List(Of String)
+                If o IsNot Nothing AndAlso o.A.Count > 0 Then parts.Add("PARTITION BY " & Lst(o.A))
+                If o IsNot Nothing AndAlso o.Wg IsNot Nothing Then parts.Add("ORDER BY " & Ords(o.Wg))
+                Return nm & "(" & args & ")" & If(o Is Nothing, "", " OVER (" & String.Join(" ", parts) & o.S & ")")
+            End If
             If Custom.Contains(nm) Then Return "ora('" & nm & "'" & String.Concat(a.Select(Function(x) ", " & E(x))) & ")"
-            Dim sql As String = Nothing
-            If R.TryCall(f, Me, sql) Then Return sql
-            Dim st = Ss.FindFunction(f.Nm, Schema)
-            If st IsNot Nothing Then Return "ora('CALL', '" & st & "'" & String.Concat(a.Select(Function(x) ", " & If(x.K = "named", "'=>" & x.S & "', " & E(x.A(0)), E(x)))) & ")"
-            Throw Ora(904, """" & nm & """: invalid identifier")
-        End Function
-
-        Function Over(f As Nd) As String
-            If f.Ov Is Nothing Then Return ""
-            Dim o = f.Ov, parts As New List(Of String)
-            If o.A.Count > 0 Then parts.Add("PARTITION BY " & Lst(o.A))
-            If o.Wg IsNot Nothing Then parts.Add("ORDER BY " & Ords(o.Wg))
-            Return " OVER (" & String.Join(" ", parts) & o.S & ")"
+            ' A stored function: the package's own, or one found in the dictionary.
+            Dim key = R.LocalFn(f)
+            If key Is Nothing Then
+                Dim u = Plsql.FindUnit(Ss, f.Nm, Schema)
+                If u IsNot Nothing Then key = u.Item1 & "." & u.Item2 & "." & f.Nm.Last
+            End If
+            If key Is Nothing Then Throw Ora(904, """" & nm & """: invalid identifier")
+            Return "ora('CALL', '" & key & "'" & String.Concat(a.Select(Function(x) ", " & If(x.K = "named", "'=>" & x.S & "', " & E(x.A(0)), E(x)))) & ")"
         End Function
     End Class
 
-    ' Oracle's scalar functions, date and number formats, and value conversions, as used through ora('NAME', ...).
+    ' Oracle's scalar functions, date formats and value conversions, called from SQL as ora('NAME', ...).
     Friend Module F
         ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
         ReadOnly DateRx As New Regex("^\d{4}-\d\d-\d\d( \d\d:\d\d:\d\d(\.\d+)?)?$")
-        ReadOnly Mon() As String = {"JANUARY", "FEBRUARY", "MARCH", "APRIL", "MAY", "JUNE", "JULY", "AUGUST", "SEPTEMBER", "OCTOBER", "NOVEMBER", "DECEMBER"}
-        ReadOnly Els() As String = ("SYYYY YYYY RRRR YYY YY RR MONTH MON MM DDD DD DAY DY D HH24 HH12 HH MI SSSSS SS FF1 FF2 FF3 FF4 FF5 FF6 FF7 FF8 FF9 FF " &
-                                    "A.M. P.M. AM PM Q WW IW W J FM FX TZH TZM TZR TZD Y").Split(" "c)
+        ReadOnly Mon() As String = "JANUARY FEBRUARY MARCH APRIL MAY JUNE JULY AUGUST SEPTEMBER OCTOBER NOVEMBER DECEMBER".Split(" "c)
+        ReadOnly Els() As String = "YYYY RRRR YY RR MONTH MON MM DAY DY DD HH24 HH12 HH MI SS FF AM PM FM".Split(" "c)
 
         Function DT(d As DateTime) As String
             Return d.ToString(If(d.Ticks Mod TimeSpan.TicksPerSecond = 0, "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm:ss.ffffff"), Inv)
@@ -1008,48 +755,35 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
         Function ParseDT(s As String) As DateTime
             Dim d As DateTime
-            If DateTime.TryParseExact(s.Trim(), {"yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd", "yyyy-MM-ddTHH:mm:ss.FFFFFFF"}, Inv, DateTimeStyles.None, d) Then Return d
-            Try
-                Return ParseDate(s, "DD-MON-RR")
-            Catch ex As OracleException
-                If DateTime.TryParse(s, Inv, DateTimeStyles.None, d) Then Return d
-                Throw
-            End Try
+            If DateTime.TryParseExact(s.Trim(), {"yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-dd"}, Inv, DateTimeStyles.None, d) Then Return d
+            Return ParseDate(s, "DD-MON-RR")
         End Function
         Function Dt_(v As Object) As DateTime
             Return If(TypeOf v Is DateTime, CDate(v), ParseDT(Str(v)))
         End Function
 
+        ' Text of a value as Oracle shows it (numbers without trailing zeros, ".5").
         Function Str(v As Object) As String
             If v Is Nothing OrElse TypeOf v Is DBNull Then Return Nothing
             If TypeOf v Is String Then Return CStr(v)
             If TypeOf v Is DateTime Then Return DT(CDate(v))
-            If TypeOf v Is Double OrElse TypeOf v Is Single Then
-                Dim d = CDbl(v)
-                If Math.Abs(d) < 1.0E+15 AndAlso Math.Abs(d) > 1.0E-10 OrElse d = 0 Then Return Str(CDec(d))
-                Return d.ToString("R", Inv)
-            End If
-            If TypeOf v Is Decimal Then
+            If TypeOf v Is Double AndAlso Math.Abs(CDbl(v)) >= 1.0E+15 Then Return CDbl(v).ToString("R", Inv)
+            If TypeOf v Is Double OrElse TypeOf v Is Decimal Then
                 Dim s = CDec(v).ToString(Inv)
                 If s.Contains(".") Then s = s.TrimEnd("0"c).TrimEnd("."c)
-                If s.StartsWith("0.") Then s = s.Substring(1) Else If s.StartsWith("-0.") Then s = "-" & s.Substring(2)
-                Return s
+                Return If(s.StartsWith("0."), s.Substring(1), If(s.StartsWith("-0."), "-" & s.Substring(2), s))
             End If
-            If TypeOf v Is Boolean Then Return If(CBool(v), "TRUE", "FALSE")
-            If TypeOf v Is Byte() Then Return BitConverter.ToString(DirectCast(v, Byte())).Replace("-", "")
             Return Convert.ToString(v, Inv)
         End Function
 
-        ' A number for SQLite: Long or Double.
+        ' A number for SQLite (Long or Double); text that is no number gives ORA-01722.
         Function ToNum(v As Object) As Object
             If TypeOf v Is Long OrElse TypeOf v Is Double Then Return v
-            If TypeOf v Is Integer OrElse TypeOf v Is Short OrElse TypeOf v Is Byte Then Return CLng(v)
-            If TypeOf v Is Decimal OrElse TypeOf v Is Single Then Return Em.Norm(v)
-            If TypeOf v Is Boolean Then Return If(CBool(v), 1L, 0L)
-            Dim s = Str(v).Trim(), l As Long, d As Double
+            If Not TypeOf v Is String Then Return Em.Norm(v)
+            Dim s = CStr(v).Trim(), l As Long, d As Double
             If Long.TryParse(s, NumberStyles.AllowLeadingSign, Inv, l) Then Return l
             If Double.TryParse(s, NumberStyles.Float, Inv, d) Then Return d
-            Throw New OracleException(1722, "invalid number")
+            Throw Ora(1722, "invalid number")
         End Function
         Function Dbl(v As Object) As Double
             Return Convert.ToDouble(ToNum(v), Inv)
@@ -1057,37 +791,20 @@ Namespace Oracle.ManagedDataAccess.Client
         Function Int_(v As Object) As Integer
             Return CInt(Math.Truncate(Dbl(v)))
         End Function
-        ' A number for .NET callers: Decimal.
-        Function Num(v As Object) As Object
-            Dim n = ToNum(v)
-            Try
-                Return Convert.ToDecimal(n, Inv)
-            Catch
-                Return n
-            End Try
+        Function Num(v As Object) As Decimal
+            Return Convert.ToDecimal(ToNum(v), Inv)
         End Function
 
-        ' Gives a result column one .NET type and converts its values: k is N number, S string, D date, ? decide from values.
+        ' Gives a result column one .NET type and converts its values; k: N number, S string, D date, ? decide from the values.
         Function NormColumn(rows As List(Of Object()), i As Integer, k As Char) As Type
             If k = "?"c Then
-                Dim str = False, dat = False, num = False
-                For Each r In rows
-                    Dim v = r(i)
-                    If TypeOf v Is String Then
-                        If IsDate(v) Then dat = True Else str = True
-                    ElseIf TypeOf v Is DateTime Then
-                        dat = True
-                    ElseIf Not TypeOf v Is DBNull Then
-                        num = True
-                    End If
-                Next
-                k = If(str OrElse (dat AndAlso num), "S"c, If(dat, "D"c, If(num, "N"c, "S"c)))
+                Dim vs = rows.Select(Function(r) r(i)).Where(Function(v) Not TypeOf v Is DBNull).ToList()
+                Dim dat = vs.Any(Function(v) IsDate(v) OrElse TypeOf v Is DateTime), num = vs.Any(Function(v) Not TypeOf v Is String AndAlso Not TypeOf v Is DateTime)
+                k = If(vs.Any(Function(v) TypeOf v Is String AndAlso Not IsDate(v)) OrElse (dat AndAlso num), "S"c, If(dat, "D"c, If(num, "N"c, "S"c)))
             End If
             Try
                 For Each r In rows
-                    Dim v = r(i)
-                    If TypeOf v Is DBNull Then Continue For
-                    r(i) = If(k = "N"c, Convert.ToDecimal(ToNum(v), Inv), If(k = "D"c, CObj(Dt_(v)), Str(v)))
+                    If Not TypeOf r(i) Is DBNull Then r(i) = If(k = "N"c, Num(r(i)), If(k = "D"c, CObj(Dt_(r(i))), Str(r(i))))
                 Next
             Catch ex As Exception When k <> "S"c
                 Return NormColumn(rows, i, "S"c)
@@ -1095,84 +812,63 @@ Namespace Oracle.ManagedDataAccess.Client
             Return If(k = "N"c, GetType(Decimal), If(k = "D"c, GetType(DateTime), GetType(String)))
         End Function
 
-        ' ---- formats ----
+        ' The date format element at fmt(i): Nothing, or the element.
         Function El(fmt As String, i As Integer) As String
-            For Each e In Els
-                If String.Compare(fmt, i, e, 0, e.Length, StringComparison.OrdinalIgnoreCase) = 0 AndAlso i + e.Length <= fmt.Length Then Return e
-            Next
-            Return Nothing
-        End Function
-        Function Cas(s As String, raw As String) As String
-            If raw.Length > 1 AndAlso Char.IsUpper(raw(0)) AndAlso Char.IsLower(raw(1)) Then Return s.Substring(0, 1).ToUpperInvariant() & s.Substring(1).ToLowerInvariant()
-            Return If(Char.IsLower(raw(0)), s.ToLowerInvariant(), s.ToUpperInvariant())
+            Return Els.FirstOrDefault(Function(e) i + e.Length <= fmt.Length AndAlso String.Compare(fmt, i, e, 0, e.Length, StringComparison.OrdinalIgnoreCase) = 0)
         End Function
 
         Function FmtDate(d As DateTime, fmt As String) As String
             Dim sb As New StringBuilder, i = 0, fm = False
-            Dim n = Function(x As Integer, w As Integer) If(fm, x.ToString(Inv), x.ToString(New String("0"c, w), Inv))
+            Dim cas = Function(s As String, raw As String) If(Char.IsLower(raw(0)), s.ToLowerInvariant(), If(raw.Length > 1 AndAlso Char.IsLower(raw(1)), s(0) & s.Substring(1).ToLowerInvariant(), s))
             While i < fmt.Length
+                Dim e = El(fmt, i)
                 If fmt(i) = """"c Then
                     Dim j = fmt.IndexOf(""""c, i + 1) : If j < 0 Then j = fmt.Length
                     sb.Append(fmt, i + 1, j - i - 1) : i = j + 1 : Continue While
+                ElseIf e Is Nothing Then
+                    sb.Append(fmt(i)) : i += 1 : Continue While
                 End If
-                Dim e = El(fmt, i)
-                If e Is Nothing Then sb.Append(fmt(i)) : i += 1 : Continue While
-                Dim raw = fmt.Substring(i, e.Length) : i += e.Length
+                Dim raw = fmt.Substring(i, e.Length), w = If(fm, "0", "00") : i += e.Length
                 Select Case e
                     Case "FM" : fm = Not fm
-                    Case "FX", "TZH", "TZM", "TZR", "TZD"
-                    Case "SYYYY", "YYYY", "RRRR" : sb.Append(d.Year.ToString("0000"))
-                    Case "YYY" : sb.Append((d.Year Mod 1000).ToString("000"))
+                    Case "YYYY", "RRRR" : sb.Append(d.Year.ToString("0000"))
                     Case "YY", "RR" : sb.Append((d.Year Mod 100).ToString("00"))
-                    Case "Y" : sb.Append(d.Year Mod 10)
-                    Case "MM" : sb.Append(n(d.Month, 2))
-                    Case "MON" : sb.Append(Cas(Mon(d.Month - 1).Substring(0, 3), raw))
-                    Case "MONTH" : sb.Append(Cas(If(fm, Mon(d.Month - 1), Mon(d.Month - 1).PadRight(9)), raw))
-                    Case "DDD" : sb.Append(n(d.DayOfYear, 3))
-                    Case "DD" : sb.Append(n(d.Day, 2))
-                    Case "D" : sb.Append(CInt(d.DayOfWeek) + 1)
-                    Case "DAY" : sb.Append(Cas(If(fm, d.DayOfWeek.ToString(), d.DayOfWeek.ToString().PadRight(9)), raw))
-                    Case "DY" : sb.Append(Cas(d.DayOfWeek.ToString().Substring(0, 3), raw))
-                    Case "HH24" : sb.Append(n(d.Hour, 2))
-                    Case "HH", "HH12" : sb.Append(n(If(d.Hour Mod 12 = 0, 12, d.Hour Mod 12), 2))
-                    Case "MI" : sb.Append(n(d.Minute, 2))
-                    Case "SS" : sb.Append(n(d.Second, 2))
-                    Case "SSSSS" : sb.Append(CInt(d.TimeOfDay.TotalSeconds).ToString("00000"))
-                    Case "FF" : sb.Append(d.ToString("ffffff"))
-                    Case "AM", "PM" : sb.Append(Cas(If(d.Hour < 12, "AM", "PM"), raw))
-                    Case "A.M.", "P.M." : sb.Append(Cas(If(d.Hour < 12, "A.M.", "P.M."), raw))
-                    Case "Q" : sb.Append((d.Month - 1) \ 3 + 1)
-                    Case "WW" : sb.Append(n((d.DayOfYear - 1) \ 7 + 1, 2))
-                    Case "IW" : sb.Append(n(CultureInfo.InvariantCulture.Calendar.GetWeekOfYear(d, CalendarWeekRule.FirstFourDayWeek, DayOfWeek.Monday), 2))
-                    Case "W" : sb.Append((d.Day - 1) \ 7 + 1)
-                    Case "J" : sb.Append(CLng((d.Date - New DateTime(1, 1, 1)).TotalDays) + 1721426)
-                    Case Else : sb.Append(d.ToString(New String("f"c, CInt(e.Substring(2)))))
+                    Case "MM" : sb.Append(d.Month.ToString(w))
+                    Case "MON", "MONTH" : sb.Append(cas(If(e = "MON", Mon(d.Month - 1).Substring(0, 3), If(fm, Mon(d.Month - 1), Mon(d.Month - 1).PadRight(9))), raw))
+                    Case "DAY", "DY" : sb.Append(cas(If(e = "DY", d.DayOfWeek.ToString().Substring(0, 3), d.DayOfWeek.ToString()).ToUpperInvariant(), raw))
+                    Case "DD" : sb.Append(d.Day.ToString(w))
+                    Case "HH24" : sb.Append(d.Hour.ToString(w))
+                    Case "HH", "HH12" : sb.Append(((d.Hour + 11) Mod 12 + 1).ToString(w))
+                    Case "MI" : sb.Append(d.Minute.ToString(w))
+                    Case "SS" : sb.Append(d.Second.ToString(w))
+                    Case "AM", "PM" : sb.Append(cas(If(d.Hour < 12, "AM", "PM"), raw))
+                    Case "FF"
+                        Dim n = 6
+                        If i < fmt.Length AndAlso Char.IsDigit(fmt(i)) Then n = AscW(fmt(i)) - 48 : i += 1
+                        sb.Append(d.ToString(New String("f"c, Math.Max(1, Math.Min(7, n)))))
                 End Select
             End While
             Return sb.ToString()
         End Function
 
         Function ParseDate(s As String, fmt As String) As DateTime
-            Dim now = DateTime.Now, y = now.Year, mo = now.Month, dd = 1, hh = 0, mi = 0, ss = 0, frac = 0L, pm = -1, i = 0, si = 0
-            Dim bad = Function() New OracleException(1861, "literal does not match format string")
+            Dim now = DateTime.Now, v(6) As Integer, i = 0, si = 0, frac = 0L, pm = -1   ' v: year, month, day, hour, minute, second
+            v(0) = now.Year : v(1) = now.Month : v(2) = 1
+            Dim skip = Sub()
+                           While si < s.Length AndAlso s(si) = " "c : si += 1 : End While
+                       End Sub
             Dim digits = Function(w As Integer) As Integer
-                             While si < s.Length AndAlso s(si) = " "c : si += 1 : End While
-                             Dim st = si
+                             skip() : Dim st = si
                              While si < s.Length AndAlso si - st < w AndAlso Char.IsDigit(s(si)) : si += 1 : End While
-                             If si = st Then Throw bad()
+                             If si = st Then Throw Ora(1861, "literal does not match format string")
                              Return Integer.Parse(s.Substring(st, si - st), Inv)
                          End Function
             Dim word = Function() As String
-                           While si < s.Length AndAlso s(si) = " "c : si += 1 : End While
-                           Dim st = si
+                           skip() : Dim st = si
                            While si < s.Length AndAlso (Char.IsLetter(s(si)) OrElse s(si) = "."c) : si += 1 : End While
                            Return s.Substring(st, si - st).ToUpperInvariant()
                        End Function
             While i < fmt.Length
-                If fmt(i) = """"c Then
-                    Dim j = fmt.IndexOf(""""c, i + 1) : If j < 0 Then j = fmt.Length
-                    si += j - i - 1 : i = j + 1 : Continue While
-                End If
                 Dim e = El(fmt, i)
                 If e Is Nothing Then
                     i += 1
@@ -1181,257 +877,150 @@ Namespace Oracle.ManagedDataAccess.Client
                 End If
                 i += e.Length
                 Select Case e
-                    Case "SYYYY", "YYYY", "RRRR" : y = digits(4)
+                    Case "YYYY", "RRRR" : v(0) = digits(4)
                     Case "YY", "RR"
-                        Dim st = si : y = digits(4)
-                        If si - st <= 2 Then y += If(e = "YY" OrElse y < 50, 2000, 1900)
-                    Case "MM" : mo = digits(2)
+                        Dim st = si : v(0) = digits(4)
+                        If si - st <= 2 Then v(0) += If(e = "YY" OrElse v(0) < 50, 2000, 1900)
+                    Case "MM" : v(1) = digits(2)
                     Case "MON", "MONTH"
-                        Dim w = word() : mo = Array.FindIndex(Mon, Function(m) w.Length >= 3 AndAlso m.StartsWith(w)) + 1
-                        If mo = 0 Then Throw New OracleException(1843, "not a valid month")
-                    Case "DD" : dd = digits(2)
-                    Case "DDD" : mo = 1 : dd = digits(3)
+                        Dim w = word() : v(1) = Array.FindIndex(Mon, Function(m) w.Length >= 3 AndAlso m.StartsWith(w)) + 1
                     Case "DAY", "DY" : word()
-                    Case "HH24" : hh = digits(2)
-                    Case "HH", "HH12" : hh = digits(2)
-                    Case "MI" : mi = digits(2)
-                    Case "SS" : ss = digits(2)
-                    Case "SSSSS" : Dim t = digits(5) : hh = t \ 3600 : mi = (t \ 60) Mod 60 : ss = t Mod 60
-                    Case "AM", "PM", "A.M.", "P.M." : pm = If(word().StartsWith("P"), 1, 0)
-                    Case "FM", "FX", "TZH", "TZM", "TZR", "TZD"
-                    Case Else
-                        If e.StartsWith("FF") Then
-                            Dim st = si : Dim v = digits(9) : frac = CLng(v * Math.Pow(10, 7 - (si - st)))
-                        Else
-                            Throw New OracleException(1821, "date format not recognized")
-                        End If
+                    Case "DD" : v(2) = digits(2)
+                    Case "HH24", "HH", "HH12" : v(3) = digits(2)
+                    Case "MI" : v(4) = digits(2)
+                    Case "SS" : v(5) = digits(2)
+                    Case "AM", "PM" : pm = If(word().StartsWith("P"), 1, 0)
+                    Case "FF"
+                        If i < fmt.Length AndAlso Char.IsDigit(fmt(i)) Then i += 1
+                        Dim st = si, f = digits(9) : frac = CLng(f * Math.Pow(10, 7 - (si - st)))
                 End Select
             End While
-            If s.Substring(Math.Min(si, s.Length)).Trim() <> "" Then Throw New OracleException(1830, "date format picture ends before converting entire input string")
-            If pm = 1 AndAlso hh < 12 Then hh += 12
-            If pm = 0 AndAlso hh = 12 Then hh = 0
-            If mo < 1 OrElse mo > 12 Then Throw New OracleException(1843, "not a valid month")
-            If hh > 23 Then Throw New OracleException(1850, "hour must be between 0 and 23")
-            If mi > 59 Then Throw New OracleException(1851, "minutes must be between 0 and 59")
-            If ss > 59 Then Throw New OracleException(1852, "seconds must be between 0 and 59")
-            If dd < 1 OrElse dd > DateTime.DaysInMonth(y, mo) AndAlso fmt.ToUpperInvariant().IndexOf("DDD") < 0 Then Throw New OracleException(1847, "day of month must be between 1 and last day of month")
-            Return New DateTime(y, mo, 1, hh, mi, ss).AddDays(dd - 1).AddTicks(frac)
+            If s.Substring(Math.Min(si, s.Length)).Trim() <> "" Then Throw Ora(1830, "date format picture ends before converting entire input string")
+            If pm >= 0 Then v(3) = v(3) Mod 12 + 12 * pm
+            If v(1) < 1 OrElse v(1) > 12 Then Throw Ora(1843, "not a valid month")
+            If v(2) < 1 OrElse v(2) > DateTime.DaysInMonth(v(0), v(1)) Then Throw Ora(1847, "day of month must be between 1 and last day of month")
+            If v(3) > 23 OrElse v(4) > 59 OrElse v(5) > 59 Then Throw Ora(1850, "hour must be between 0 and 23")
+            Return New DateTime(v(0), v(1), v(2), v(3), v(4), v(5)).AddTicks(frac)
         End Function
 
-        Function FmtNum(v As Object, fmt As String) As String
-            Dim f = fmt.ToUpperInvariant(), fm = f.Contains("FM")
-            f = f.Replace("FM", "")
-            Dim d = Convert.ToDecimal(ToNum(v), Inv)
-            If f.Contains("X") Then Return CLng(d).ToString(New String("X"c, f.Length), Inv)
-            Dim net = f.Replace("$", "").Replace("9", "#").Replace("D", ".").Replace("G", ",").Replace("MI", "").Replace("S", "").Replace("PR", "")
-            Dim r = Math.Abs(d).ToString(net, Inv)
-            If r = "" OrElse r.StartsWith(".") AndAlso Not net.Contains("0.") AndAlso Math.Abs(d) >= 1 Then r = "0" & r
-            If r.Replace(",", "").Replace(".", "").Length > net.Replace(",", "").Replace(".", "").Length Then r = New String("#"c, f.Length)
-            r = If(d < 0, "-", If(fm, "", " ")) & If(f.Contains("$"), "$", "") & r
-            Return If(fm, r, r.PadLeft(f.Length + 1))
-        End Function
-
-        ' Oracle regular expression -> .NET: POSIX classes, and backslash literal inside brackets.
-        Function Rx(p As String, flags As Object) As Regex
-            Dim sb As New StringBuilder, i = 0
+        ' Oracle regular expression -> .NET: POSIX classes, and a backslash inside brackets is a literal.
+        Function Rx(p As String) As Regex
+            Dim sb As New StringBuilder, i = 0, inB = False
+            Dim cls As New Dictionary(Of String, String) From {{"alnum", "a-zA-Z0-9"}, {"alpha", "a-zA-Z"}, {"digit", "0-9"}, {"lower", "a-z"}, {"upper", "A-Z"}, {"space", "\s"},
+                {"blank", " \t"}, {"punct", "!-/:-@\[-`{-~"}, {"graph", "!-~"}, {"print", " -~"}, {"xdigit", "0-9A-Fa-f"}, {"cntrl", "\x00-\x1f"}}
             While i < p.Length
-                If p(i) = "\"c AndAlso i + 1 < p.Length Then
+                Dim c = p(i)
+                If inB AndAlso c = "["c AndAlso i + 1 < p.Length AndAlso p(i + 1) = ":"c Then
+                    Dim j = p.IndexOf(":]", i) : sb.Append(cls(p.Substring(i + 2, j - i - 2))) : i = j + 2 : Continue While
+                ElseIf Not inB AndAlso c = "\"c AndAlso i + 1 < p.Length Then
                     sb.Append(p, i, 2) : i += 2 : Continue While
+                ElseIf Not inB AndAlso c = "["c Then
+                    inB = True : sb.Append(c) : i += 1
+                    If i < p.Length AndAlso p(i) = "^"c Then sb.Append("^") : i += 1
+                    If i < p.Length AndAlso p(i) = "]"c Then sb.Append("\]") : i += 1
+                    Continue While
+                ElseIf inB AndAlso c = "]"c Then
+                    inB = False
+                ElseIf inB AndAlso (c = "\"c OrElse c = "["c) Then
+                    sb.Append("\")
                 End If
-                If p(i) <> "["c Then sb.Append(p(i)) : i += 1 : Continue While
-                sb.Append("["c) : i += 1
-                If i < p.Length AndAlso p(i) = "^"c Then sb.Append("^"c) : i += 1
-                If i < p.Length AndAlso p(i) = "]"c Then sb.Append("\]") : i += 1
-                While i < p.Length AndAlso p(i) <> "]"c
-                    If p(i) = "["c AndAlso i + 1 < p.Length AndAlso p(i + 1) = ":"c Then
-                        Dim j = p.IndexOf(":]", i + 2)
-                        Dim cls = p.Substring(i + 2, j - i - 2)
-                        Select Case cls
-                            Case "alnum" : sb.Append("a-zA-Z0-9")
-                            Case "alpha" : sb.Append("a-zA-Z")
-                            Case "digit" : sb.Append("0-9")
-                            Case "lower" : sb.Append("a-z")
-                            Case "upper" : sb.Append("A-Z")
-                            Case "space" : sb.Append("\s")
-                            Case "blank" : sb.Append(" \t")
-                            Case "punct" : sb.Append("!-/:-@\[-`{-~")
-                            Case "graph" : sb.Append("!-~")
-                            Case "print" : sb.Append(" -~")
-                            Case "xdigit" : sb.Append("0-9A-Fa-f")
-                            Case "cntrl" : sb.Append("\x00-\x1f\x7f")
-                        End Select
-                        i = j + 2
-                    Else
-                        If p(i) = "\"c OrElse p(i) = "["c Then sb.Append("\"c)
-                        sb.Append(p(i)) : i += 1
-                    End If
-                End While
-                sb.Append("]"c) : i += 1
+                sb.Append(c) : i += 1
             End While
-            Dim o = RegexOptions.None, fl = If(Str(flags), "")
-            For Each c In fl
-                If c = "i"c Then o = o Or RegexOptions.IgnoreCase
-                If c = "c"c Then o = o And Not RegexOptions.IgnoreCase
-                If c = "n"c Then o = o Or RegexOptions.Singleline
-                If c = "m"c Then o = o Or RegexOptions.Multiline
-                If c = "x"c Then o = o Or RegexOptions.IgnorePatternWhitespace
-            Next
-            Return New Regex(sb.ToString(), o)
+            Return New Regex(sb.ToString())
         End Function
 
         Function NthMatch(s As String, rx As Regex, pos As Integer, occ As Integer) As Match
-            If pos < 1 Then Throw New OracleException(1428, "argument is out of range")
-            If pos > s.Length Then Return Nothing
-            Dim m = rx.Match(s, pos - 1)
-            For k = 2 To occ
-                If Not m.Success Then Exit For
-                m = m.NextMatch()
-            Next
+            Dim m = If(pos > s.Length, Match.Empty, rx.Match(s, pos - 1))
+            For k = 2 To occ : m = m.NextMatch() : Next
             Return If(m.Success, m, Nothing)
-        End Function
-
-        Function Substr(s As String, p As Integer, len As Integer?) As String
-            If s Is Nothing Then Return Nothing
-            Dim st = If(p > 0, p - 1, If(p = 0, 0, s.Length + p))
-            If st < 0 OrElse st >= s.Length OrElse (len.HasValue AndAlso len.Value < 1) Then Return Nothing
-            Return s.Substring(st, If(len.HasValue, Math.Min(len.Value, s.Length - st), s.Length - st))
-        End Function
-
-        Function Instr(s As String, t As String, p As Integer, occ As Integer) As Integer
-            If p = 0 Then Return 0
-            Dim at = If(p > 0, p - 2, s.Length + p + 1)
-            For k = 1 To occ
-                at = If(p > 0, s.IndexOf(t, at + 1, StringComparison.Ordinal), If(at < 0, -1, s.LastIndexOf(t, Math.Min(at + t.Length - 1, s.Length - 1), StringComparison.Ordinal)))
-                If at < 0 Then Return 0
-                If p < 0 Then at -= 1
-            Next
-            Return If(p > 0, at + 1, at + 2)
-        End Function
-
-        Function Pad(s As String, n As Integer, padS As String, left As Boolean) As String
-            If s Is Nothing OrElse n < 1 OrElse padS Is Nothing Then Return Nothing
-            If s.Length >= n Then Return s.Substring(0, n)
-            Dim fill As New StringBuilder
-            While fill.Length < n - s.Length : fill.Append(padS) : End While
-            Dim f = fill.ToString().Substring(0, n - s.Length)
-            Return If(left, f & s, s & f)
         End Function
 
         Function Nz(s As String) As Object
             Return If(String.IsNullOrEmpty(s), CObj(DBNull.Value), s)
         End Function
 
-        ' Dispatch of ora('NAME', args...).
+        ' ora('NAME', args...): a is the argument array, a(0) the name.
         Function Invoke(n As String, a() As Object) As Object
             Dim c = a.Length - 1
-            Dim arg = Function(k As Integer) If(k <= c, a(k), Nothing)
-            Dim has = Function(k As Integer) k <= c AndAlso Not TypeOf a(k) Is DBNull AndAlso a(k) IsNot Nothing
+            Dim has = Function(k As Integer) k <= c AndAlso Not TypeOf a(k) Is DBNull
+            Dim opt = Function(k As Integer, d As Integer) If(has(k), Int_(a(k)), d)
             Select Case n
-                Case "CAT", "CONCAT" : Return Nz(String.Concat(a.Skip(1).Select(AddressOf Str)))
-                Case "SYSDATE" : Dim d = DateTime.Now : Return DT(d.AddTicks(-(d.Ticks Mod TimeSpan.TicksPerSecond)))
+                Case "CAT" : Return Nz(String.Concat(a.Skip(1).Select(AddressOf Str)))
+                Case "SYSDATE" : Return DT(DateTime.Now.AddTicks(-(DateTime.Now.Ticks Mod TimeSpan.TicksPerSecond)))
                 Case "SYSTIMESTAMP" : Return DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.ffffff", Inv)
                 Case "NEXTVAL", "CURRVAL"
-                    Dim ss = OracleSession.Current, key = a(1) & "." & a(2)
+                    Dim ss = OracleSession.Current, key = a(1) & "." & a(2), r As Object = Nothing
                     If n = "CURRVAL" Then
-                        If Not ss.CurrVals.ContainsKey(key) Then Throw New OracleException(8002, "sequence " & a(2) & ".CURRVAL is not yet defined in this session")
-                        Return ss.CurrVals(key)
+                        If Not ss.CurrVals.TryGetValue(key, r) Then Throw Ora(8002, "sequence " & CStr(a(2)) & ".CURRVAL is not yet defined in this session")
+                        Return r
                     End If
-                    Dim r As Object = Nothing
                     Try
                         r = ss.Scalar("UPDATE STANDIN_SEQUENCES SET LAST_NUMBER = LAST_NUMBER + INCREMENT_BY WHERE OWNER = @p0 AND SEQUENCE_NAME = @p1 RETURNING LAST_NUMBER - INCREMENT_BY", a(1), a(2))
                     Catch ex As SqliteException
                     End Try
-                    If r Is Nothing Then Throw New OracleException(2289, "sequence does not exist")
+                    If r Is Nothing Then Throw Ora(2289, "sequence does not exist")
                     ss.CurrVals(key) = r : Return r
                 Case "CALL" : Return Em.Norm(Plsql.CallFunction(OracleSession.Current, CStr(a(1)), a.Skip(2).ToArray()))
+                Case "REPLACE" : Return If(has(1), Nz(If(has(2), Str(a(1)).Replace(Str(a(2)), If(has(3), Str(a(3)), "")), Str(a(1)))), DBNull.Value)
             End Select
-            If n <> "REPLACE" AndAlso n <> "TO_CHAR" AndAlso Not has(1) AndAlso n <> "TRIM" Then Return DBNull.Value
+            If Not has(1) Then Return DBNull.Value
+            Dim s = Str(a(1))
             Select Case n
-                Case "SUBSTR" : Return Nz(Substr(Str(a(1)), Int_(a(2)), If(has(3), Int_(a(3)), New Integer?())))
-                Case "INSTR" : Return If(has(2), CObj(Instr(Str(a(1)), Str(a(2)), If(has(3), Int_(a(3)), 1), If(has(4), Int_(a(4)), 1))), DBNull.Value)
-                Case "REPLACE" : Return If(has(1), Nz(If(has(2), Str(a(1)).Replace(Str(a(2)), If(Str(arg(3)), "")), Str(a(1)))), DBNull.Value)
-                Case "TRIM" : Return If(has(1), Nz(Str(a(1)).Trim(" "c)), DBNull.Value)
-                Case "LTRIM" : Return Nz(Str(a(1)).TrimStart(If(has(2), Str(a(2)), " ").ToCharArray()))
-                Case "RTRIM" : Return Nz(Str(a(1)).TrimEnd(If(has(2), Str(a(2)), " ").ToCharArray()))
-                Case "LPAD", "RPAD" : Return Nz(Pad(Str(a(1)), Int_(a(2)), If(c >= 3, Str(a(3)), " "), n = "LPAD"))
-                Case "INITCAP" : Return Regex.Replace(Str(a(1)).ToLowerInvariant(), "(?<![A-Za-z0-9])[a-z]", Function(m) m.Value.ToUpperInvariant())
+                Case "SUBSTR"
+                    Dim p = Int_(a(2)), st = If(p > 0, p - 1, If(p = 0, 0, s.Length + p)), len = opt(3, Integer.MaxValue)
+                    If st < 0 OrElse st >= s.Length OrElse len < 1 Then Return DBNull.Value
+                    Return s.Substring(st, Math.Min(len, s.Length - st))
+                Case "INSTR"
+                    If Not has(2) Then Return DBNull.Value
+                    Dim t = Str(a(2)), p = opt(3, 1), at = If(p > 0, p - 2, s.Length + p + 1)
+                    For k = 1 To opt(4, 1)
+                        If p = 0 OrElse at < -1 Then Return 0L
+                        at = If(p > 0, s.IndexOf(t, at + 1, StringComparison.Ordinal), s.LastIndexOf(t, Math.Min(at, s.Length - 1), StringComparison.Ordinal))
+                        If at < 0 Then Return 0L
+                        If p < 0 Then at -= 1
+                    Next
+                    Return CLng(If(p > 0, at + 1, at + 2))
+                Case "TRIM" : Return Nz(s.Trim(" "c))
+                Case "LTRIM", "RTRIM"
+                    Dim cs = If(has(2), Str(a(2)), " ").ToCharArray()
+                    Return Nz(If(n = "LTRIM", s.TrimStart(cs), s.TrimEnd(cs)))
                 Case "REGEXP_SUBSTR"
-                    Dim m = NthMatch(Str(a(1)), Rx(Str(a(2)), arg(5)), If(has(3), Int_(a(3)), 1), If(has(4), Int_(a(4)), 1))
-                    Return If(m Is Nothing, DBNull.Value, Nz(m.Groups(If(has(6), Int_(a(6)), 0)).Value))
+                    Dim m = NthMatch(s, Rx(Str(a(2))), opt(3, 1), opt(4, 1))
+                    Return If(m Is Nothing, DBNull.Value, Nz(m.Groups(opt(6, 0)).Value))
                 Case "REGEXP_INSTR"
-                    Dim m = NthMatch(Str(a(1)), Rx(Str(a(2)), arg(6)), If(has(3), Int_(a(3)), 1), If(has(4), Int_(a(4)), 1))
-                    If m Is Nothing Then Return 0L
-                    Dim g = m.Groups(If(has(7), Int_(a(7)), 0))
-                    Return CLng(g.Index + 1 + If(has(5) AndAlso Int_(a(5)) = 1, g.Length, 0))
-                Case "REGEXP_REPLACE"
-                    Dim re = Rx(Str(a(2)), arg(6)), s = Str(a(1)), pos = If(has(4), Int_(a(4)), 1), occ = If(has(5), Int_(a(5)), 0), k = 0
-                    Dim rep = Regex.Replace(If(Str(arg(3)), "").Replace("$", "$$"), "\\(\d)", "$$$1")
-                    Return Nz(s.Substring(0, pos - 1) & re.Replace(s.Substring(pos - 1), Function(m)
-                                                                                          k += 1
-                                                                                          Return If(occ = 0 OrElse k = occ, m.Result(rep), m.Value)
-                                                                                      End Function))
-                Case "REGEXP_LIKE" : Return If(Rx(Str(a(2)), arg(3)).IsMatch(Str(a(1))), 1L, 0L)
-                Case "REGEXP_COUNT" : Return CLng(Rx(Str(a(2)), arg(4)).Matches(Str(a(1)), If(has(3), Int_(a(3)), 1) - 1).Count)
+                    Dim m = NthMatch(s, Rx(Str(a(2))), opt(3, 1), opt(4, 1))
+                    Return If(m Is Nothing, 0L, CLng(m.Index + 1 + If(opt(5, 0) = 1, m.Length, 0)))
                 Case "TO_CHAR"
-                    If Not has(1) Then Return DBNull.Value
-                    Dim v = a(1)
-                    If TypeOf v Is String AndAlso Not IsDate(v) AndAlso Not has(2) Then Return v
-                    If IsDate(v) Then Return FmtDate(ParseDT(CStr(v)), If(has(2), Str(a(2)), "DD-MON-RR"))
-                    Return If(has(2), FmtNum(v, Str(a(2))), Str(Num(v)))
+                    If IsDate(a(1)) Then Return FmtDate(ParseDT(s), If(has(2), Str(a(2)), "DD-MON-RR"))
+                    Return If(TypeOf a(1) Is String, s, Str(Num(a(1))))
                 Case "TO_DATE", "TO_TIMESTAMP"
-                    If IsDate(a(1)) Then Return a(1)
-                    Return DT(If(has(2), ParseDate(Str(a(1)), Str(a(2))), ParseDT(Str(a(1)))))
-                Case "TO_NUMBER"
-                    Return ToNum(If(has(2), Regex.Replace(Str(a(1)), "[,$\s]", ""), a(1)))
+                    Return If(IsDate(a(1)), s, DT(If(has(2), ParseDate(s, Str(a(2))), ParseDT(s))))
+                Case "TO_NUMBER" : Return ToNum(a(1))
                 Case "TRUNC", "ROUND"
                     If IsDate(a(1)) Then
-                        Dim d = ParseDT(Str(a(1))), f = If(has(2), Str(a(2)).ToUpperInvariant(), "DD")
-                        If n = "ROUND" AndAlso f = "DD" AndAlso d.Hour >= 12 Then d = d.AddDays(1)
-                        Select Case f
-                            Case "MM", "MON", "MONTH", "RM" : Return DT(New DateTime(d.Year, d.Month, 1))
-                            Case "YYYY", "YEAR", "Y", "YY", "YYY", "SYYYY", "RRRR" : Return DT(New DateTime(d.Year, 1, 1))
-                            Case "HH", "HH24", "HH12" : Return DT(d.Date.AddHours(d.Hour))
-                            Case "MI" : Return DT(d.Date.AddHours(d.Hour).AddMinutes(d.Minute))
-                            Case "IW" : Return DT(d.Date.AddDays(-((CInt(d.DayOfWeek) + 6) Mod 7)))
-                        End Select
-                        Return DT(d.Date)
+                        Dim d = ParseDT(s), f = If(has(2), Str(a(2)).ToUpperInvariant(), "DD")
+                        If n = "ROUND" AndAlso d.Hour >= 12 Then d = d.AddDays(1)
+                        Return DT(If(f.StartsWith("M"), New DateTime(d.Year, d.Month, 1), If(f.StartsWith("Y"), New DateTime(d.Year, 1, 1), If(f.StartsWith("HH"), d.Date.AddHours(d.Hour), If(f = "MI", d.Date.AddHours(d.Hour).AddMinutes(d.Minute), d.Date)))))
                     End If
-                    Dim x = Convert.ToDecimal(ToNum(a(1)), Inv), sc = If(has(2), Int_(a(2)), 0), p = CDec(Math.Pow(10, sc))
-                    Return Em.Norm(If(n = "TRUNC", Decimal.Truncate(x * p) / p, Math.Round(x * p, MidpointRounding.AwayFromZero) / p))
-                Case "ADD_MONTHS"
-                    Dim d = ParseDT(Str(a(1))), r = d.AddMonths(Int_(a(2)))
-                    If d.Day = DateTime.DaysInMonth(d.Year, d.Month) Then r = New DateTime(r.Year, r.Month, DateTime.DaysInMonth(r.Year, r.Month)) + d.TimeOfDay
-                    Return DT(r)
-                Case "LAST_DAY" : Dim d = ParseDT(Str(a(1))) : Return DT(New DateTime(d.Year, d.Month, DateTime.DaysInMonth(d.Year, d.Month)) + d.TimeOfDay)
-                Case "MONTHS_BETWEEN"
-                    Dim x = ParseDT(Str(a(1))), y = ParseDT(Str(a(2)))
-                    Return (x.Year - y.Year) * 12 + x.Month - y.Month + ((x.Day - y.Day) + (x.TimeOfDay - y.TimeOfDay).TotalDays) / 31.0
-                Case "CEIL" : Return Em.Norm(Math.Ceiling(Dbl(a(1))))
-                Case "FLOOR" : Return Em.Norm(Math.Floor(Dbl(a(1))))
-                Case "POWER" : Return Math.Pow(Dbl(a(1)), Dbl(a(2)))
-                Case "SQRT" : Return Math.Sqrt(Dbl(a(1)))
-                Case "SIGN" : Return CLng(Math.Sign(Dbl(a(1))))
-                Case "MOD"
-                    If Not has(2) Then Return DBNull.Value
-                    Dim x = Convert.ToDecimal(ToNum(a(1)), Inv), y = Convert.ToDecimal(ToNum(a(2)), Inv)
-                    Return Em.Norm(If(y = 0, x, x - y * Decimal.Truncate(x / y)))
+                    Dim x = Num(a(1)), p = CDec(Math.Pow(10, opt(2, 0)))
+                    Return Em.Norm(If(n = "TRUNC", Decimal.Truncate(x * p), Math.Round(x * p, MidpointRounding.AwayFromZero)) / p)
                 Case "SIMPLE_SQL_NAME"
-                    If Not Regex.IsMatch(Str(a(1)), "^\s*([A-Za-z][A-Za-z0-9_$#]*|""[^""]+"")\s*$") Then Throw New OracleException(44003, "invalid SQL name")
-                    Return a(1)
+                    If Not Regex.IsMatch(s, "^\s*([A-Za-z][A-Za-z0-9_$#]*|""[^""]+"")\s*$") Then Throw Ora(44003, "invalid SQL name")
+                    Return s
                 Case "ADD", "SUB"
+                    ' date + days, date - days, date - date, or numbers.
                     If Not has(2) Then Return DBNull.Value
-                    Dim x = a(1), y = a(2), dx = IsDate(x), dy = IsDate(y), sg = If(n = "ADD", 1, -1)
-                    If dx AndAlso dy AndAlso n = "SUB" Then Return (ParseDT(CStr(x)) - ParseDT(CStr(y))).TotalDays
-                    If dx OrElse (dy AndAlso n = "ADD") Then
-                        Dim d = ParseDT(CStr(If(dx, x, y))), r = d.AddDays(sg * Dbl(If(dx, y, x)))
-                        If d.Ticks Mod TimeSpan.TicksPerSecond = 0 Then r = New DateTime(((r.Ticks + TimeSpan.TicksPerSecond \ 2) \ TimeSpan.TicksPerSecond) * TimeSpan.TicksPerSecond)
-                        Return DT(r)
+                    Dim x = a(1), y = a(2), sg = If(n = "ADD", 1, -1)
+                    If IsDate(x) AndAlso IsDate(y) AndAlso sg < 0 Then Return (ParseDT(CStr(x)) - ParseDT(CStr(y))).TotalDays
+                    If IsDate(x) OrElse (IsDate(y) AndAlso sg > 0) Then
+                        Dim d = ParseDT(CStr(If(IsDate(x), x, y))), r = d.AddDays(sg * Dbl(If(IsDate(x), y, x)))
+                        Return DT(If(d.Ticks Mod TimeSpan.TicksPerSecond = 0, New DateTime(((r.Ticks + TimeSpan.TicksPerSecond \ 2) \ TimeSpan.TicksPerSecond) * TimeSpan.TicksPerSecond), r))
                     End If
                     Dim nx = ToNum(x), ny = ToNum(y)
                     If TypeOf nx Is Long AndAlso TypeOf ny Is Long Then Return CLng(nx) + sg * CLng(ny)
                     Return Dbl(nx) + sg * Dbl(ny)
             End Select
-            Throw New OracleException(904, """" & n & """: invalid identifier")
+            Throw Ora(904, """" & n & """: invalid identifier")
         End Function
     End Module
 
@@ -1443,7 +1032,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
     End Class
 
-    ' LISTAGG(x, sep) WITHIN GROUP (ORDER BY keys) as olistagg(x, sep, 'A'/'D' per key, keys...).
+    ' LISTAGG(x, sep) WITHIN GROUP (ORDER BY keys) as olistagg(x, sep, 'A' or 'D' per key, keys...).
     <SqliteFunction(Name:="olistagg", Arguments:=-1, FuncType:=FunctionType.Aggregate)>
     Public NotInheritable Class OraListAgg
         Inherits SqliteFunction
@@ -1457,20 +1046,15 @@ Namespace Oracle.ManagedDataAccess.Client
             Dim dirs = CStr(l(0)(2))
             Dim cmp = Function(x As Object(), y As Object()) As Integer
                           For k = 0 To dirs.Length - 1
-                              Dim a = x(3 + k), b = y(3 + k), r As Integer
-                              If TypeOf a Is DBNull OrElse TypeOf b Is DBNull Then
-                                  r = If(TypeOf a Is DBNull, If(TypeOf b Is DBNull, 0, 1), -1)
-                              ElseIf TypeOf a Is String OrElse TypeOf b Is String Then
-                                  r = String.CompareOrdinal(F.Str(a), F.Str(b))
-                              Else
-                                  r = F.Dbl(a).CompareTo(F.Dbl(b))
-                              End If
+                              Dim a = x(3 + k), b = y(3 + k)
+                              Dim r = If(TypeOf a Is DBNull OrElse TypeOf b Is DBNull, If(TypeOf a Is DBNull, 1, 0) - If(TypeOf b Is DBNull, 1, 0),
+                                      If(TypeOf a Is String OrElse TypeOf b Is String, String.CompareOrdinal(F.Str(a), F.Str(b)), F.Dbl(a).CompareTo(F.Dbl(b))))
                               If r <> 0 Then Return If(dirs(k) = "D"c, -r, r)
                           Next
                           Return 0
                       End Function
-            Dim sorted = l.Select(Function(v, i) New With {v, i}).OrderBy(Function(p) p.v, Comparer(Of Object()).Create(Function(x, y) cmp(x, y))).ThenBy(Function(p) p.i)
-            Return String.Join(If(F.Str(l(0)(1)), ""), sorted.Select(Function(p) F.Str(p.v(0))))
+            Dim sorted = l.Select(Function(v, i) Tuple.Create(v, i)).OrderBy(Function(p) p.Item1, Comparer(Of Object()).Create(Function(x, y) cmp(x, y))).ThenBy(Function(p) p.Item2)
+            Return String.Join(If(F.Str(l(0)(1)), ""), sorted.Select(Function(p) F.Str(p.Item1(0))))
         End Function
     End Class
 
