@@ -5,15 +5,17 @@ Imports System.Net.Mail
 ''' <summary>
 ''' Questions and license info: sends the message to the author. The author's address is the
 ''' ContactAuthorEmail app setting and the delivery the smtp settings of DeployManager.exe.config;
-''' a relative pickup folder lies under Documents\DeployManager.
+''' the pickup folder lies under Documents\DeployManager.
 ''' </summary>
 Public Class DeployManagerContactAuthor
 
     Private Sub btSend_Click(sender As Object, e As EventArgs) Handles btSend.Click
         Try
+            Dim settings = CType(ConfigurationManager.GetSection("system.net/mailSettings/smtp"), System.Net.Configuration.SmtpSection)
             Using client As New SmtpClient()
-                If client.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory AndAlso Not Path.IsPathRooted(client.PickupDirectoryLocation) Then
-                    client.PickupDirectoryLocation = Path.Combine(FileIO.SpecialDirectories.MyDocuments, "DeployManager", client.PickupDirectoryLocation)
+                client.DeliveryMethod = settings.DeliveryMethod
+                If client.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory Then
+                    client.PickupDirectoryLocation = Path.Combine(FileIO.SpecialDirectories.MyDocuments, "DeployManager", settings.SpecifiedPickupDirectory.PickupDirectoryLocation)
                     Directory.CreateDirectory(client.PickupDirectoryLocation)
                 End If
                 Using message As New MailMessage(tbFrom.Text, ConfigurationManager.AppSettings("ContactAuthorEmail"), cbSubject.Text, tbMailBody.Text)

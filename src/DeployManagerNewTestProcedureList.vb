@@ -282,7 +282,7 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
                     'Need to obtain rank to pick correct overloaded proc
                     Dim sDataTablePack As DataTable = sTestPackages.Tables(0).AsEnumerable.
-                            Where(Function(row) row.Item("rank") = sDataGridCreateTestProcedures("rank", e.RowIndex).Value).
+                            Where(Function(row) row.Item("rank") = sDataGridCreateTestProcedures("RANK", e.RowIndex).Value).
                             Select(Function(row) row).CopyToDataTable
 
                     'Execute for each argument

@@ -75,12 +75,12 @@ Partial Public Class Form1
 
         'Prepare query arguments
         _testProgressForm.Chart1.Titles(0).Text = "Preparing test groups query arguments"
-        ' Rows flagged IS_GROUP_ARGUMENT are grouped by their QUERY text. Each group is one
+        ' Rows with a GROUP_ID are grouped by their QUERY_VALUE text. Each group is one
         ' argument query whose columns feed the rows of that group.
         Dim groupTableList = sDataGridTestConfigChild.Rows.Cast(Of DataGridViewRow).Where(Function(row As DataGridViewRow)
-                                                                                              Return CBool(row.Cells("IS_GROUP_ARGUMENT").Value)
+                                                                                              Return Not IsDBNull(row.Cells("GROUP_ID").Value)
                                                                                           End Function).GroupBy(Function(row As DataGridViewRow)
-                                                                                                                    Return row.Cells("QUERY").Value
+                                                                                                                    Return row.Cells("QUERY_VALUE").Value
                                                                                                                 End Function, Function(g As Object, row As IEnumerable(Of DataGridViewRow)) New With {Key .QUERY = g, Key .Groups = row}).ToList
         Using connection As New OracleConnection()
             connection.ConnectionString = conSourceConnectionString
@@ -402,7 +402,7 @@ StartPoint:
                             queryRunEndText = cmd.Parameters("vEnd").Value.ToString
 
                             Try
-                                queryStatus = cmd.Parameters("P_STATUS").Value.ToString
+                                queryStatus = cmd.Parameters("P_OUT_STATUS").Value.ToString
                             Catch ex As Exception
                                 queryStatus = 0
                                 isRunSuccess = 0

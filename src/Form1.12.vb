@@ -9,6 +9,9 @@ Partial Public Class Form1
         ' e.Result is Nothing when the list is empty, there are no environments, or a query
         ' failed.
         LoadEnvironmentComparison(e.Result)
+        ColorComparisonRows()
+        ' Mono sizes the AllCells columns at binding from the headers alone.
+        sDataGridEnvironmentsComparison.AutoResizeColumns()
 
         ProgressBarObjectComp.Value = 100
         txProgressBarObjectCompLabel.Text = "100%"
@@ -69,7 +72,7 @@ Partial Public Class Form1
                 ' first row that matches both name and type is used.
                 Dim lst = (
                     From row As DataGridViewRow In Me.sDataGridEnvironmentsComparison.Rows.Cast(Of Object)()
-                    Where ("" & row.Cells("OBJECT_NAME").Value = pkgNode.Tag("NAME")) And ("" & row.Cells("OBJECT_TYPE").Value = pkgNode.Tag("TYPE"))).ToList()
+                    Where ("" & row.Cells("ObjectName").Value = pkgNode.Tag("NAME")) And ("" & row.Cells("ObjectType").Value = pkgNode.Tag("TYPE"))).ToList()
 
                 If lst.Count > 0 Then
 

@@ -7,6 +7,13 @@ Partial Public Class Form1
     Inherits Form
 
 
+    ' One window per checked object; type nodes are skipped.
+    Private Sub RunDependencyAnalysis(sender As Object, e As EventArgs) Handles btDependencyManagerDatabase.Click
+        For Each node As TreeNode In GetCheckedNodes(TreeViewDatabase)
+            If Not IsNothing(node.Parent) Then DependencyAnalysis(_currentObjectName, node.Parent.Text, node.Text)
+        Next
+    End Sub
+
     'Connect to database and run dependency analysis.
     Private Sub DependencyAnalysis(Optional ownerToSearch As String = "", Optional objectTypeToSearch As String = "", Optional objectNameToSearch As String = "")
         Dim dependencyForm As New DeployManagerDependencyAnalysis
@@ -198,6 +205,8 @@ Partial Public Class Form1
             ' after binding.
             dependencyForm.sDataGridDependencyComparison.Columns("SOURCE_STATUS").HeaderText = cbDeployManagerSourceDatabaseEnvironment.Text
             dependencyForm.sDataGridDependencyComparison.Columns("TARGET_STATUS").HeaderText = cbDeployManagerTargetDatabaseEnvironment.Text
+            ' Mono sizes the AllCells columns at binding from the headers alone.
+            dependencyForm.sDataGridDependencyComparison.AutoResizeColumns()
 
         End If
 

@@ -221,7 +221,7 @@ Partial Public Class Form1
                                 ' its own. For example "CREATE ... END;\r\n/\r\nGRANT
                                 ' ...\r\n/\r\n" gives two statements and a trailing empty piece.
                                 ' Encoding.ASCII reads any non-ASCII byte as "?".
-                                Dim variable() As String = System.Text.RegularExpressions.Regex.Split(File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.ASCII), "" & vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)
+                                Dim variable() As String = System.Text.RegularExpressions.Regex.Split(File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.ASCII), "" & vbLf & "/" & vbLf & "|" & vbCrLf & "/" & vbCrLf)
                                 For queryCount As Integer = 0 To variable.Length - 1
                                     If Regex.Match(variable(queryCount), "\w").Success Then
                                         cmdDBApply.Parameters.Clear()

@@ -78,6 +78,7 @@ Partial Public Class Form1
                                     strObjectOrder = strObjectType
                                     'add to subnode
                                     nodeSubKey = nodeKey.Nodes.Add(strObjectSourceName)
+                                    nodeSubKey.Tag = New Dictionary(Of String, String) From {{"NAME", strObjectSourceName}, {"TYPE", strObjectType}}
                                     ' Image index 0 is the blank 1x1 "DEFAULT" bitmap, so object
                                     ' nodes show no icon.
                                     nodeSubKey.ImageIndex = 0
@@ -200,7 +201,9 @@ Partial Public Class Form1
                     For Each selectedNode In lstSelectedNodes
 
                         ' FullPath uses the TreeView's default "\" separator. For a child node,
-                        ' words(0) is the type node text and words(1) the object name.
+                        ' words(0) is the type node text and words(1) the object name. Type nodes
+                        ' are skipped.
+                        If IsNothing(selectedNode.Parent) Then Continue For
                         Dim words As String() = selectedNode.FullPath.Split("\")
 
                         'Connect to source and get script of selected object
@@ -237,9 +240,9 @@ Partial Public Class Form1
                                     GoTo Continue_Loop
                                 End If
                             ElseIf promptVal = DialogResult.Yes Then
-                                ' Executes the file written from the target connection, as it
-                                ' exists when Yes is pressed.
-                                sScriptCurrent = System.IO.File.ReadAllText(_sourceDatabase, System.Text.Encoding.ASCII)
+                                ' Executes the file written from the source connection; the
+                                ' target's previous script is kept as the backup below.
+                                sScriptCurrent = System.IO.File.ReadAllText(_connectionName, System.Text.Encoding.ASCII)
                                 ' Splits on a "/" alone on its line, in either LF or CRLF form.
                                 ' Example: "...END;\n/\nCREATE ...END;" gives two statements.
                                 Dim lineBreakDelim As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)

@@ -115,8 +115,9 @@ End;"
             Dim objectSet As List(Of TreeNode) = Me.GetCheckedNodes(TreeViewDatabase)
 
             For Each element In objectSet
-                ' FullPath joins levels with the tree's separator. Index 1 needs the checked node
-                ' to be at least two levels deep.
+                ' FullPath joins levels with the tree's separator. Type nodes (one level) are
+                ' skipped; their checked objects come as their own nodes.
+                If IsNothing(element.Parent) Then Continue For
                 Dim objectName() = element.FullPath.Split("\")
 
 

@@ -8,6 +8,10 @@ Namespace Oracle.ManagedDataAccess.Client
         Private ReadOnly Kw As New HashSet(Of String)(("SELECT INSERT UPDATE DELETE MERGE FROM WHERE GROUP ORDER BY HAVING JOIN INNER LEFT RIGHT FULL OUTER CROSS NATURAL ON USING SET VALUES INTO " &
             "UNION MINUS INTERSECT CONNECT START WITH WHEN THEN ELSE ELSIF END IF LOOP FOR WHILE BEGIN DECLARE EXCEPTION RETURN RETURNING NULL RAISE EXIT CONTINUE " &
             "GOTO COMMIT ROLLBACK SAVEPOINT OPEN CLOSE FETCH EXECUTE CASE FORALL PIPE LOCK PRAGMA AND OR NOT IN IS AS LIMIT OFFSET PARTITION PIVOT UNPIVOT MODEL LOG RAISE_APPLICATION_ERROR").Split(" "c))
+        Private ReadOnly Fns As New HashSet(Of String)(("ABS ADD_MONTHS ALL ANY ASCII AVG BITAND CAST CEIL CHR COALESCE CONCAT COUNT CURSOR DECODE DENSE_RANK EXISTS EXP EXTRACT " &
+            "FIRST_VALUE FLOOR GREATEST GROUPING INITCAP INSTR KEEP LAG LAST_DAY LAST_VALUE LEAD LEAST LENGTH LISTAGG LN LPAD LTRIM MAX MEDIAN MIN MOD MONTHS_BETWEEN " &
+            "NEXT_DAY NULLIF NVL NVL2 OVER POWER RANK REGEXP_COUNT REGEXP_INSTR REGEXP_LIKE REGEXP_REPLACE REGEXP_SUBSTR REPLACE ROUND ROW_NUMBER RPAD RTRIM SIGN " &
+            "SOME SQLERRM SQRT STDDEV SUBSTR SUM SYS_CONTEXT SYS_GUID TABLE TO_CHAR TO_CLOB TO_DATE TO_NUMBER TO_TIMESTAMP TRANSLATE TRIM TRUNC UPPER USERENV").Split(" "c))
         Private ReadOnly Builtin As Dictionary(Of String, String) = ("VARCHAR2=VARCHAR2|VARCHAR=VARCHAR2|STRING=VARCHAR2|LONG=LONG|NVARCHAR2=NVARCHAR2|CHAR=CHAR|CHARACTER=CHAR|NCHAR=NCHAR|" &
             "NUMBER=NUMBER|NUMERIC=NUMBER|DECIMAL=NUMBER|DEC=NUMBER|INTEGER=NUMBER|INT=NUMBER|SMALLINT=NUMBER|REAL=NUMBER|DOUBLE=NUMBER|FLOAT=FLOAT|" &
             "PLS_INTEGER=PL/SQL PLS INTEGER|SIMPLE_INTEGER=PL/SQL PLS INTEGER|BINARY_INTEGER=BINARY_INTEGER|NATURAL=BINARY_INTEGER|NATURALN=BINARY_INTEGER|POSITIVE=BINARY_INTEGER|" &
@@ -142,6 +146,10 @@ Namespace Oracle.ManagedDataAccess.Client
                 ElseIf atStart AndAlso Not decl AndAlso depth = 0 AndAlso (x.K = "Q"c OrElse (x.K = "I"c AndAlso Not Kw.Contains(w0))) Then
                     Dim e = i, p = Dotted(t, e)
                     If W(t, e) = "(" OrElse W(t, e) = ";" Then u.Refs.Add(New PRef With {.Kind = "C"c, .Parts = p, .Tok = x, .Stmt = x})
+                ElseIf Not atStart AndAlso Not decl AndAlso x.K = "I"c AndAlso Not Kw.Contains(w0) AndAlso Not Among(prev, ".|:|%|INTO") Then
+                    ' A function called in an expression must resolve as well.
+                    Dim e = i, p = Dotted(t, e)
+                    If W(t, e) = "(" AndAlso (p.Count > 1 OrElse Not (Fns.Contains(w0) OrElse Builtin.ContainsKey(w0))) Then u.Refs.Add(New PRef With {.Kind = "C"c, .Parts = p, .Tok = x, .Stmt = stmt})
                 End If
                 Select Case w0
                     Case "(" : depth += 1 : pre.Add(prev)
@@ -310,7 +318,9 @@ Namespace Oracle.ManagedDataAccess.Client
                             Continue For
                         End If
                     Case "C"c
-                        If g Is Nothing Then
+                        If g Is Nothing AndAlso Among(r.Stmt.T, "SELECT|INSERT|UPDATE|DELETE|MERGE|WITH") Then
+                            bad = "PL/SQL: ORA-00904: """ & String.Join(".", p) & """: invalid identifier" : ign = "PL/SQL: SQL Statement ignored"
+                        ElseIf g Is Nothing Then
                             bad = "PLS-00201: identifier '" & String.Join(".", p.Take(2)) & "' must be declared"
                         ElseIf g(2) = "PACKAGE" AndAlso more < p.Count AndAlso Not SpecOf(c, g(0), g(1)).Top.Contains(p(more)) Then
                             bad = "PLS-00302: component '" & p(more) & "' must be declared"

@@ -678,7 +678,7 @@ Namespace Oracle.ManagedDataAccess.Client
                             flat(x) : Return "ora('CAT', " & Lst(l) & ")"
                         Case "+", "-"
                             If Ty(a(0)) <> "N"c OrElse Ty(a(1)) <> "N"c Then Return "ora('" & If(x.S = "+", "ADD", "SUB") & "', " & E(a(0)) & ", " & E(a(1)) & ")"
-                        Case "/" : Return "(CAST(" & E(a(0)) & " AS REAL) / " & E(a(1)) & ")"
+                        Case "/" : Return "ora('DIV', " & E(a(0)) & ", " & E(a(1)) & ")"
                     End Select
                     Return "(" & E(a(0)) & " " & x.S & " " & E(a(1)) & ")"
             End Select
@@ -1004,6 +1004,10 @@ Namespace Oracle.ManagedDataAccess.Client
                     End If
                     Dim x = Num(a(1)), p = CDec(Math.Pow(10, opt(2, 0)))
                     Return Em.Norm(If(n = "TRUNC", Decimal.Truncate(x * p), Math.Round(x * p, MidpointRounding.AwayFromZero)) / p)
+                Case "DIV"
+                    If Not has(2) Then Return DBNull.Value
+                    If Dbl(a(2)) = 0 Then Throw Ora(1476, "divisor is equal to zero")
+                    Return Dbl(a(1)) / Dbl(a(2))
                 Case "SIMPLE_SQL_NAME"
                     If Not Regex.IsMatch(s, "^\s*([A-Za-z][A-Za-z0-9_$#]*|""[^""]+"")\s*$") Then Throw Ora(44003, "invalid SQL name")
                     Return s

@@ -62,6 +62,11 @@ Public Class ProgramHarness
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Raises a control's event through its protected On... method, as a click of the user does.</summary>
+    Public Shared Sub Raise(ByVal control As Object, ByVal onMethod As String, ByVal e As EventArgs)
+        control.GetType().GetMethod(onMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {e})
+    End Sub
+
     Public Function Query(ByVal connection As String, ByVal sql As String, ParamArray values() As Object) As DataTable
         Using con As New OracleConnection(connection), cmd As New OracleCommand(sql, con), adapter As New OracleDataAdapter(cmd)
             For Each v In values
@@ -80,6 +85,8 @@ Public Class ProgramHarness
     End Sub
 
     Private Sub Watch(sender As Object, e As EventArgs) Handles _watch.Tick
+        ' The program reuses some dialogs: a hidden one is handled again when it shows again.
+        _handled.RemoveWhere(Function(f) Not f.Visible)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Visible OrElse _handled.Contains(f) Then Continue For
             Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)

@@ -1,0 +1,136 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports DeployManager
+
+Public Class ComparisonDependencyTests
+
+    Private Const Dev As String = "Data Source=DEV;User ID=APP;Password=app"
+    Private Const Test As String = "Data Source=TEST;User ID=APP;Password=app"
+
+    ' DEV: a package that reads a table and calls a procedure, an invalid procedure and a view changed
+    ' after its TEST deployment; TEST: the table, the package (deployed after DEV's) and the old view.
+    Private Shared Function Start(ByVal h As ProgramHarness) As Form1
+        Dim main As Form1 = h.StartProgram()
+        h.AddEnvironment(1, "DEV", 1)
+        h.AddEnvironment(2, "TEST", 2)
+        For Each db In {Dev, Test}
+            h.Query(db, "CREATE TABLE ORDERS (ID NUMBER PRIMARY KEY, AMOUNT NUMBER)")
+            h.Query(db, "CREATE OR REPLACE VIEW V_ORDERS AS SELECT ID FROM ORDERS")
+        Next
+        h.Query(Dev, "CREATE OR REPLACE PROCEDURE LOG_ORDER(p_id NUMBER) IS BEGIN UPDATE ORDERS SET AMOUNT = 0 WHERE ID = p_id; END;")
+        Try
+            h.Query(Dev, "CREATE OR REPLACE PROCEDURE P_BROKEN IS BEGIN MISSING_PROC(1); END;")
+        Catch ex As Exception ' ORA-24344: stored INVALID
+        End Try
+        For Each db In {Dev, Test}
+            h.Query(db, "CREATE OR REPLACE PACKAGE PKG_ORDERS IS PROCEDURE ADD_ORDER(p_id NUMBER); END PKG_ORDERS;")
+            h.Query(db, "CREATE OR REPLACE PACKAGE BODY PKG_ORDERS IS PROCEDURE ADD_ORDER(p_id NUMBER) IS n NUMBER; BEGIN SELECT COUNT(*) INTO n FROM ORDERS; " & If(db = Dev, "LOG_ORDER(p_id); ", "") & "END; END PKG_ORDERS;")
+        Next
+        Threading.Thread.Sleep(1100)
+        h.Query(Dev, "CREATE OR REPLACE VIEW V_ORDERS AS SELECT ID, AMOUNT FROM ORDERS")
+        Refresh(h, main, main.imDeployManagerButtonRefresh)
+        Return main
+    End Function
+
+    Private Shared Sub Refresh(ByVal h As ProgramHarness, ByVal main As Form1, ByVal button As Control)
+        ProgramHarness.Raise(button, "OnClick", EventArgs.Empty)
+        h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
+    End Sub
+
+    Private Shared Function Node(ByVal main As Form1, ByVal type As String, ByVal name As String) As TreeNode
+        Return main.TreeViewDatabase.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = type).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = name)
+    End Function
+
+    Private Shared Function Rows(ByVal grid As DataGridView) As String()
+        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Take(2).Select(Function(c) c.Value))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ComparisonGridMarksTreeAndKeepsTypeFilterAfterRestart()
+        Dim cfg As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DeployManager.cfg")
+        Dim saved As String = File.ReadAllText(cfg)
+        Try
+            Using h As New ProgramHarness
+                Dim main As Form1 = Start(h)
+                Dim grid = main.sDataGridEnvironmentsComparison
+                Assert.Equal({"PACKAGE PKG_ORDERS", "PACKAGE BODY PKG_ORDERS", "PROCEDURE LOG_ORDER", "PROCEDURE P_BROKEN", "TABLE ORDERS", "VIEW V_ORDERS"}, Rows(grid))
+                Dim view = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("ObjectName").Value = "V_ORDERS")
+                Assert.True(view.Cells("DEV").Value > view.Cells("TEST").Value)
+                Assert.True(IsDBNull(view.Cells("PROD").Value))
+                Assert.Equal(Color.Yellow, Node(main, "VIEW", "V_ORDERS").BackColor)
+                Assert.Equal(Color.MistyRose, Node(main, "PROCEDURE", "P_BROKEN").BackColor)
+                Assert.Equal(Color.Empty, Node(main, "PACKAGE", "PKG_ORDERS").BackColor)
+                Assert.Equal(100, main.ProgressBarObjectComp.Value)
+
+                ' The user unchecks Views and refreshes; the flag is kept for the next start.
+                main.lvList.Items(2).Checked = False
+                Refresh(h, main, main.imDDLObjectRefresh)
+                Assert.DoesNotContain(Rows(grid), Function(r) r.StartsWith("VIEW"))
+                main.Dispose()
+                main = h.StartProgram()
+                Assert.False(main.lvList.Items(2).Checked)
+                Assert.DoesNotContain(Rows(main.sDataGridEnvironmentsComparison), Function(r) r.StartsWith("VIEW"))
+                Assert.Contains("TABLE ORDERS", Rows(main.sDataGridEnvironmentsComparison))
+            End Using
+        Finally
+            File.WriteAllText(cfg, saved)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DependencyWindowListsTargetStatusAndFetchesDdlForWriterOnly()
+        Using h As New ProgramHarness
+            Dim main As Form1 = Start(h)
+            Node(main, "PACKAGE", "PKG_ORDERS").Checked = True
+            main.btDependencyManagerDatabase.PerformClick()
+            Dim window = Application.OpenForms.OfType(Of DeployManagerDependencyAnalysis).Single()
+            Dim grid = window.sDataGridDependencyComparison
+            Assert.Equal({"PACKAGE APP PKG_ORDERS OK VALID", "PROCEDURE APP LOG_ORDER OK ", "TABLE APP ORDERS OK VALID"},
+                         grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
+            Assert.Equal({"DEV", "TEST"}, {grid.Columns("SOURCE_STATUS").HeaderText, grid.Columns("TARGET_STATUS").HeaderText})
+
+            Dim doubleClick = Sub(row As Integer) ProgramHarness.Raise(grid, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(2, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
+            doubleClick(1)
+            Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER(p_id NUMBER)", window.TextArea.Text)
+            ' A non-writer gets the read-only message and the editor keeps its text.
+            window.sDataProjectContributorIsWriter = 0
+            doubleClick(2)
+            Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER", window.TextArea.Text)
+        End Using
+    End Sub
+
+    ' Rows of all environments grouped per object: ENVIRONMENT_TYPE + 1 is its time column, + 4 its
+    ' invalid flag; the date filter keeps an object changed on or after the date in any environment.
+    <Fact>
+    Public Sub ComparisonGroupsRowsPerObjectByEnvironmentTypeAndFiltersByDate()
+        Using h As New ProgramHarness
+            Dim main As Form1 = h.StartProgram()
+            Dim t As New DataTable
+            For Each c In {"ENVIRONMENT_TYPE", "OBJECT_TYPE", "OBJECT_NAME", "LAST_DDL_TIME", "STATUS"}
+                t.Columns.Add(c, If(c = "LAST_DDL_TIME", GetType(DateTime), GetType(String)))
+            Next
+            t.Rows.Add("1", "PACKAGE", "P", #3/1/2021#, "VALID")
+            t.Rows.Add("3", "PACKAGE", "P", #1/1/2021#, "INVALID")
+            t.Rows.Add("2", "PACKAGE", "P", #2/1/2021#, "VALID")
+            t.Rows.Add("1", "PACKAGE BODY", "P", #3/1/2021#, "VALID")
+            t.Rows.Add("2", "VIEW", "OLD", #1/1/2020#, "INVALID")
+            Dim load = Sub() GetType(Form1).GetMethod("LoadEnvironmentComparison", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(main, {t})
+            load()
+            Dim grid = main.sDataGridEnvironmentsComparison
+            Assert.Equal({"PACKAGE P", "PACKAGE BODY P", "VIEW OLD"}, Rows(grid))
+            Dim cells = Function(r As Integer) String.Join("|", grid.Rows(r).Cells.Cast(Of DataGridViewCell).Skip(2).Select(Function(c) If(IsDBNull(c.Value), "", If(TypeOf c.Value Is Date, CDate(c.Value).ToString("yyyy-MM"), c.Value))))
+            Assert.Equal("2021-03|2021-02|2021-01|||1", cells(0))
+            Assert.Equal("|2020-01|||1|", cells(2))
+
+            main.dtDDLDevChgDate.Checked = True
+            main.dtDDLDevChgDate.Value = #2/15/2021#
+            load()
+            Assert.Equal({"PACKAGE P", "PACKAGE BODY P"}, Rows(grid))
+            main.dtDDLDevChgDate.Value = #3/2/2021#
+            load()
+            Assert.Empty(Rows(grid))
+        End Using
+    End Sub
+
+End Class
