@@ -35,6 +35,8 @@ Partial Public Class Form1
         Dim testGroupNumber As Long = Long.Parse(Date.Now.ToString("yyyyMMddHHmmss"))
         Dim sumExecutionTime As Double = 0
         Dim lastReport = Date.Now
+        ' Controls are written on the UI thread: Mono's text boxes are not safe to change from this one.
+        Invoke(New MethodInvoker(Sub()
         _testProgressForm.txTestGroupNumber.Text = testGroupNumber
         Dim chartTable = New DataTable()
         chartTable.Columns.Add("RUN_ID")
@@ -69,6 +71,7 @@ Partial Public Class Form1
         _testProgressForm.Chart1.Series(currentSeries.Name).Font = New Font("Times New Roman", 11, FontStyle.Bold)
         _testProgressForm.Chart1.Series(currentSeries.Name).ChartType = SeriesChartType.Line
         _testProgressForm.Chart1.Series(currentSeries.Name).LabelForeColor = Color.DarkGreen
+        End Sub))
 
         Dim testArgConnection As New OracleConnection
         testArgConnection.ConnectionString = conConnectionString
@@ -222,8 +225,10 @@ StartPoint:
         ' at least once. 10000 is a hard upper limit on runs.
         While (numOfRuns = -1 Or queryRunStart < numOfRuns) And (queryRunStart < 10000)
             queryRunStart = queryRunStart + 1
+            Invoke(New MethodInvoker(Sub()
             _testProgressForm.txTestProgressText.Text = "Preparing query"
             _testProgressForm.txTestProgressText.Refresh()
+            End Sub))
 
             'Prepare query
             If testArgConnection.State = ConnectionState.Closed Then
@@ -264,8 +269,10 @@ StartPoint:
             Using connection As New OracleConnection()
                 connection.ConnectionString = conSourceConnectionString
                 connection.Open()
+                Invoke(New MethodInvoker(Sub()
                 _testProgressForm.txTestProgressText.Text = "Executing test"
                 _testProgressForm.txTestProgressText.Refresh()
+                End Sub))
 
                 Using cmd As New OracleCommand
                     cmd.Connection = connection
@@ -299,12 +306,16 @@ StartPoint:
                         cmd.Parameters.Add("vEnd", OracleDbType.Varchar2, 100).Direction = System.Data.ParameterDirection.Output
                         cmd.Parameters.Add("P_OUT_STATUS", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Output
 
+                        Invoke(New MethodInvoker(Sub()
                         tbTestCurrentSQL.Clear()
                         tbTestCurrentSQL.AppendText(Replace(queryText, vbLf, Environment.NewLine))
+                        End Sub))
                         Try
                             cmd.ExecuteNonQuery()
+                            Invoke(New MethodInvoker(Sub()
                             _testProgressForm.txTestProgressText.Text = "Finished executing"
                             _testProgressForm.txTestProgressText.Refresh()
+                            End Sub))
                             isRunSuccess = 1
                             errorText = Nothing
                             queryRunStartText = cmd.Parameters("vStart").Value.ToString
@@ -351,12 +362,16 @@ StartPoint:
                         cmd.Parameters.Add("P_REZULTAT", OracleDbType.RefCursor).Direction = System.Data.ParameterDirection.Output
                         cmd.Parameters.Add("vEnd", OracleDbType.Varchar2, 100).Direction = System.Data.ParameterDirection.Output
 
+                        Invoke(New MethodInvoker(Sub()
                         tbTestCurrentSQL.Text = queryText
                         tbTestCurrentSQL.Refresh()
+                        End Sub))
                         Try
                             cmd.ExecuteNonQuery()
+                            Invoke(New MethodInvoker(Sub()
                             _testProgressForm.txTestProgressText.Text = "Finished executing"
                             _testProgressForm.txTestProgressText.Refresh()
+                            End Sub))
                             isRunSuccess = 1
                             errorText = Nothing
                             queryRunStartText = cmd.Parameters("vStart").Value.ToString
@@ -390,12 +405,16 @@ StartPoint:
                         cmd.Parameters.Add("vEnd", OracleDbType.Varchar2, 100).Direction = System.Data.ParameterDirection.Output
                         cmd.Parameters.Add("P_OUT_STATUS", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Output
 
+                        Invoke(New MethodInvoker(Sub()
                         tbTestCurrentSQL.Clear()
                         tbTestCurrentSQL.AppendText(Replace(queryText, vbLf, Environment.NewLine))
+                        End Sub))
                         Try
                             oracDataReader = cmd.ExecuteReader
+                            Invoke(New MethodInvoker(Sub()
                             _testProgressForm.txTestProgressText.Text = "Finished executing"
                             _testProgressForm.txTestProgressText.Refresh()
+                            End Sub))
                             isRunSuccess = 1
                             errorText = Nothing
                             queryRunStartText = cmd.Parameters("vStart").Value.ToString
@@ -429,12 +448,16 @@ StartPoint:
                         cmd.Parameters("queryTest").Value = queryText
                         cmd.Parameters.Add("vEnd", OracleDbType.Varchar2, 100).Direction = System.Data.ParameterDirection.Output
 
+                        Invoke(New MethodInvoker(Sub()
                         tbTestCurrentSQL.Clear()
                         tbTestCurrentSQL.AppendText(Replace(queryText, vbLf, Environment.NewLine))
+                        End Sub))
                         Try
                             oracDataReader = cmd.ExecuteReader
+                            Invoke(New MethodInvoker(Sub()
                             _testProgressForm.txTestProgressText.Text = "Finished executing"
                             _testProgressForm.txTestProgressText.Refresh()
+                            End Sub))
                             isRunSuccess = 1
                             errorText = Nothing
                             queryRunStartText = cmd.Parameters("vStart").Value.ToString
@@ -453,8 +476,10 @@ StartPoint:
                 ' -1 means rows were not counted and is stored as NULL.
                 numRows = -1
                 If chkFetchOutputCursorRowCount.Checked = True Then
+                    Invoke(New MethodInvoker(Sub()
                     _testProgressForm.txTestProgressText.Text = "Counting records"
                     _testProgressForm.txTestProgressText.Refresh()
+                    End Sub))
                     Dim oracTable As New DataTable("QueryResults")
                     ' Loading the table fetches every row of the cursor. This happens after vEnd
                     ' is set, so it is not part of the measured duration.
@@ -466,8 +491,10 @@ StartPoint:
                 oracDataReader.Close()
             End Using
 
+            Invoke(New MethodInvoker(Sub()
             _testProgressForm.txTestProgressText.Text = "Saving results"
             _testProgressForm.txTestProgressText.Refresh()
+            End Sub))
 ' Reached both after a normal run and from a failed execution, so every run is stored.
 endoftest:
             'Save to db
@@ -508,8 +535,10 @@ endoftest:
                 End Using
             End Using
             testArgConnection.Close()
+            Invoke(New MethodInvoker(Sub()
             _testProgressForm.txTestProgressText.Text = "Refreshing statistics"
             _testProgressForm.txTestProgressText.Refresh()
+            End Sub))
             ' Both stamps share the layout "YYYY-MM-DD HH24:MI:SS:FF": year at 0-3, month at 5-6,
             ' day at 8-9, hour at 11-12, minute at 14-15, second at 17-18 and the fraction from
             ' 20. They are rebuilt as "yyyyMMdd HH:mm:ss.ffffff" keeping six fractional digits, so
@@ -522,6 +551,7 @@ endoftest:
             ' The duration is rounded to whole milliseconds and shown in seconds; for example,
             ' 1234 ms becomes 1.234.
             Dim miliSeconds As Integer = CInt(timeSpent.TotalMilliseconds)
+            Invoke(New MethodInvoker(Sub()
             _testProgressForm.txNumOfTests.Text = queryRunStart
             If isRunSuccess = 0 Then
 
@@ -537,6 +567,7 @@ endoftest:
                 _testProgressForm.txMaxDur.Text = miliSeconds / 1000
                 _testProgressForm.ToolTipLongestQuery.SetToolTip(_testProgressForm.pbLongestQuery, queryText)
             End If
+            End Sub))
             sumExecutionTime = sumExecutionTime + (miliSeconds / 1000)
             ' Run 1 goes to slot 0.
             testrunTimeArray(queryRunStart - 1) = miliSeconds / 1000
@@ -557,12 +588,15 @@ endoftest:
             ' refresh. It is computed once more after the loop.
             If miliSeconds / 1000 > 0.5 Then
                 lastReport = Date.Now
+                Invoke(New MethodInvoker(Sub()
                 _testProgressForm.txAvgDur.Text = Decimal.Round(sumExecutionTime / (queryRunStart), 3, MidpointRounding.AwayFromZero)
                 _testProgressForm.txAvgDur.Refresh()
+                End Sub))
             End If
 
         End While
         ' queryRunStart now equals the number of runs executed.
+        Invoke(New MethodInvoker(Sub()
         _testProgressForm.txAvgDur.Text = Decimal.Round(sumExecutionTime / (queryRunStart), 3, MidpointRounding.AwayFromZero)
         _testProgressForm.txAvgDur.Refresh()
 
@@ -574,10 +608,13 @@ endoftest:
         Dim MedianValue As Double = testrunTimeArray(middleElementOfSortedArray)
         _testProgressForm.txMedianDur.Text = MedianValue
         _testProgressForm.txTotalDur.Text = Math.Round(sumExecutionTime, 4, MidpointRounding.AwayFromZero)
+        End Sub))
 EndOfForeach:
+        Invoke(New MethodInvoker(Sub()
         btProcTesterExecuteTest.Enabled = True
         _testProgressForm.txTestProgressText.Text = "Finished!"
         _testProgressForm.txTestProgressText.Refresh()
+        End Sub))
     End Sub
 
 End Class

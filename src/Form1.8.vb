@@ -128,6 +128,7 @@ Partial Public Class Form1
             Me.Enabled = False
             pForm.fnShowMessageNoSleep("Refreshing entire project", 0)
             InitializeMainForm(cbDeployManagerProject, New System.EventArgs)
+            cbDeployManagerProject.SelectedValue = CDec(_selectedIndex)
             Me.Enabled = True
         End Using
     End Sub

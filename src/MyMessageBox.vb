@@ -15,6 +15,7 @@ Public Class MyMessageBox
     Public Sub fnShowMessageNoSleep(ByVal message As String, ByVal seconds As Integer)
         label.Text = message
         Me.Show()
+        Application.DoEvents()
         Me.Refresh()
     End Sub
 

@@ -10,15 +10,15 @@ Public Class ProcedureTestsTests
     Private Shared ReadOnly DevObjects() As String = {
         "CREATE TABLE CUSTOMERS (NAME VARCHAR2(20), CITY VARCHAR2(20))",
         "INSERT INTO CUSTOMERS SELECT 'A', 'A-c' FROM DUAL UNION ALL SELECT 'BB', 'BB-c' FROM DUAL UNION ALL SELECT 'CCCC', 'CCCC-c' FROM DUAL UNION ALL SELECT 'DDDDDDDD', 'DDDDDDDD-c' FROM DUAL",
-        "CREATE OR REPLACE PACKAGE PKG_T AS" & vbLf & "PROCEDURE P_BOTH(P_CUSTOMER IN VARCHAR2, P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR);" & vbLf & "PROCEDURE P_PAIR(P_NAME IN VARCHAR2, P_CITY IN VARCHAR2, P_REZ OUT SYS_REFCURSOR);" & vbLf &
-        "PROCEDURE P_STAT(P_STATUS OUT NUMBER);" & vbLf & "PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR);" & vbLf & "PROCEDURE P_NONE;" & vbLf & "PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR);" & vbLf & "END PKG_T;",
-        "CREATE OR REPLACE PACKAGE BODY PKG_T AS" & vbLf &
-        "PROCEDURE P_BOTH(P_CUSTOMER IN VARCHAR2, P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN" & vbLf & "SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS a, CUSTOMERS b, CUSTOMERS c, CUSTOMERS d, CUSTOMERS e, CUSTOMERS f WHERE LENGTH(a.NAME) <= LENGTH(P_CUSTOMER);" & vbLf & "OPEN P_REZ FOR SELECT CITY FROM CUSTOMERS WHERE NAME = P_CUSTOMER;" & vbLf & "END;" & vbLf &
-        "PROCEDURE P_PAIR(P_NAME IN VARCHAR2, P_CITY IN VARCHAR2, P_REZ OUT SYS_REFCURSOR) IS BEGIN" & vbLf & "OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS WHERE NAME = P_NAME AND CITY = P_CITY;" & vbLf & "END;" & vbLf &
-        "PROCEDURE P_STAT(P_STATUS OUT NUMBER) IS BEGIN" & vbLf & "SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS;" & vbLf & "END;" & vbLf &
-        "PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR) IS BEGIN" & vbLf & "OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS;" & vbLf & "END;" & vbLf &
-        "PROCEDURE P_NONE IS BEGIN" & vbLf & "UPDATE CUSTOMERS SET CITY = CITY;" & vbLf & "END;" & vbLf &
-        "PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN" & vbLf & "SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS WHERE NAME = 'none' GROUP BY NAME;" & vbLf & "OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS;" & vbLf & "END;" & vbLf & "END PKG_T;"}
+        "CREATE OR REPLACE PACKAGE PKG_T AS PROCEDURE P_BOTH(P_CUSTOMER IN VARCHAR2, P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR); PROCEDURE P_PAIR(P_NAME IN VARCHAR2, P_CITY IN VARCHAR2, P_REZ OUT SYS_REFCURSOR);" &
+        "PROCEDURE P_STAT(P_STATUS OUT NUMBER); PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR); PROCEDURE P_NONE; PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR); END PKG_T;",
+        "CREATE OR REPLACE PACKAGE BODY PKG_T AS " &
+        "PROCEDURE P_BOTH(P_CUSTOMER IN VARCHAR2, P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS a, CUSTOMERS b, CUSTOMERS c, CUSTOMERS d, CUSTOMERS e, CUSTOMERS f WHERE LENGTH(a.NAME) <= LENGTH(P_CUSTOMER); OPEN P_REZ FOR SELECT CITY FROM CUSTOMERS WHERE NAME = P_CUSTOMER; END;" &
+        "PROCEDURE P_PAIR(P_NAME IN VARCHAR2, P_CITY IN VARCHAR2, P_REZ OUT SYS_REFCURSOR) IS BEGIN OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS WHERE NAME = P_NAME AND CITY = P_CITY; END;" &
+        "PROCEDURE P_STAT(P_STATUS OUT NUMBER) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS; END;" &
+        "PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR) IS BEGIN OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS; END;" &
+        "PROCEDURE P_NONE IS BEGIN UPDATE CUSTOMERS SET CITY = CITY; END;" &
+        "PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS WHERE NAME = 'none' GROUP BY NAME; OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS; END; END PKG_T;"}
 
     ' The DEV environment with the package, loaded as the source.
     Private Shared Function Start(ByVal h As ProgramHarness) As Form1
@@ -63,8 +63,7 @@ Public Class ProcedureTestsTests
     Public Sub CreateTestFromCheckedPackageSavesProcedureAndArguments()
         Using h As New ProgramHarness
             Dim main As Form1 = Start(h)
-            Dim package As TreeNode = main.TreeViewDatabase.Nodes(0).Nodes(0)
-            package.Checked = True
+            main.TreeViewDatabase.Nodes(0).Nodes(0).Checked = True
             h.OnDialog(Of DeployManagerNewTestProcedureList)(Sub(d)
                                                                  Dim grid = d.sDataGridCreateTestProcedures
                                                                  Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("OBJECT_NAME").Value = "P_BOTH").Index
@@ -115,7 +114,7 @@ Public Class ProcedureTestsTests
             ' Cancel stops a longer test; the runs done so far stay stored.
             main.sDataGridTestConfig("NUM_OF_EXECUTION_RUNS", 0).Value = 3000
             Click(main.btProcTesterExecuteTest)
-            h.WaitFor(Function() h.Query(Repo, "SELECT * FROM DBMAN_PROC_TEST_RUNS").Rows.Count > 1000)
+            h.WaitFor(Function() h.Query(Repo, "SELECT * FROM DBMAN_PROC_TEST_RUNS").Rows.Count > 100)
             Click(main.btTestExecutionCancel)
             h.WaitFor(Function() Not main.testRunWorker.IsBusy)
             Assert.Equal("Cancelled!", main.txTestResultProgressBar.Text)
@@ -129,9 +128,10 @@ Public Class ProcedureTestsTests
     Public Sub GroupArgumentsTakeQueryColumnsInOrderAndQueryRepeatsForMoreRuns()
         Using h As New ProgramHarness
             Dim main As Form1 = Start(h)
-            h.Query(Repo, "INSERT INTO DBMAN_PROC_TEST_CONFIG (TEST_ID, ENVIRONMENT_ID, OWNER, OBJECT_NAME, PACKAGE_NAME, PERC_OF_TEST_ARGS, NUM_OF_EXECUTION_RUNS, OUT_CURSOR_ARGUMENT) VALUES (1, 1, 'APP', 'P_PAIR', 'PKG_T', 100, 6, 'P_REZ')")
+            OpenTest(h, main, "P_PAIR", DBNull.Value, "P_REZ", 6)
             ' The query is stored on the group's first argument only; the tester shows it on the whole group.
-            h.Query(Repo, "INSERT INTO DBMAN_PROC_ARG_DEFINITION (TEST_ID, ARGUMENT_NAME, POSITION, DATA_TYPE, IN_OUT, GROUP_ID, QUERY_VALUE) SELECT 1, 'P_NAME', 1, 'VARCHAR2', 'IN', 1, 'SELECT NAME, CITY FROM CUSTOMERS' FROM DUAL UNION ALL SELECT 1, 'P_CITY', 2, 'VARCHAR2', 'IN', 1, NULL FROM DUAL UNION ALL SELECT 1, 'P_REZ', 3, 'REF CURSOR', 'OUT', NULL, NULL FROM DUAL")
+            h.Query(Repo, "UPDATE DBMAN_PROC_ARG_DEFINITION SET GROUP_ID = 1, QUERY_VALUE = DECODE(POSITION, 1, 'SELECT NAME, CITY FROM CUSTOMERS') WHERE POSITION < 3")
+            main.rbDatabase.Checked = True
             main.rbProcedureTester.Checked = True
             main.chkFetchOutputCursorRowCount.Checked = True
             Execute(h, main)

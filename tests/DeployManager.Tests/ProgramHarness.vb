@@ -48,7 +48,7 @@ Public Class ProgramHarness
     Public Function StartProgram() As Form1
         Dim main As Form1 = Global.DeployManager.My.MyProject.Forms.Form1
         main.Show()
-        WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
+        WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy AndAlso Not main.loadRunSplash.IsBusy)
         Return main
     End Function
 

@@ -1,0 +1,49 @@
+Imports DeployManager
+
+Public Class RepositoryTests
+
+    Private Shared Function Repo(ByVal h As ProgramHarness, ByVal sql As String, ParamArray values() As Object) As DataTable
+        Return h.Query(ProgramHarness.RepoConnection, sql, values)
+    End Function
+
+    <Fact>
+    Public Sub SecondStartOpensTheSameProjectWithoutTheDialogAndKeepsRepoId()
+        Using h As New ProgramHarness
+            h.StartProgram()
+            Dim repoId As String = Repo(h, "SELECT REPO_ID FROM DBMAN_CONTRIBUTORS WHERE LOGIN = :1", My.User.Name).Rows(0)(0)
+            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
+            Dim main As Form1 = h.StartProgram()
+            Assert.Equal(1, h.Messages.Where(Function(m) m.StartsWith("Repository created")).Count())
+            Assert.Equal("Default project", main.cbDeployManagerProject.Text)
+            ' The contributor MERGE matched: no second row, and the stored REPO_ID is kept.
+            Dim rows As DataTable = Repo(h, "SELECT REPO_ID FROM DBMAN_CONTRIBUTORS WHERE LOGIN = :1", My.User.Name)
+            Assert.Equal(1, rows.Rows.Count)
+            Assert.Equal(repoId, rows.Rows(0)(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SwitchingAndRefreshingProjectsReloadRightsAndModules()
+        Using h As New ProgramHarness
+            h.StartProgram()
+            Repo(h, "INSERT INTO DBMAN_PROJECTS (PROJECT_ID, PROJECT_NAME, PROJECT_FILE_REPO, IS_ACTIVE) VALUES (SEQ_DBMAN_PROJECTS.NEXTVAL, 'Second', '/tmp', 1)")
+            Dim second As Integer = CInt(Repo(h, "SELECT MAX(PROJECT_ID) FROM DBMAN_PROJECTS").Rows(0)(0))
+            Repo(h, "INSERT INTO DBMAN_PROJECT_CONTRIBUTORS (PROJECT_CONTRIBUTOR_ID, PROJECT_ID, CONTRIBUTOR_ID, IS_ACTIVE, IS_ADMIN, IS_READER, IS_WRITER, IS_TESTER) SELECT SEQ_DBMAN_PROJECT_CONTRIBUTORS.NEXTVAL, :1, CONTRIBUTOR_ID, 1, 0, 1, 0, 0 FROM DBMAN_CONTRIBUTORS", second)
+            For Each m In {"A", "B", "C", "D", "E", "F"}
+                Repo(h, "INSERT INTO DBMAN_PROJECT_MODULES (PROJECT_MODULE_ID, PROJECT_ID, MODULE, SUBMODULE, IS_ACTIVE) VALUES ((SELECT MAX(PROJECT_MODULE_ID) + 1 FROM DBMAN_PROJECT_MODULES), :1, :2, 'x', 1)", second, m)
+            Next
+            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
+            Dim main As Form1 = h.StartProgram()
+            main.cbDeployManagerProject.SelectedValue = CDec(second)
+            h.WaitFor(Function() Not main.loadRunWorker.IsBusy)
+            Assert.False(main.rbProcedureTester.Enabled)
+            ' Trial mode: the module list of the project is capped by ROWNUM < 5.
+            Assert.Equal(4, main.filterModule.Items.Count)
+            ProgramHarness.Raise(main.imDeployManagerButtonRefresh, "OnClick", EventArgs.Empty)
+            h.WaitFor(Function() Not main.loadRunWorker.IsBusy)
+            Assert.Equal(second, CInt(main.cbDeployManagerProject.SelectedValue))
+            Assert.Equal(4, main.filterModule.Items.Count)
+        End Using
+    End Sub
+
+End Class
