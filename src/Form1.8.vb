@@ -241,9 +241,9 @@ Partial Public Class Form1
                                     GoTo Continue_Loop
                                 End If
                             ElseIf promptVal = DialogResult.Yes Then
-                                ' Executes the file written from the source connection; the
-                                ' target's previous script is kept as the backup below.
-                                sScriptCurrent = System.IO.File.ReadAllText(_connectionName, System.Text.Encoding.ASCII)
+                                ' Executes the file written from the target connection, as it
+                                ' exists when Yes is pressed.
+                                sScriptCurrent = System.IO.File.ReadAllText(_sourceDatabase, System.Text.Encoding.ASCII)
                                 ' Splits on a "/" alone on its line, in either LF or CRLF form.
                                 ' Example: "...END;\n/\nCREATE ...END;" gives two statements.
                                 Dim lineBreakDelim As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)

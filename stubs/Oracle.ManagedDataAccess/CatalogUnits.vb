@@ -70,6 +70,16 @@ Namespace Oracle.ManagedDataAccess.Client
                 c.Objs(r(0) & "." & r(1)) = {CStr(r(0)), CStr(r(1)), CStr(r(2)), CStr(r(3))}
             Next
             Dim src = Source(db, o, n, k), t = Lex(src), u = Walk(t), deps As New List(Of String()), args As New List(Of Object())
+            If u.Errs.Count = 0 AndAlso k <> "PACKAGE" Then
+                ' What the PL/SQL engine cannot parse does not compile: PLS-00103 at the symbol where it stops.
+                Dim pp As PlParser = Nothing
+                Try
+                    pp = New PlParser(Lexer.Lex(src)) : pp.Source()
+                Catch ex As OracleException When ex.Number <> 3001
+                    Dim at = If(pp Is Nothing, Integer.MaxValue, pp.Pk().Pos), j = t.FindIndex(Function(x) x.P >= at)
+                    Bad(u, t, If(j < 0, t.Count, j))
+                End Try
+            End If
             If u.Errs.Count = 0 Then Check(c, o, n, k, t, u, deps, args)
             Dim id = Sc(db, "SELECT OBJECT_ID FROM ALL_OBJECTS WHERE OWNER = ? AND OBJECT_NAME = ? AND OBJECT_TYPE = ?", o, n, k)
             For Each tb In {"ALL_ERRORS", "ALL_DEPENDENCIES"} : Ex(db, "DELETE FROM " & tb & " WHERE OWNER = ? AND NAME = ? AND TYPE = ?", o, n, k) : Next

@@ -7,7 +7,7 @@ Imports Mono.Data.Sqlite
 Namespace Oracle.ManagedDataAccess.Client
 
     Friend Class Tk
-        Public K As Char, T As String   ' I ident (upper), Q quoted ident, S string, N number, B bind, O operator, E end
+        Public K As Char, T As String, Pos As Integer   ' I ident (upper), Q quoted ident, S string, N number, B bind, O operator, E end; Pos in the text
     End Class
 
     ' Expression node (K: s n null b id f op u case q list cast star isnull in between like exists pct named over).
@@ -44,7 +44,7 @@ Namespace Oracle.ManagedDataAccess.Client
                            Return k
                        End Function
             While i < n
-                Dim c = s(i), st = i, t As New Tk
+                Dim c = s(i), st = i, t As New Tk With {.Pos = i}
                 If Char.IsWhiteSpace(c) Then
                     i += 1 : Continue While
                 ElseIf c = "-"c AndAlso at(i + 1) = "-"c Then
@@ -81,7 +81,7 @@ Namespace Oracle.ManagedDataAccess.Client
                 End If
                 r.Add(t)
             End While
-            r.Add(New Tk With {.K = "E"c, .T = ""})
+            r.Add(New Tk With {.K = "E"c, .T = "", .Pos = n})
             Return r
         End Function
 

@@ -101,6 +101,8 @@ Public Class DatabaseObjectsTests
         Using h As New ProgramHarness
             Dim main = Start(h, ProcB, PkgA, PkgABody, ViewC)
             Dim tree = main.TreeViewDatabase
+            ' In the compare tool the user copies the source onto the target script, which Yes then runs.
+            Environment.SetEnvironmentVariable("WINMERGE_COPY_TO_RIGHT", "1")
             h.Query(Repo, "INSERT INTO DBMAN_WORKLIST (WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, WORK_TYPE_ID, PERCENT_COMPLETE, DESCRIPTION, RELATED_DB_OBJECT, DATE_DEPLOY_DEV) VALUES (100, 1, 1, 1, 100, 'w', 'PROC_B', SYSDATE)")
             ' The body calls PROC_B, which TEST lacks: reported after the recompile, nothing recorded.
             Check(tree.Nodes(0))
@@ -119,6 +121,7 @@ Public Class DatabaseObjectsTests
             Assert.Equal("PROC_B 0.1.1 Manual deployment from DEV to TEST;V_C 0.3.1 Manual deployment from DEV to TEST;PROC_B  w",
                          Rows(h, Repo, "SELECT RELATED_DB_OBJECT, DEPLOY_VERSION_NUMBER, DESCRIPTION FROM DBMAN_WORKLIST WHERE DATE_DEPLOY_TEST IS NOT NULL ORDER BY WORK_ID"))
             Assert.Single(Directory.GetFiles(h.Root & "/archive", "PROC_B_*_TEST.sql"))
+            Environment.SetEnvironmentVariable("WINMERGE_COPY_TO_RIGHT", Nothing)
         End Using
     End Sub
 

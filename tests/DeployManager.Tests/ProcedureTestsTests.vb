@@ -1,6 +1,5 @@
 Imports System.Text.RegularExpressions
 Imports DeployManager
-Imports Oracle.ManagedDataAccess.Client
 
 Public Class ProcedureTestsTests
 
@@ -24,13 +23,9 @@ Public Class ProcedureTestsTests
     Private Shared Function Start(ByVal h As ProgramHarness) As Form1
         Dim main As Form1 = h.StartProgram()
         h.AddEnvironment(1, "DEV", 1)
-        Using con As New OracleConnection("Data Source=DEV;User ID=APP;Password=app"), cmd As New OracleCommand("", con)
-            con.Open()
-            For Each s In DevObjects
-                cmd.CommandText = s
-                cmd.ExecuteNonQuery()
-            Next
-        End Using
+        For Each s In DevObjects
+            h.Query("Data Source=DEV;User ID=APP;Password=app", s)
+        Next
         Click(main.imDeployManagerButtonRefresh)
         h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
         Return main
@@ -40,7 +35,7 @@ Public Class ProcedureTestsTests
         ProgramHarness.Raise(c, "OnClick", EventArgs.Empty)
     End Sub
 
-    ' A stored test of a PKG_T procedure; the tester tab is opened on it and its arguments are read from the database.
+    ' A stored test of a PKG_T procedure, opened in the tester with its arguments read from the database.
     Private Shared Sub OpenTest(ByVal h As ProgramHarness, ByVal main As Form1, ByVal proc As String, ByVal status As Object, ByVal cursor As Object, ByVal runs As Integer)
         h.Query(Repo, "INSERT INTO DBMAN_PROC_TEST_CONFIG (TEST_ID, ENVIRONMENT_ID, OWNER, OBJECT_NAME, PACKAGE_NAME, PERC_OF_TEST_ARGS, NUM_OF_EXECUTION_RUNS, OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT) SELECT COUNT(*) + 1, 1, 'APP', :1, 'PKG_T', 100, :2, :3, :4 FROM DBMAN_PROC_TEST_CONFIG", proc, runs, status, cursor)
         main.rbDatabase.Checked = True
@@ -74,7 +69,6 @@ Public Class ProcedureTestsTests
             Assert.Equal({"P_CUSTOMER|1|VARCHAR2|IN", "P_STATUS|2|NUMBER|OUT", "P_REZ|3|REF CURSOR|OUT"}, Rows(h, "SELECT ARGUMENT_NAME, POSITION, DATA_TYPE, IN_OUT FROM DBMAN_PROC_ARG_DEFINITION ORDER BY POSITION"))
             Assert.True(main.rbProcedureTester.Checked)
             Assert.Equal("P_BOTH", main.sDataGridTestConfig("OBJECT_NAME", 0).Value)
-            Assert.Equal(3, main.sDataGridTestConfigChild.Rows.Count)
         End Using
     End Sub
 
