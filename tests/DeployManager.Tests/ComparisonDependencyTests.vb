@@ -29,14 +29,9 @@ Public Class ComparisonDependencyTests
         Next
         Threading.Thread.Sleep(1100)
         h.Query(Dev, "CREATE OR REPLACE VIEW V_ORDERS AS SELECT ID, AMOUNT FROM ORDERS")
-        Refresh(h, main, main.imDeployManagerButtonRefresh)
+        h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
         Return main
     End Function
-
-    Private Shared Sub Refresh(ByVal h As ProgramHarness, ByVal main As Form1, ByVal button As Control)
-        ProgramHarness.Raise(button, "OnClick", EventArgs.Empty)
-        h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
-    End Sub
 
     Private Shared Function Node(ByVal main As Form1, ByVal type As String, ByVal name As String) As TreeNode
         Return main.TreeViewDatabase.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = type).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = name)
@@ -65,7 +60,7 @@ Public Class ComparisonDependencyTests
 
                 ' The user unchecks Views and refreshes; the flag is kept for the next start.
                 main.lvList.Items(2).Checked = False
-                Refresh(h, main, main.imDDLObjectRefresh)
+                h.ClickAndLoad(main, main.imDDLObjectRefresh)
                 Assert.DoesNotContain(Rows(grid), Function(r) r.StartsWith("VIEW"))
                 main.Dispose()
                 main = h.StartProgram()
@@ -90,12 +85,11 @@ Public Class ComparisonDependencyTests
                          grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
             Assert.Equal({"DEV", "TEST"}, {grid.Columns("SOURCE_STATUS").HeaderText, grid.Columns("TARGET_STATUS").HeaderText})
 
-            Dim doubleClick = Sub(row As Integer) ProgramHarness.Raise(grid, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(2, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
-            doubleClick(1)
+            ProgramHarness.DoubleClickCell(grid, grid.Columns(2).Name, 1)
             Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER(p_id NUMBER)", window.TextArea.Text)
             ' A non-writer gets the read-only message and the editor keeps its text.
             window.sDataProjectContributorIsWriter = 0
-            doubleClick(2)
+            ProgramHarness.DoubleClickCell(grid, grid.Columns(2).Name, 2)
             Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER", window.TextArea.Text)
         End Using
     End Sub

@@ -37,23 +37,14 @@ Public Class DatabaseObjectsTests
         Environment.SetEnvironmentVariable("WINMERGE_DIFF", Path.Combine(h.Root, "diff.txt"))
         Run(Dev, devObjects)
         h.Query(Tst, "SELECT 1 FROM DUAL")
-        Click(h, main, main.imDeployManagerButtonRefresh)
+        h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
         Return main
     End Function
-
-    Private Shared Sub Click(ByVal h As ProgramHarness, ByVal main As Form1, ByVal c As Control)
-        ProgramHarness.Raise(c, "OnClick", EventArgs.Empty)
-        h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
-    End Sub
 
     ' Checks or unchecks a type node as a mouse click does, with its objects.
     Private Shared Sub Check(ByVal node As TreeNode, Optional ByVal value As Boolean = True)
         node.Checked = value
         ProgramHarness.Raise(node.TreeView, "OnAfterCheck", New TreeViewEventArgs(node, TreeViewAction.ByMouse))
-    End Sub
-
-    Private Shared Sub DoubleClickCell(ByVal grid As DataGridView, ByVal column As String, ByVal row As Integer)
-        ProgramHarness.Raise(grid, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(grid.Columns(column).Index, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
     End Sub
 
     Private Shared Function Rows(ByVal h As ProgramHarness, ByVal connection As String, ByVal sql As String, ParamArray values() As Object) As String
@@ -87,7 +78,7 @@ Public Class DatabaseObjectsTests
             Dim main = Start(h, ProcB)
             Run(Tst, ProcB.Replace("NULL", "RETURN"))
             Check(main.TreeViewDatabase.Nodes(0))
-            Click(h, main, main.btDeployManagerScriptCompare)
+            h.ClickAndLoad(main, main.btDeployManagerScriptCompare)
             Dim diff = h.Root & "/diff.txt"
             h.WaitFor(Function() File.Exists(diff) AndAlso New FileInfo(diff).Length > 0)
             Dim text = File.ReadAllText(diff)
@@ -106,7 +97,7 @@ Public Class DatabaseObjectsTests
             h.Query(Repo, "INSERT INTO DBMAN_WORKLIST (WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, WORK_TYPE_ID, PERCENT_COMPLETE, DESCRIPTION, RELATED_DB_OBJECT, DATE_DEPLOY_DEV) VALUES (100, 1, 1, 1, 100, 'w', 'PROC_B', SYSDATE)")
             ' The body calls PROC_B, which TEST lacks: reported after the recompile, nothing recorded.
             Check(tree.Nodes(0))
-            Click(h, main, main.btDeployManagerDatabase)
+            h.ClickAndLoad(main, main.btDeployManagerDatabase)
             Assert.Contains(h.Messages, Function(m) m = "Object APP.PKG_A remained invalid and should be recompiled manually.")
             Assert.Equal("PACKAGE VALID;PACKAGE BODY INVALID", Rows(h, Tst, "SELECT OBJECT_TYPE, STATUS FROM ALL_OBJECTS WHERE OWNER = 'APP' ORDER BY 1"))
             Assert.Equal("1", Rows(h, Repo, "SELECT COUNT(*) FROM DBMAN_WORKLIST"))
@@ -114,7 +105,7 @@ Public Class DatabaseObjectsTests
             Check(tree.Nodes(0), False)
             Check(tree.Nodes(1))
             Check(tree.Nodes(2))
-            Click(h, main, main.btDeployManagerDatabase)
+            h.ClickAndLoad(main, main.btDeployManagerDatabase)
             Dim source = "SELECT TRIM(TEXT) FROM ALL_SOURCE WHERE OWNER = 'APP' AND NAME = 'PROC_B' ORDER BY LINE"
             Assert.Equal(Rows(h, Dev, source), Rows(h, Tst, source))
             Assert.Equal("2", Rows(h, Tst, "SELECT X FROM V_C"))
@@ -133,7 +124,7 @@ Public Class DatabaseObjectsTests
             Dim script = h.Root & "/w1.sql"
             File.WriteAllText(script, String.Join(vbLf & "/" & vbLf, {ProcB, PkgA, PkgABody, ViewC, ""}).Replace(vbLf, vbCrLf))
             AddWorkItem(h, main, script)
-            DoubleClickCell(main.DataGridViewScripts, "DATE_DEPLOY_DEV", 0)
+            ProgramHarness.DoubleClickCell(main.DataGridViewScripts, "DATE_DEPLOY_DEV", 0)
             Assert.DoesNotContain(h.Messages, Function(m) m.StartsWith("Query not executed") OrElse m.Contains("remained invalid"))
             Assert.Equal("PKG_A PACKAGE VALID;PKG_A PACKAGE BODY VALID;PROC_B PROCEDURE VALID;V_C VIEW VALID", Rows(h, Dev, "SELECT OBJECT_NAME, OBJECT_TYPE, STATUS FROM ALL_OBJECTS WHERE OWNER = 'APP' ORDER BY 1, 2"))
             Assert.Equal("2", Rows(h, Dev, "SELECT X FROM V_C"))
@@ -145,7 +136,7 @@ Public Class DatabaseObjectsTests
             ' No: the user deploys by hand; the script is archived and the TEST date stamped.
             File.Delete(archived)
             h.Answers.Enqueue(DialogResult.No)
-            DoubleClickCell(main.DataGridViewScripts, "DATE_DEPLOY_TEST", 0)
+            ProgramHarness.DoubleClickCell(main.DataGridViewScripts, "DATE_DEPLOY_TEST", 0)
             Assert.Equal("0", Rows(h, Tst, "SELECT COUNT(*) FROM ALL_OBJECTS WHERE OWNER = 'APP'"))
             Assert.True(File.Exists(archived))
             Assert.Equal("0.1.1", Rows(h, Repo, "SELECT DEPLOY_VERSION_NUMBER FROM DBMAN_WORKLIST WHERE DATE_DEPLOY_TEST IS NOT NULL"))
@@ -158,10 +149,10 @@ Public Class DatabaseObjectsTests
             Dim main = Start(h, ProcB, PkgA, PkgABody)
             AddWorkItem(h, main, DBNull.Value)
             h.OnDialog(Of DeployManagerScriptWorkNew)(Sub(d)
-                                                          ProgramHarness.Raise(d.btScriptWorkDBObject2Script, "OnClick", EventArgs.Empty)
-                                                          ProgramHarness.Raise(d.btnDeployScriptSave, "OnClick", EventArgs.Empty)
+                                                          ProgramHarness.Click(d.btScriptWorkDBObject2Script)
+                                                          ProgramHarness.Click(d.btnDeployScriptSave)
                                                       End Sub)
-            DoubleClickCell(main.DataGridViewScripts, "DESCRIPTION", 0)
+            ProgramHarness.DoubleClickCell(main.DataGridViewScripts, "DESCRIPTION", 0)
             Dim scripts = Rows(h, Repo, "SELECT ASSOCIATED_SCRIPTS FROM DBMAN_WORKLIST WHERE WORK_ID = 7")
             Assert.Matches("PKG_A_\d{8}_\d{6}_DEV\.sql$", scripts)
             Assert.StartsWith(String.Join(vbLf & "/" & vbLf & vbLf & vbLf, {PkgA, PkgABody}).Replace("  ", ""), File.ReadAllText(scripts))

@@ -1,18 +1,8 @@
-Imports System.Reflection
 Imports DeployManager
 
 Public Class EnvironmentsUsersTests
 
     Private Const Repo As String = ProgramHarness.RepoConnection
-
-    ' Raises a control's Click the way a mouse click does (PictureBoxes have no PerformClick).
-    Private Shared Sub Click(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, {EventArgs.Empty})
-    End Sub
-
-    Private Shared Sub DoubleClickRow(ByVal grid As DataGridView, ByVal row As Integer)
-        GetType(DataGridView).GetMethod("OnCellMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {New DataGridViewCellMouseEventArgs(2, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))})
-    End Sub
 
     ' Fills the environment dialog when it shows, presses VERIFY and, if it stays open (refused), CLOSE.
     Private Shared Sub OnEnvironmentDialog(ByVal h As ProgramHarness, ByVal name As String, ByVal password As String, ByVal fill As Action(Of DeployManagerEnvironmentManagement))
@@ -31,18 +21,13 @@ Public Class EnvironmentsUsersTests
         Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(column).Value)).ToArray()
     End Function
 
-    Private Shared Sub Refresh(ByVal h As ProgramHarness, ByVal main As Form1)
-        Click(main.imDeployManagerButtonRefresh)
-        h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
-    End Sub
-
     <Fact>
     Public Sub EnvironmentsTabCreatesEditsDuplicatesAndCopiesToNewProject()
         Using h As New ProgramHarness
             Dim main As Form1 = h.StartProgram()
             main.TabControl1.SelectedTab = main.TabEnvironments
             OnEnvironmentDialog(h, "DEV", "app", Sub(d) d.cbTNSNames.SelectedIndex = d.cbTNSNames.FindString("DEV"))
-            Click(main.btNewEnvironment)
+            ProgramHarness.Click(main.btNewEnvironment)
             ' Without an alias: host, port and service name build the DESCRIPTION.
             OnEnvironmentDialog(h, "TEST", "app", Sub(d)
                                                       d.rbTEST.Checked = True
@@ -51,12 +36,12 @@ Public Class EnvironmentsUsersTests
                                                       d.txServiceSID.Text = "TEST"
                                                       d.txPort.Value = 1522
                                                   End Sub)
-            Click(main.btNewEnvironment)
+            ProgramHarness.Click(main.btNewEnvironment)
             Assert.Equal({"DEV", "TEST"}, Names(main.sDataGridEnvironments, "ENVIRONMENT_NAME"))
             Assert.Equal({"Data Source=DEV", "Data Source=(DESCRIPTION =(ADDRESS = (PROTOCOL = TCP)(HOST = localhost)(PORT = 1522))(CONNECT_DATA =(SERVER = DEDICATED)(SERVICE_NAME = TEST)))"}, Names(main.sDataGridEnvironments, "ENVIRONMENT_CONNECTION_STRING").Select(Function(c) c.Trim()))
             Assert.Equal("app", New Encrypt().decrypt(h.Query(Repo, "SELECT ENVIRONMENT_PASSWORD FROM DBMAN_ENVIRONMENTS WHERE ENVIRONMENT_NAME = 'TEST'").Rows(0)(0)))
 
-            Refresh(h, main)
+            h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
             Assert.Equal({"DEV", "TEST"}, CType(main.cbDeployManagerSourceDatabaseEnvironment.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("ENVIRONMENT_NAME"))))
             Assert.Equal("TEST", main.cbDeployManagerTargetDatabaseEnvironment.Text)
 
@@ -64,7 +49,7 @@ Public Class EnvironmentsUsersTests
             main.TabControl1.SelectedTab = main.TabEnvironments
             Dim opened As String = Nothing
             OnEnvironmentDialog(h, "TEST1", "app", Sub(d) opened = d.txEnvironmentID.Text & d.txtConnString.Text & d.txPassword.Text)
-            DoubleClickRow(main.sDataGridEnvironments, 1)
+            ProgramHarness.DoubleClickCell(main.sDataGridEnvironments, "ENVIRONMENT_NAME", 1)
             Assert.StartsWith("2Data Source=(DESCRIPTION", opened)
             Assert.EndsWith("app", opened)
             Dim rows = h.Query(Repo, "SELECT ENVIRONMENT_ID, ENVIRONMENT_NAME, PROJECT_ID, ENVIRONMENT_TYPE FROM DBMAN_ENVIRONMENTS ORDER BY 1")
@@ -72,13 +57,13 @@ Public Class EnvironmentsUsersTests
             Assert.Equal(2, rows.Rows.Count)
 
             main.sDataGridEnvironments.CurrentCell = main.sDataGridEnvironments(2, 1)
-            Click(main.pbCopy)
+            ProgramHarness.Click(main.pbCopy)
             Assert.Equal({"DEV", "TEST1", "TEST1"}, Names(main.sDataGridEnvironments, "ENVIRONMENT_NAME"))
 
             main.rbCopyAllEnvironments.Checked = True
             main.txCopyProjectName.Text = "PROJECT-X"
-            Click(main.pbCopy)
-            h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
+            ProgramHarness.Click(main.pbCopy)
+            h.WaitForLoad(main)
             Assert.Equal("DEV TEST1 TEST1", String.Join(" ", h.Query(Repo, "SELECT e.ENVIRONMENT_NAME FROM DBMAN_ENVIRONMENTS e JOIN DBMAN_PROJECTS p ON p.PROJECT_ID = e.PROJECT_ID WHERE p.PROJECT_NAME = 'PROJECT-X' ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
             Assert.Contains("PROJECT-X", CType(main.cbDeployManagerProject.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("PROJECT_NAME"))))
             ' The copying administrator keeps the rights in the new project.
@@ -96,14 +81,14 @@ Public Class EnvironmentsUsersTests
                                     f.Controls.OfType(Of TextBox).Single().Text = "CORP\jdoe"
                                     f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
                                 End Sub)
-            Click(main.btUserAdminAddNew)
+            ProgramHarness.Click(main.btUserAdminAddNew)
             Dim users = Names(main.sDataGridUsers, "LOGIN")
             Assert.Contains("CORP\jdoe", users)
             Assert.Equal("jd", h.Query(Repo, "SELECT CONTRIBUTOR_INITIALS FROM DBMAN_CONTRIBUTORS WHERE LOGIN = 'CORP\jdoe'").Rows(0)(0))
 
             main.sDataGridUsers.CurrentCell = main.sDataGridUsers(1, Array.IndexOf(users, "CORP\jdoe"))
-            Click(main.btUserAdminAddNewProjContributor)
-            Click(main.btUserAdminAddNewProjContributor)
+            ProgramHarness.Click(main.btUserAdminAddNewProjContributor)
+            ProgramHarness.Click(main.btUserAdminAddNewProjContributor)
             Dim logins = Names(main.sDataGridContributingUsers, "LOGIN")
             Assert.Equal(1, logins.Count(Function(l) l = "CORP\jdoe"))
 
@@ -115,7 +100,7 @@ Public Class EnvironmentsUsersTests
             main.btUserAdminAddNewUserContributorSave.Focus()
             grid.Focus()
             Assert.False(grid.Columns("PROJECT_CONTRIBUTOR_ID").Visible)
-            Click(main.btUserAdminAddNewUserContributorSave)
+            ProgramHarness.Click(main.btUserAdminAddNewUserContributorSave)
             Assert.Equal("1 1 0 /tmp/jdoe", String.Join(" ", h.Query(Repo, "SELECT pc.IS_READER, pc.IS_WRITER, pc.IS_ADMIN, pc.PROJECT_CONTRIBUTOR_FILE_REPO FROM DBMAN_PROJECT_CONTRIBUTORS pc JOIN DBMAN_CONTRIBUTORS c ON c.CONTRIBUTOR_ID = pc.CONTRIBUTOR_ID WHERE c.LOGIN = 'CORP\jdoe'").Rows(0).ItemArray))
         End Using
     End Sub
@@ -128,9 +113,9 @@ Public Class EnvironmentsUsersTests
             h.Query("Data Source=DEV;User ID=APP;Password=app", "SELECT 1 FROM DUAL")
             main.TabControl1.SelectedTab = main.TabEnvironments
             OnEnvironmentDialog(h, "DEV2", "wrong", Sub(d) Return)
-            DoubleClickRow(main.sDataGridEnvironments, 0)
+            ProgramHarness.DoubleClickCell(main.sDataGridEnvironments, "ENVIRONMENT_NAME", 0)
             OnEnvironmentDialog(h, "NOPE", "app", Sub(d) d.txtConnString.Text = "Data Source=NOPE")
-            Click(main.btNewEnvironment)
+            ProgramHarness.Click(main.btNewEnvironment)
             Assert.Contains(h.Messages, Function(m) m.Contains("ORA-01017"))
             Assert.Contains(h.Messages, Function(m) m.Contains("ORA-12154"))
             Assert.Equal({"DEV"}, Names(main.sDataGridEnvironments, "ENVIRONMENT_NAME"))
@@ -145,21 +130,21 @@ Public Class EnvironmentsUsersTests
             h.Query(Repo, "UPDATE DBMAN_PROJECT_CONTRIBUTORS SET IS_ADMIN = 0")
             h.Query(Repo, "INSERT INTO DBMAN_CONTRIBUTORS (CONTRIBUTOR_ID, LOGIN, IS_ACTIVE, WIN_MERGE_CMD_PATH) VALUES (9, 'CORP\other', 1, 'x')")
             h.Query(Repo, "INSERT INTO DBMAN_PROJECT_CONTRIBUTORS (PROJECT_CONTRIBUTOR_ID, PROJECT_ID, CONTRIBUTOR_ID) VALUES (9, 1, 9)")
-            Refresh(h, main)
+            h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
             main.TabControl1.SelectedTab = main.TabEnvironments
             Dim dialogs As Integer = 0
             h.OnDialog(Of DeployManagerEnvironmentManagement)(Sub(d)
                                                                dialogs += 1
                                                                d.Close()
                                                            End Sub)
-            Click(main.btNewEnvironment)
-            DoubleClickRow(main.sDataGridEnvironments, 0)
+            ProgramHarness.Click(main.btNewEnvironment)
+            ProgramHarness.DoubleClickCell(main.sDataGridEnvironments, "ENVIRONMENT_NAME", 0)
             main.sDataGridEnvironments.CurrentCell = main.sDataGridEnvironments(2, 0)
-            Click(main.pbCopy)
+            ProgramHarness.Click(main.pbCopy)
             main.TabControl1.SelectedTab = main.TabAppUsers
             main.sDataGridUsers.CurrentCell = main.sDataGridUsers(1, 0)
-            Click(main.btUserAdminAddNew)
-            Click(main.btUserAdminAddNewProjContributor)
+            ProgramHarness.Click(main.btUserAdminAddNew)
+            ProgramHarness.Click(main.btUserAdminAddNewProjContributor)
             Assert.Equal(0, dialogs)
             Assert.Equal(4, h.Messages.Where(Function(m) m.StartsWith("You are not authorized to")).Count())
             Assert.Equal("1 2 2", String.Join(" ", h.Query(Repo, "SELECT (SELECT COUNT(*) FROM DBMAN_ENVIRONMENTS), (SELECT COUNT(*) FROM DBMAN_CONTRIBUTORS), (SELECT COUNT(*) FROM DBMAN_PROJECT_CONTRIBUTORS) FROM DUAL").Rows(0).ItemArray))

@@ -8,7 +8,7 @@ Public Class LicenceTests
         Using h As New ProgramHarness
             Dim main As Form1 = h.StartProgram()
             main.TextBoxKey.Text = "0000-000-000-000-000-0000-000000000000"
-            ProgramHarness.Raise(main.ButtonValidate, "OnClick", EventArgs.Empty)
+            ProgramHarness.Click(main.ButtonValidate)
             Assert.Contains("The key appears to be incorrect!", h.Messages)
             Assert.Equal("", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Miveto\DBDeployManager").GetValue("USERID", "").ToString())
         End Using

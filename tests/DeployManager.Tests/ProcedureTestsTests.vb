@@ -26,14 +26,9 @@ Public Class ProcedureTestsTests
         For Each s In DevObjects
             h.Query("Data Source=DEV;User ID=APP;Password=app", s)
         Next
-        Click(main.imDeployManagerButtonRefresh)
-        h.WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
+        h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
         Return main
     End Function
-
-    Private Shared Sub Click(ByVal c As Control)
-        ProgramHarness.Raise(c, "OnClick", EventArgs.Empty)
-    End Sub
 
     ' A stored test of a PKG_T procedure, opened in the tester with its arguments read from the database.
     Private Shared Sub OpenTest(ByVal h As ProgramHarness, ByVal main As Form1, ByVal proc As String, ByVal status As Object, ByVal cursor As Object, ByVal runs As Integer)
@@ -41,11 +36,11 @@ Public Class ProcedureTestsTests
         main.rbDatabase.Checked = True
         main.rbProcedureTester.Checked = True
         main.sDataGridTestConfig.CurrentCell = main.sDataGridTestConfig(1, 0)
-        Click(main.bttestOverwriteParam)
+        ProgramHarness.Click(main.bttestOverwriteParam)
     End Sub
 
     Private Shared Function Execute(ByVal h As ProgramHarness, ByVal main As Form1) As DeployManagerTestProgressResults
-        Click(main.btProcTesterExecuteTest)
+        ProgramHarness.Click(main.btProcTesterExecuteTest)
         h.WaitFor(Function() Not main.testRunWorker.IsBusy)
         Return Application.OpenForms.OfType(Of DeployManagerTestProgressResults).Last()
     End Function
@@ -62,9 +57,9 @@ Public Class ProcedureTestsTests
             h.OnDialog(Of DeployManagerNewTestProcedureList)(Sub(d)
                                                                  Dim grid = d.sDataGridCreateTestProcedures
                                                                  Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("OBJECT_NAME").Value = "P_BOTH").Index
-                                                                 ProgramHarness.Raise(grid, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(0, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
+                                                                 ProgramHarness.DoubleClickCell(grid, grid.Columns(0).Name, row)
                                                              End Sub)
-            Click(main.btDeployManagerCreateTest)
+            ProgramHarness.Click(main.btDeployManagerCreateTest)
             Assert.Equal({"APP|PKG_T|P_BOTH|P_STATUS|P_REZ|1"}, Rows(h, "SELECT OWNER, PACKAGE_NAME, OBJECT_NAME, OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT, ENVIRONMENT_ID FROM DBMAN_PROC_TEST_CONFIG"))
             Assert.Equal({"P_CUSTOMER|1|VARCHAR2|IN", "P_STATUS|2|NUMBER|OUT", "P_REZ|3|REF CURSOR|OUT"}, Rows(h, "SELECT ARGUMENT_NAME, POSITION, DATA_TYPE, IN_OUT FROM DBMAN_PROC_ARG_DEFINITION ORDER BY POSITION"))
             Assert.True(main.rbProcedureTester.Checked)
@@ -87,7 +82,7 @@ Public Class ProcedureTestsTests
             args("DEFAULT_VALUE", 0).Value = "x"
             args.CurrentCell = args("DEFAULT_VALUE", 0)
             ProgramHarness.Raise(args, "OnKeyDown", New KeyEventArgs(Keys.Delete))
-            Click(main.SaveTestChanges)
+            ProgramHarness.Click(main.SaveTestChanges)
             Assert.Equal({"1||SELECT NAME FROM CUSTOMERS|10"}, Rows(h, "SELECT d.GROUP_ID, d.DEFAULT_VALUE, d.QUERY_VALUE, c.NUM_OF_EXECUTION_RUNS FROM DBMAN_PROC_ARG_DEFINITION d JOIN DBMAN_PROC_TEST_CONFIG c ON c.TEST_ID = d.TEST_ID WHERE d.POSITION = 1"))
 
             Dim progress = Execute(h, main)
@@ -107,9 +102,9 @@ Public Class ProcedureTestsTests
 
             ' Cancel stops a longer test; the runs done so far stay stored.
             main.sDataGridTestConfig("NUM_OF_EXECUTION_RUNS", 0).Value = 3000
-            Click(main.btProcTesterExecuteTest)
+            ProgramHarness.Click(main.btProcTesterExecuteTest)
             h.WaitFor(Function() h.Query(Repo, "SELECT * FROM DBMAN_PROC_TEST_RUNS").Rows.Count > 100)
-            Click(main.btTestExecutionCancel)
+            ProgramHarness.Click(main.btTestExecutionCancel)
             h.WaitFor(Function() Not main.testRunWorker.IsBusy)
             Assert.Equal("Cancelled!", main.txTestResultProgressBar.Text)
             progress = Application.OpenForms.OfType(Of DeployManagerTestProgressResults).Last()

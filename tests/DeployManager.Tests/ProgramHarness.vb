@@ -52,6 +52,16 @@ Public Class ProgramHarness
         Return main
     End Function
 
+    ''' <summary>Clicks the control and waits until the project data and the comparison it starts have loaded.</summary>
+    Public Sub ClickAndLoad(ByVal main As Form1, ByVal control As Control)
+        Click(control)
+        WaitForLoad(main)
+    End Sub
+
+    Public Sub WaitForLoad(ByVal main As Form1)
+        WaitFor(Function() Not main.loadRunWorker.IsBusy AndAlso Not main.loadRunWorkerObjectsComparison.IsBusy)
+    End Sub
+
     ''' <summary>Pumps the message loop until the condition holds (at most 60 seconds).</summary>
     Public Sub WaitFor(ByVal condition As Func(Of Boolean))
         Dim until As DateTime = DateTime.Now.AddSeconds(60)
@@ -65,6 +75,15 @@ Public Class ProgramHarness
     ''' <summary>Raises a control's event through its protected On... method, as a click of the user does.</summary>
     Public Shared Sub Raise(ByVal control As Object, ByVal onMethod As String, ByVal e As EventArgs)
         control.GetType().GetMethod(onMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {e})
+    End Sub
+
+    ''' <summary>Raises a control's Click as a mouse click does (PictureBoxes have no PerformClick).</summary>
+    Public Shared Sub Click(ByVal control As Control)
+        Raise(control, "OnClick", EventArgs.Empty)
+    End Sub
+
+    Public Shared Sub DoubleClickCell(ByVal grid As DataGridView, ByVal column As String, ByVal row As Integer)
+        Raise(grid, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(grid.Columns(column).Index, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
     End Sub
 
     Public Function Query(ByVal connection As String, ByVal sql As String, ParamArray values() As Object) As DataTable
@@ -85,8 +104,6 @@ Public Class ProgramHarness
     End Sub
 
     Private Sub Watch(sender As Object, e As EventArgs) Handles _watch.Tick
-        ' The program reuses some dialogs: a hidden one is handled again when it shows again.
-        _handled.RemoveWhere(Function(f) Not f.Visible)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Visible OrElse _handled.Contains(f) Then Continue For
             Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
@@ -96,6 +113,8 @@ Public Class ProgramHarness
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), FirstButton(f))
             ElseIf _dialogs.ContainsKey(f.GetType()) Then
                 _handled.Add(f)
+                ' The program reuses some dialogs: one that hides is handled again when it shows again.
+                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then _handled.Remove(f)
                 ' Run from the message loop, not from the tick, so the timer still ticks during its message boxes.
                 Dim action = _dialogs(f.GetType())
                 f.BeginInvoke(Sub() action(f))

@@ -35,12 +35,11 @@ Public Class RepositoryTests
             Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
             Dim main As Form1 = h.StartProgram()
             main.cbDeployManagerProject.SelectedValue = CDec(second)
-            h.WaitFor(Function() Not main.loadRunWorker.IsBusy)
+            h.WaitForLoad(main)
             Assert.False(main.rbProcedureTester.Enabled)
             ' Trial mode: the module list of the project is capped by ROWNUM < 5.
             Assert.Equal(4, main.filterModule.Items.Count)
-            ProgramHarness.Raise(main.imDeployManagerButtonRefresh, "OnClick", EventArgs.Empty)
-            h.WaitFor(Function() Not main.loadRunWorker.IsBusy)
+            h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
             Assert.Equal(second, CInt(main.cbDeployManagerProject.SelectedValue))
             Assert.Equal(4, main.filterModule.Items.Count)
         End Using

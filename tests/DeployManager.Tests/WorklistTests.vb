@@ -6,29 +6,17 @@ Public Class WorklistTests
 
     Private Const Repo As String = ProgramHarness.RepoConnection
 
-    ' Runs the action once on the work item dialog when it shows (the program reuses one hidden
-    ' instance, which the harness handles only the first time), then closes it if it stays open.
-    Private Shared Sub OnWorkItem(ByVal action As Action(Of DeployManagerScriptWorkNew))
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               Dim d = Application.OpenForms.OfType(Of DeployManagerScriptWorkNew).FirstOrDefault(Function(f) f.Visible)
-                               If d Is Nothing Then Return
-                               t.Stop()
-                               d.BeginInvoke(Sub()
-                                                 action(d)
-                                                 If d.DialogResult = DialogResult.None Then d.btnDeployScriptClose.PerformClick()
-                                             End Sub)
-                           End Sub
-        t.Start()
+    ' Runs the action on the work item dialog when it shows, then closes it if it stays open.
+    Private Shared Sub OnWorkItem(ByVal h As ProgramHarness, ByVal action As Action(Of DeployManagerScriptWorkNew))
+        h.OnDialog(Of DeployManagerScriptWorkNew)(Sub(d)
+                                                      action(d)
+                                                      If d.DialogResult = DialogResult.None Then d.btnDeployScriptClose.PerformClick()
+                                                  End Sub)
     End Sub
 
     Private Shared Function Column(ByVal grid As DataGridView, ByVal name As String) As Object()
         Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(name).Value).ToArray()
     End Function
-
-    Private Shared Sub DoubleClickRow(ByVal grid As DataGridView, ByVal row As Integer)
-        ProgramHarness.Raise(grid, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(grid.Columns("DESCRIPTION").Index, row, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
-    End Sub
 
     ' A second module and contributor, and six items of the default project (id, description,
     ' contributor, module, priority, percent, days since the update, days since the DEV deploy, discontinued).
@@ -57,21 +45,21 @@ Public Class WorklistTests
                                                           l.txNewScriptWorkEditLink.Text = "http://tickets/42"
                                                           l.Close()
                                                       End Sub)
-            OnWorkItem(Sub(d)
-                           d.btnDeployScriptSave.PerformClick()
-                           d.tbScriptWorkDescription.Text = "Fix login"
-                           d.scriptWorkPriority.Value = 1
-                           d.scriptWorkPercOfCompletion.Value = 30
-                           For Each f In {"b.sql", "c.sql", "a.sql"}
-                               d.OpenFileDialog1.FileName = f
-                               ProgramHarness.Raise(d.OpenFileDialog1, "OnFileOk", New CancelEventArgs())
-                           Next
-                           d.DeployScriptAssociatedCheckedList.SelectedIndex = 2
-                           d.DeployScriptAssociatedCheckedList.SetItemChecked(2, True)
-                           d.btScriptWorkRemoveSelected.PerformClick()
-                           d.btNewScriptWorkEditLink.PerformClick()
-                           d.btnDeployScriptSave.PerformClick()
-                       End Sub)
+            OnWorkItem(h, Sub(d)
+                              d.btnDeployScriptSave.PerformClick()
+                              d.tbScriptWorkDescription.Text = "Fix login"
+                              d.scriptWorkPriority.Value = 1
+                              d.scriptWorkPercOfCompletion.Value = 30
+                              For Each f In {"b.sql", "c.sql", "a.sql"}
+                                  d.OpenFileDialog1.FileName = f
+                                  ProgramHarness.Raise(d.OpenFileDialog1, "OnFileOk", New CancelEventArgs())
+                              Next
+                              d.DeployScriptAssociatedCheckedList.SelectedIndex = 2
+                              d.DeployScriptAssociatedCheckedList.SetItemChecked(2, True)
+                              d.btScriptWorkRemoveSelected.PerformClick()
+                              d.btNewScriptWorkEditLink.PerformClick()
+                              d.btnDeployScriptSave.PerformClick()
+                          End Sub)
             main.btnNewScriptWork.PerformClick()
             Assert.Contains("Description must not be empty!", h.Messages)
             Assert.Equal("http://", linkShown)
@@ -81,30 +69,30 @@ Public Class WorklistTests
             Assert.Equal({"General - Main"}, Column(grid, "MODULE"))
             Assert.Equal({0.3}, Column(grid, "PERCENT_COMPLETE"))
 
-            OnWorkItem(Sub(d)
-                           d.tbScriptWorkDescription.Text = "Write report"
-                           d.scriptWorkPriority.Value = 3
-                           d.btnDeployScriptSave.PerformClick()
-                       End Sub)
+            OnWorkItem(h, Sub(d)
+                              d.tbScriptWorkDescription.Text = "Write report"
+                              d.scriptWorkPriority.Value = 3
+                              d.btnDeployScriptSave.PerformClick()
+                          End Sub)
             main.btnNewScriptWork.PerformClick()
             Assert.Equal({"Fix login", "Write report"}, Column(grid, "DESCRIPTION"))
 
             ' A double-click fills the dialog from the row; saving updates that item.
             Dim shown As String = Nothing
-            OnWorkItem(Sub(d)
-                           shown = d.txtDeployScriptWorkID.Text & " " & d.cbScriptWorkContributor.Text & " " & d.DeployScriptAssociatedCheckedList.Items.Count
-                           d.tbScriptWorkDescription.Text = "Fix login v2"
-                           d.scriptWorkPercOfCompletion.Value = 60
-                           d.btnDeployScriptSave.PerformClick()
-                       End Sub)
-            DoubleClickRow(grid, 0)
+            OnWorkItem(h, Sub(d)
+                              shown = d.txtDeployScriptWorkID.Text & " " & d.cbScriptWorkContributor.Text & " " & d.DeployScriptAssociatedCheckedList.Items.Count
+                              d.tbScriptWorkDescription.Text = "Fix login v2"
+                              d.scriptWorkPercOfCompletion.Value = 60
+                              d.btnDeployScriptSave.PerformClick()
+                          End Sub)
+            ProgramHarness.DoubleClickCell(grid, "DESCRIPTION", 0)
             Assert.Equal("1 " & main.filterContributor.Text & " 2", shown)
             Assert.Equal({"Fix login v2", "Write report"}, Column(grid, "DESCRIPTION"))
             Assert.Equal({0.6, 0.0}, Column(grid, "PERCENT_COMPLETE"))
             Assert.Equal("1", CStr(h.Query(Repo, "SELECT CONTRIBUTOR_ID FROM DBMAN_WORKLIST WHERE WORK_ID = 1").Rows(0)(0)))
 
-            OnWorkItem(Sub(d) d.btnDeployScriptDiscontinue.PerformClick())
-            DoubleClickRow(grid, 1)
+            OnWorkItem(h, Sub(d) d.btnDeployScriptDiscontinue.PerformClick())
+            ProgramHarness.DoubleClickCell(grid, "DESCRIPTION", 1)
             Assert.Equal({"Fix login v2"}, Column(grid, "DESCRIPTION"))
             Assert.Equal("1", CStr(h.Query(Repo, "SELECT DISCONTINUED FROM DBMAN_WORKLIST WHERE WORK_ID = 2").Rows(0)(0)))
             Assert.True(main.Enabled)
