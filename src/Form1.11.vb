@@ -284,6 +284,9 @@ Partial Public Class Form1
             Using oMsg As MyMessageBox = New MyMessageBox
 
                 Me.Validate()
+                ' Mono's Validate does nothing; this ends the current rows' edits so Update sees them.
+                Me.BindingContext(sDataGridTestConfigChild.DataSource).EndCurrentEdit()
+                Me.BindingContext(sDataGridTestConfig.DataSource).EndCurrentEdit()
 
                 ' The shared connection may already be open from an earlier step, so it is opened
                 ' only when closed.

@@ -346,23 +346,24 @@ Partial Public Class Form1
                 ''''' end USERS of currentproject ''''
             End Using
             '''''''''''''''''''''''''''''''''''''' GRID 2 ALL USERS
-            Dim ds2 As DataSet = New DataSet()
+            _usersDataSet = New DataSet()
             Using cmd = New OracleCommand()
                 cmd.Connection = conCentral
                 cmd.CommandType = CommandType.Text
                 ' Rows are sorted active first, then by login.
                 cmd.CommandText = "SELECT CONTRIBUTOR_ID, LOGIN, CONTRIBUTOR_INITIALS, IS_ACTIVE, DEFAULT_PROJECT_ID, WIN_MERGE_CMD_PATH from DBMAN_CONTRIBUTORS ORDER BY 4 DESC,2"
-                Using apt = New OracleDataAdapter(cmd)
-                    apt.UpdateCommand = New OracleCommand("update DBMAN_CONTRIBUTORS set LOGIN=:LOGIN, CONTRIBUTOR_INITIALS=:CONTRIBUTOR_INITIALS where CONTRIBUTOR_ID=:CONTRIBUTOR_ID", Me._databaseConnection)
-                    apt.UpdateCommand.BindByName = True
-                    apt.UpdateCommand.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64, 10, "CONTRIBUTOR_ID")
-                    apt.UpdateCommand.Parameters.Add("LOGIN", OracleDbType.Varchar2, 100, "LOGIN")
-                    apt.UpdateCommand.Parameters.Add("CONTRIBUTOR_INITIALS", OracleDbType.Varchar2, 5, "CONTRIBUTOR_INITIALS")
-                    apt.Fill(ds2, "Table1")
-                End Using
+                _usersDataAdapter = New OracleDataAdapter(cmd)
+                With _usersDataAdapter
+                    .UpdateCommand = New OracleCommand("update DBMAN_CONTRIBUTORS set LOGIN=:LOGIN, CONTRIBUTOR_INITIALS=:CONTRIBUTOR_INITIALS where CONTRIBUTOR_ID=:CONTRIBUTOR_ID", Me._databaseConnection)
+                    .UpdateCommand.BindByName = True
+                    .UpdateCommand.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64, 10, "CONTRIBUTOR_ID")
+                    .UpdateCommand.Parameters.Add("LOGIN", OracleDbType.Varchar2, 100, "LOGIN")
+                    .UpdateCommand.Parameters.Add("CONTRIBUTOR_INITIALS", OracleDbType.Varchar2, 5, "CONTRIBUTOR_INITIALS")
+                    .Fill(_usersDataSet, "Table1")
+                End With
             End Using
             '''this is all users''''
-            sDataGridUsers.DataSource = ds2.Tables(0)
+            sDataGridUsers.DataSource = _usersDataSet.Tables(0)
 
 
             sDataGridUsers.RowsDefaultCellStyle.BackColor = Color.WhiteSmoke
@@ -383,6 +384,7 @@ Partial Public Class Form1
                 Me.Validate() 'ends editing mode (works better than endedit() method)
                 ' Mono's Validate does nothing; this ends the current row's edit so Update sees it.
                 Me.BindingContext(_configDataSet.Tables("Table1")).EndCurrentEdit()
+                Me.BindingContext(_usersDataSet.Tables("Table1")).EndCurrentEdit()
                 ' The adapter opens a closed connection by itself, but the explicit open here
                 ' pairs with the Close call after Update.
                 If _databaseConnection.State = ConnectionState.Closed Then
@@ -391,6 +393,7 @@ Partial Public Class Form1
                 ' Update sends only rows whose RowState is Modified. Unchanged rows produce no
                 ' SQL.
                 _configDataAdapter.Update(_configDataSet, "Table1")
+                _usersDataAdapter.Update(_usersDataSet, "Table1")
                 _databaseConnection.Close()
                 waitBox.fnShowMessage("Saved!", 1)
                 System.Threading.Thread.Sleep(500)

@@ -128,6 +128,10 @@ Partial Public Class Form1
             Me.Enabled = False
             pForm.fnShowMessageNoSleep("Refreshing entire project", 0)
             InitializeMainForm(cbDeployManagerProject, New System.EventArgs)
+            ' The binding above loads the first project; its workers must end before the stored one is selected.
+            Do While loadRunWorker.IsBusy Or loadRunWorkerObjectsComparison.IsBusy
+                Application.DoEvents()
+            Loop
             cbDeployManagerProject.SelectedValue = CDec(_selectedIndex)
             Me.Enabled = True
         End Using

@@ -125,14 +125,15 @@ End;"
                 If _dataTable.Rows.Count > 0 Then
 
 
-                    _connectionName = sDataProjectContributorFileRepo & "\COMPARE_CODE_SOURCE.sql"
-                    ' The same two file names are overwritten for each checked node.
+                    ' Each checked object gets its own two files, so the compare tool started for
+                    ' one object is not shown the next one's text.
+                    _connectionName = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_SOURCE.sql"
                     fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
 
 
                     _dataTable = fnGetObjectSourceTextFromDB(conTargetConnectionString, objectName(0), objectName(1), _targetSchemaName)
 
-                    _sourceDatabase = sDataProjectContributorFileRepo & "\COMPARE_CODE_TARGET.sql"
+                    _sourceDatabase = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_TARGET.sql"
                     fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
 
                 End If

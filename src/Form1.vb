@@ -47,6 +47,8 @@ Partial Public Class Form1
     Private _argDefinitionAdapter As OracleDataAdapter
     Private _configDataAdapter As OracleDataAdapter
     Private _configDataSet As System.Data.DataSet
+    Private _usersDataAdapter As OracleDataAdapter
+    Private _usersDataSet As System.Data.DataSet
     Private _environmentTable As System.Data.DataTable
     Private _environmentsTable As System.Data.DataTable
     Public sDataProjectModules As System.Data.DataTable

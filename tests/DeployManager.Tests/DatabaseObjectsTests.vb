@@ -73,17 +73,23 @@ Public Class DatabaseObjectsTests
     End Sub
 
     <Fact>
-    Public Sub CompareShowsCheckedObjectsInCompareTool()
+    Public Sub CompareShowsEachCheckedObjectInItsOwnCompareTool()
         Using h As New ProgramHarness
-            Dim main = Start(h, ProcB)
-            Run(Tst, ProcB.Replace("NULL", "RETURN"))
+            Dim main = Start(h, ProcB, PkgA)
+            Run(Tst, ProcB.Replace("NULL", "RETURN"), PkgA.Replace("P1", "P2"))
             Check(main.TreeViewDatabase.Nodes(0))
+            Check(main.TreeViewDatabase.Nodes(1))
+            ' Without a display each compare tool writes its diff beside its target file.
+            Dim display = Environment.GetEnvironmentVariable("DISPLAY")
+            Environment.SetEnvironmentVariable("WINMERGE_DIFF", Nothing)
+            Environment.SetEnvironmentVariable("DISPLAY", Nothing)
             h.ClickAndLoad(main, main.btDeployManagerScriptCompare)
-            Dim diff = h.Root & "/diff.txt"
-            h.WaitFor(Function() File.Exists(diff) AndAlso New FileInfo(diff).Length > 0)
-            Dim text = File.ReadAllText(diff)
-            Assert.Contains("--- APP.PROC_B on DEV" & vbLf & "+++ APP.PROC_B on TEST", text)
-            Assert.Contains("-NULL;" & vbLf & "+RETURN;", text)
+            Environment.SetEnvironmentVariable("DISPLAY", display)
+            Dim diff = Function(name As String) FileIO.SpecialDirectories.MyDocuments & "/DeployManager/Scripts/" & name & "_COMPARE_CODE_TARGET.sql.diff"
+            h.WaitFor(Function() File.Exists(diff("PROC_B")) AndAlso File.Exists(diff("PKG_A")))
+            Assert.Contains("--- APP.PROC_B on DEV" & vbLf & "+++ APP.PROC_B on TEST", File.ReadAllText(diff("PROC_B")))
+            Assert.Contains("-NULL;" & vbLf & "+RETURN;", File.ReadAllText(diff("PROC_B")))
+            Assert.Contains("-PROCEDURE P1;" & vbLf & "+PROCEDURE P2;", File.ReadAllText(diff("PKG_A")))
         End Using
     End Sub
 

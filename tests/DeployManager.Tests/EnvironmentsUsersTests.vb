@@ -96,12 +96,22 @@ Public Class EnvironmentsUsersTests
             grid.CurrentCell = grid("IS_WRITER", Array.IndexOf(logins, "CORP\jdoe"))
             grid.CurrentCell.Value = 1
             grid("PROJECT_CONTRIBUTOR_FILE_REPO", grid.CurrentCell.RowIndex).Value = "/tmp/jdoe"
+            ' Initials of two users in the all-users grid, the second still in edit.
+            Dim all = main.sDataGridUsers
+            all.CurrentCell = all("CONTRIBUTOR_INITIALS", Array.IndexOf(users, "CORP\jdoe"))
+            all.CurrentCell.Value = "JX"
+            all.CurrentCell = all("CONTRIBUTOR_INITIALS", Array.IndexOf(users, My.User.Name))
+            all.CurrentCell.Value = "ME"
             ' Moving the focus inside the tab keeps the unsaved edits and the hidden key columns.
             main.btUserAdminAddNewUserContributorSave.Focus()
             grid.Focus()
             Assert.False(grid.Columns("PROJECT_CONTRIBUTOR_ID").Visible)
             ProgramHarness.Click(main.btUserAdminAddNewUserContributorSave)
             Assert.Equal("1 1 0 /tmp/jdoe", String.Join(" ", h.Query(Repo, "SELECT pc.IS_READER, pc.IS_WRITER, pc.IS_ADMIN, pc.PROJECT_CONTRIBUTOR_FILE_REPO FROM DBMAN_PROJECT_CONTRIBUTORS pc JOIN DBMAN_CONTRIBUTORS c ON c.CONTRIBUTOR_ID = pc.CONTRIBUTOR_ID WHERE c.LOGIN = 'CORP\jdoe'").Rows(0).ItemArray))
+            main.TabControl1.SelectedTab = main.TabEnvironments
+            main.TabControl1.SelectedTab = main.TabAppUsers
+            Assert.Equal({"ME", "JX"}, {My.User.Name, "CORP\jdoe"}.Select(Function(u) main.sDataGridUsers("CONTRIBUTOR_INITIALS", Array.IndexOf(Names(main.sDataGridUsers, "LOGIN"), u)).Value))
+            Assert.Equal("JX ME", String.Join(" ", h.Query(Repo, "SELECT CONTRIBUTOR_INITIALS FROM DBMAN_CONTRIBUTORS ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
         End Using
     End Sub
 

@@ -75,8 +75,7 @@ Public Class ProcedureTestsTests
             Dim args = main.sDataGridTestConfigChild
             Assert.Equal({"P_CUSTOMER", "P_STATUS", "P_REZ"}, args.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("ARGUMENT_NAME").Value))
             main.sDataGridTestConfig("NUM_OF_EXECUTION_RUNS", 0).Value = 10
-            ' The row edit ends as when the user leaves the row (Mono's Validate in the save does not end it).
-            CType(main.sDataGridTestConfig.DataSource, BindingSource).EndEdit()
+            ' Saved below while the row is still in edit.
             ' A query gets group 1; Delete clears a cell.
             args("QUERY_VALUE", 0).Value = "SELECT NAME FROM CUSTOMERS"
             args("DEFAULT_VALUE", 0).Value = "x"

@@ -32,6 +32,12 @@ Public Class RepositoryTests
             For Each m In {"A", "B", "C", "D", "E", "F"}
                 Repo(h, "INSERT INTO DBMAN_PROJECT_MODULES (PROJECT_MODULE_ID, PROJECT_ID, MODULE, SUBMODULE, IS_ACTIVE) VALUES ((SELECT MAX(PROJECT_MODULE_ID) + 1 FROM DBMAN_PROJECT_MODULES), :1, :2, 'x', 1)", second, m)
             Next
+            h.AddEnvironment(1, "TEST", 1, second)
+            h.AddEnvironment(2, "PROD", 2, second)
+            h.Query("Data Source=TEST;User ID=APP;Password=app", "CREATE OR REPLACE VIEW V_SECOND AS SELECT 1 AS X FROM DUAL")
+            ' Set up as in use: no message box about the paths, whose wait would let the first project's load end in time.
+            Repo(h, "UPDATE DBMAN_PROJECTS SET PROJECT_FILE_REPO = '/tmp'")
+            Repo(h, "UPDATE DBMAN_CONTRIBUTORS SET WIN_MERGE_CMD_PATH = '/bin/sh'")
             Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
             Dim main As Form1 = h.StartProgram()
             main.cbDeployManagerProject.SelectedValue = CDec(second)
@@ -42,6 +48,10 @@ Public Class RepositoryTests
             h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
             Assert.Equal(second, CInt(main.cbDeployManagerProject.SelectedValue))
             Assert.Equal(4, main.filterModule.Items.Count)
+            ' The second project's environments and objects, reloaded without an error.
+            Assert.DoesNotContain(h.Messages, Function(m) m.StartsWith("Error"))
+            Assert.Equal("PROD", main.cbDeployManagerTargetDatabaseEnvironment.Text)
+            Assert.Equal("V_SECOND", main.TreeViewDatabase.Nodes(0).Nodes(0).Text)
         End Using
     End Sub
 
