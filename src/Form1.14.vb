@@ -500,7 +500,6 @@ Partial Public Class Form1
 
 
     Private Sub ValidateLicenseKey(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonValidate.Click
-        TextBlockStatus.Text = ""
         Dim myKey As String = TextBoxKey.Text.ToUpper
         ' The first four characters of the client name are dropped before hashing. For example,
         ' "XXXXNAME" is hashed as "NAME", and a name shorter than four characters makes Substring
@@ -514,6 +513,7 @@ Partial Public Class Form1
         ' unbroken 32-character hex string.
         myKey = myKey.Replace("-", "")
         If clName = myKey Then
+            TextBlockStatus.Text = ""
             ' The name is stored upper-cased and without its first four characters, which is the
             ' same form that was hashed.
             SaveLicenseRegistry(TextBoxClientName.Text.ToUpper.Substring(4), myKey)

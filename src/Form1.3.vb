@@ -331,7 +331,7 @@ Partial Public Class Form1
 
         If String.IsNullOrWhiteSpace(storedIdUserID) Then
             'no user information provided use trial licence instead 
-            If Remainingdays > allowedEvaluationDays Then
+            If Remainingdays >= allowedEvaluationDays Then
                 DeployManagerService.Log("-err " & Remainingdays & "99" & allowedEvaluationDays & "87", _logWriter)
 
                 ' "1" records the locked state. The licensed branch clears it to an empty string.
@@ -370,9 +370,8 @@ Partial Public Class Form1
 
                 MsgBox("General application error", MsgBoxStyle.Critical)
             ElseIf Remainingdays < allowedEvaluationDays Then
-                ' Example: 10 days used out of 25 shows 15 remaining. A count exactly equal to
-                ' allowedEvaluationDays matches none of these branches, so nothing is locked and
-                ' Nothing is returned.
+                ' Example: 10 days used out of 25 shows 15 remaining. A count equal to
+                ' allowedEvaluationDays leaves no day and is expired above.
                 ApplyLicenseState = "You have " & (allowedEvaluationDays - Remainingdays).ToString() & " days remaining in your free trial period."
 
                 txTrialWarningSourceObj.Text = "Limited to 30 objects in trial mode"

@@ -179,8 +179,8 @@ WHERE
         End Try
 
         DeployManagerService.Log("Configuring", _logWriter)
-        'configure application
-        CheckLicense()
+        'configure application (a loaded project has already done so)
+        If IsNothing(_licenseData) Then CheckLicense()
 
         DeployManagerService.Log("Winmerge link", _logWriter)
 
@@ -263,6 +263,10 @@ WHERE
 
                 End If
             Next
+
+            ' The licence state is set from this repository's data before anything loads, so a
+            ' trial's first load is limited as every later one is.
+            CheckLicense()
 
             ' This is a separate connection from _databaseConnection, opened and closed within
             ' each project switch.

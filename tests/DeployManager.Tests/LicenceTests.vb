@@ -4,13 +4,44 @@ Imports DeployManager
 Public Class LicenceTests
 
     <Fact>
-    Public Sub WrongKeyIsRefusedAndTabsStayAsTheTrialLeftThem()
+    Public Sub EmptyAndWrongKeysAreRefusedAndTheTrialLimitsStay()
         Using h As New ProgramHarness
             Dim main As Form1 = h.StartProgram()
-            main.TextBoxKey.Text = "0000-000-000-000-000-0000-000000000000"
-            ProgramHarness.Click(main.ButtonValidate)
-            Assert.Contains("The key appears to be incorrect!", h.Messages)
+            For Each key In {"", "0000-000-000-000-000-0000-000000000000"}
+                main.TextBoxKey.Text = key
+                ProgramHarness.Click(main.ButtonValidate)
+            Next
+            Assert.Equal(2, h.Messages.Where(Function(m) m = "The key appears to be incorrect!").Count())
             Assert.Equal("", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Miveto\DBDeployManager").GetValue("USERID", "").ToString())
+            ' Every trial row limit reads this status.
+            Assert.Equal("You have 25 days remaining in your free trial period.", main.TextBlockStatus.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrialStartedTwentyFiveDaysAgoHasExpired()
+        Using h As New ProgramHarness
+            h.StartProgram()
+            Global.Deployment.SettingsAccess.Settings.envRepoID = New Encrypt().encrypt(Date.Today.AddDays(-25).ToString("yyyyMMdd"))
+            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
+            Dim main As Form1 = h.StartProgram()
+            Assert.Equal("Your trial has expired.", main.TextBlockStatus.Text)
+            Assert.False(main.TabDeploy.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FirstLoadOfATrialRunIsLimited()
+        Using h As New ProgramHarness
+            h.StartProgram()
+            h.AddEnvironment(1, "DEV", 1)
+            For i = 1 To 44
+                h.Query("Data Source=DEV;User ID=APP;Password=app", "CREATE OR REPLACE VIEW V_" & i & " AS SELECT 1 AS X FROM DUAL")
+            Next
+            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
+            Dim main As Form1 = h.StartProgram()
+            Assert.Equal(29, main.TreeViewDatabase.Nodes(0).Nodes.Count)
+            Assert.Equal(29, main.sDataGridEnvironmentsComparison.Rows.Count)
         End Using
     End Sub
 
