@@ -23,8 +23,7 @@ Public Class LicenceTests
         Using h As New ProgramHarness
             h.StartProgram()
             Global.Deployment.SettingsAccess.Settings.envRepoID = New Encrypt().encrypt(Date.Today.AddDays(-25).ToString("yyyyMMdd"))
-            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
-            Dim main As Form1 = h.StartProgram()
+            Dim main As Form1 = h.StartProgramAgain()
             Assert.Equal("Your trial has expired.", main.TextBlockStatus.Text)
             Assert.False(main.TabDeploy.Enabled)
         End Using
@@ -38,8 +37,7 @@ Public Class LicenceTests
             For i = 1 To 44
                 h.Query("Data Source=DEV;User ID=APP;Password=app", "CREATE OR REPLACE VIEW V_" & i & " AS SELECT 1 AS X FROM DUAL")
             Next
-            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
-            Dim main As Form1 = h.StartProgram()
+            Dim main As Form1 = h.StartProgramAgain()
             Assert.Equal(29, main.TreeViewDatabase.Nodes(0).Nodes.Count)
             Assert.Equal(29, main.sDataGridEnvironmentsComparison.Rows.Count)
         End Using

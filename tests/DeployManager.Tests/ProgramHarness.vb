@@ -52,6 +52,12 @@ Public Class ProgramHarness
         Return main
     End Function
 
+    ''' <summary>Starts the program a second time, as the next run of a user does, on the same repository and settings.</summary>
+    Public Function StartProgramAgain() As Form1
+        Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
+        Return StartProgram()
+    End Function
+
     ''' <summary>Clicks the control and waits until the project data and the comparison it starts have loaded.</summary>
     Public Sub ClickAndLoad(ByVal main As Form1, ByVal control As Control)
         Click(control)

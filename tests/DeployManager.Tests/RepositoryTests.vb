@@ -11,8 +11,7 @@ Public Class RepositoryTests
         Using h As New ProgramHarness
             h.StartProgram()
             Dim repoId As String = Repo(h, "SELECT REPO_ID FROM DBMAN_CONTRIBUTORS WHERE LOGIN = :1", My.User.Name).Rows(0)(0)
-            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
-            Dim main As Form1 = h.StartProgram()
+            Dim main As Form1 = h.StartProgramAgain()
             Assert.Equal(1, h.Messages.Where(Function(m) m.StartsWith("Repository created")).Count())
             Assert.Equal("Default project", main.cbDeployManagerProject.Text)
             ' The contributor MERGE matched: no second row, and the stored REPO_ID is kept.
@@ -38,8 +37,7 @@ Public Class RepositoryTests
             ' Set up as in use: no message box about the paths, whose wait would let the first project's load end in time.
             Repo(h, "UPDATE DBMAN_PROJECTS SET PROJECT_FILE_REPO = '/tmp'")
             Repo(h, "UPDATE DBMAN_CONTRIBUTORS SET WIN_MERGE_CMD_PATH = '/bin/sh'")
-            Global.DeployManager.My.MyProject.Forms.Form1 = Nothing
-            Dim main As Form1 = h.StartProgram()
+            Dim main As Form1 = h.StartProgramAgain()
             main.cbDeployManagerProject.SelectedValue = CDec(second)
             h.WaitForLoad(main)
             Assert.False(main.rbProcedureTester.Enabled)
