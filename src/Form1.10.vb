@@ -578,7 +578,9 @@ endoftest:
                 GoTo EndOfForeach
 
             End If
+            Invoke(New MethodInvoker(Sub()
             txTestResultProgressBar.Text = queryRunStart.ToString & " / " & numOfRuns.ToString
+            End Sub))
             ' Percent done; for example, run 3 of 10 reports 30.
             testRunWorker.ReportProgress((queryRunStart / numOfRuns) * 100, (CStr(queryRunStart) + "/" + CStr(miliSeconds / 1000)).ToString)
             timeSpent = DateTime.Now.Subtract(lastReport)

@@ -110,6 +110,7 @@ Partial Public Class Form1
         If lvList.Items.Count > 0 Then
             ' Restores the checkbox states. This needs at least five list items and five flags,
             ' and only the exact string "True" checks a box.
+            Invoke(New MethodInvoker(Sub()
             lvList.Items.Item(0).Checked = IIf(_checkedFlags(0) = "True", True, False)
             lvList.Items.Item(1).Checked = IIf(_checkedFlags(1) = "True", True, False)
             lvList.Items.Item(2).Checked = IIf(_checkedFlags(2) = "True", True, False)
@@ -121,6 +122,7 @@ Partial Public Class Form1
             imDDLObjectRefresh.Enabled = False
             lvList.Enabled = False
             dtDDLDevChgDate.Enabled = False
+            End Sub))
 
 
             Dim i As Int16 = 0
@@ -186,7 +188,9 @@ Partial Public Class Form1
                         ' completed handler then sets 100%.
                         loadRunWorkerObjectsComparison.ReportProgress((i * 30), ds.Tables(0))
 
+                        Invoke(New MethodInvoker(Sub()
                         txProgressBarObjectCompLabel.Text = (i * 30).ToString & "%"
+                        End Sub))
 
                         oConn.Close()
 

@@ -239,11 +239,13 @@ Partial Public Class Form1
                 updatedProgress = CShort(_loadingForm.ProgressBar1.Value + CInt(Math.Ceiling(Rnd() * 1)) + 2)
             End If
 
+            Invoke(New MethodInvoker(Sub()
             If updatedProgress > 100 Then
                 _loadingForm.ProgressBar1.Value = 100
             Else
                 _loadingForm.ProgressBar1.Value = updatedProgress
             End If
+            End Sub))
         End While
     End Sub
 
@@ -261,6 +263,8 @@ Partial Public Class Form1
 
     'App main loader
     Private Sub loadRunWorker_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs) Handles loadRunWorker.DoWork
+        ' The controls are read and bound on the UI thread.
+        Invoke(New MethodInvoker(Sub()
         'If a project is selected at all.
         If Not IsNothing(cbDeployManagerProject.SelectedValue) Then
             Using connection = New OracleConnection()
@@ -373,6 +377,7 @@ WHERE
             ' Called after the Using block has closed the connection.
             fnDataGridWorklist_Refresh()
         End If
+        End Sub))
     End Sub
 
     'Checking correct connection to db and makes sure that user is registered as contributor.
