@@ -191,6 +191,7 @@ StartPoint:
                                     ' Closed after each pass; a repeated pass reopens it above.
                                     testArgConnection.Close()
                                 End If
+                                dataReader.Close()
                                 ' When the argument query returns fewer rows than the configured
                                 ' run count, it is executed again and numbering continues, so rows
                                 ' are reused in a new random order. For example, 10 runs and 4
@@ -265,6 +266,8 @@ StartPoint:
                 resultCursor2Parameter = If(IsDBNull(sDataGridTestConfig.Item("OUT_CURSOR2_ARGUMENT", sDataGridTestConfig.CurrentCell.RowIndex).Value), Nothing, sDataGridTestConfig.Item("OUT_CURSOR2_ARGUMENT", sDataGridTestConfig.CurrentCell.RowIndex).Value)
             End If
             testArgConnection.Close()
+            ' -1 means rows were not counted and is stored as NULL; a failed run keeps it.
+            numRows = -1
             'Test execution: 
             Using connection As New OracleConnection()
                 connection.ConnectionString = conSourceConnectionString
@@ -322,8 +325,9 @@ StartPoint:
                             queryRunEndText = cmd.Parameters("vEnd").Value.ToString
 
                             Try
-                                queryStatus = cmd.Parameters("P_OUT_STATUS").Value.ToString
+                                ' The cursor is taken first, so a status that does not convert still leaves a reader to close.
                                 oracDataReader = cmd.Parameters("P_REZULTAT").Value.GetDataReader
+                                queryStatus = cmd.Parameters("P_OUT_STATUS").Value.ToString
                             Catch ex As Exception
                                 queryStatus = 0
                                 isRunSuccess = 0
@@ -473,8 +477,6 @@ StartPoint:
                         End Try
                     End If
                 End Using
-                ' -1 means rows were not counted and is stored as NULL.
-                numRows = -1
                 If chkFetchOutputCursorRowCount.Checked = True Then
                     Invoke(New MethodInvoker(Sub()
                     _testProgressForm.txTestProgressText.Text = "Counting records"

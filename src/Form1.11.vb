@@ -11,6 +11,8 @@ Partial Public Class Form1
 
     Private Sub StartTestRun(ByVal sender As Object, ByVal e As System.EventArgs) Handles btProcTesterExecuteTest.Click
 
+        ' RunWorkerAsync throws if the worker is already running, so a click during a run is ignored.
+        If testRunWorker.IsBusy Then Exit Sub
         ' The progress form is created before the worker starts because the progress handler
         ' writes to it on every report.
         btTestExecutionCancel.Visible = True
@@ -276,9 +278,9 @@ Partial Public Class Form1
 
     Private Sub SaveTestConfig(sender As System.Object, e As System.EventArgs) Handles SaveTestChanges.Click
 
-        ' Column 0 of the current row holds the test id. An empty id means there is nothing to
-        ' save against.
-        If Not IsNothing(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value) Then
+        ' Column 0 of the current row holds the test id. No current cell (an empty grid) or an
+        ' empty id means there is nothing to save against.
+        If Not IsNothing(sDataGridTestConfig.CurrentCell) AndAlso Not IsNothing(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value) Then
 
 
             Using oMsg As MyMessageBox = New MyMessageBox

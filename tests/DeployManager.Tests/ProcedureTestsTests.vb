@@ -10,14 +10,15 @@ Public Class ProcedureTestsTests
         "CREATE TABLE CUSTOMERS (NAME VARCHAR2(20), CITY VARCHAR2(20))",
         "INSERT INTO CUSTOMERS SELECT 'A', 'A-c' FROM DUAL UNION ALL SELECT 'BB', 'BB-c' FROM DUAL UNION ALL SELECT 'CCCC', 'CCCC-c' FROM DUAL UNION ALL SELECT 'DDDDDDDD', 'DDDDDDDD-c' FROM DUAL",
         "CREATE OR REPLACE PACKAGE PKG_T AS PROCEDURE P_BOTH(P_CUSTOMER IN VARCHAR2, P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR); PROCEDURE P_PAIR(P_NAME IN VARCHAR2, P_CITY IN VARCHAR2, P_REZ OUT SYS_REFCURSOR);" &
-        "PROCEDURE P_STAT(P_STATUS OUT NUMBER); PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR); PROCEDURE P_NONE; PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR); END PKG_T;",
+        "PROCEDURE P_STAT(P_STATUS OUT NUMBER); PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR); PROCEDURE P_NONE; PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR); PROCEDURE P_NULL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR); END PKG_T;",
         "CREATE OR REPLACE PACKAGE BODY PKG_T AS " &
         "PROCEDURE P_BOTH(P_CUSTOMER IN VARCHAR2, P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS a, CUSTOMERS b, CUSTOMERS c, CUSTOMERS d, CUSTOMERS e, CUSTOMERS f WHERE LENGTH(a.NAME) <= LENGTH(P_CUSTOMER); OPEN P_REZ FOR SELECT CITY FROM CUSTOMERS WHERE NAME = P_CUSTOMER; END;" &
         "PROCEDURE P_PAIR(P_NAME IN VARCHAR2, P_CITY IN VARCHAR2, P_REZ OUT SYS_REFCURSOR) IS BEGIN OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS WHERE NAME = P_NAME AND CITY = P_CITY; END;" &
         "PROCEDURE P_STAT(P_STATUS OUT NUMBER) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS; END;" &
         "PROCEDURE P_CUR(P_REZ OUT SYS_REFCURSOR) IS BEGIN OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS; END;" &
         "PROCEDURE P_NONE IS BEGIN UPDATE CUSTOMERS SET CITY = CITY; END;" &
-        "PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS WHERE NAME = 'none' GROUP BY NAME; OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS; END; END PKG_T;"}
+        "PROCEDURE P_FAIL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN SELECT COUNT(*) INTO P_STATUS FROM CUSTOMERS WHERE NAME = 'none' GROUP BY NAME; OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS; END;" &
+        "PROCEDURE P_NULL(P_STATUS OUT NUMBER, P_REZ OUT SYS_REFCURSOR) IS BEGIN OPEN P_REZ FOR SELECT NAME FROM CUSTOMERS; END; END PKG_T;"}
 
     ' The DEV environment with the package, loaded as the source.
     Private Shared Function Start(ByVal h As ProgramHarness) As Form1
@@ -103,6 +104,9 @@ Public Class ProcedureTestsTests
             main.sDataGridTestConfig("NUM_OF_EXECUTION_RUNS", 0).Value = 3000
             ProgramHarness.Click(main.btProcTesterExecuteTest)
             h.WaitFor(Function() h.Query(Repo, "SELECT * FROM DBMAN_PROC_TEST_RUNS").Rows.Count > 100)
+            ' A second click during the run starts nothing.
+            ProgramHarness.Click(main.btProcTesterExecuteTest)
+            Assert.Equal(2, Application.OpenForms.OfType(Of DeployManagerTestProgressResults).Count())
             ProgramHarness.Click(main.btTestExecutionCancel)
             h.WaitFor(Function() Not main.testRunWorker.IsBusy)
             Assert.Equal("Cancelled!", main.txTestResultProgressBar.Text)
@@ -137,13 +141,14 @@ Public Class ProcedureTestsTests
         Using h As New ProgramHarness
             Dim main As Form1 = Start(h)
             main.chkFetchOutputCursorRowCount.Checked = True
-            For Each t In {"P_STAT P_STATUS -", "P_NONE - -", "P_FAIL P_STATUS P_REZ", "P_CUR - P_REZ"}
+            ' P_NULL leaves its status null: the run is stored as failed, its rows still counted.
+            For Each t In {"P_STAT P_STATUS -", "P_NONE - -", "P_FAIL P_STATUS P_REZ", "P_CUR - P_REZ", "P_NULL P_STATUS P_REZ"}
                 Dim a = t.Split(" "c).Select(Function(v) If(v = "-", DBNull.Value, v)).ToArray()
                 OpenTest(h, main, a(0), a(1), a(2), 2)
                 Execute(h, main)
             Next
             Assert.Equal("2", Application.OpenForms.OfType(Of DeployManagerTestProgressResults).ElementAt(2).txNumOfErrors.Text)
-            Assert.Equal({"P_STAT|1|4|0|", "P_NONE|1|0|0|", "P_FAIL|0|0|0|ORA-01403: no data found", "P_CUR|1|0|4|"}, Rows(h, RunsSql & "WHERE r.TEST_RUN_ID = 1 ORDER BY r.TEST_ID").Select(Function(r) r.Substring(0, r.LastIndexOf("|"))))
+            Assert.Equal({"P_STAT|1|4|0|", "P_NONE|1|0|0|", "P_FAIL|0|0||ORA-01403: no data found", "P_CUR|1|0|4|", "P_NULL|0|0|4|"}, Rows(h, RunsSql & "WHERE r.TEST_RUN_ID = 1 ORDER BY r.TEST_ID").Select(Function(r) r.Substring(0, r.LastIndexOf("|"))))
         End Using
     End Sub
 
