@@ -93,7 +93,7 @@ Partial Public Class Form1
                         ' A negative difference means the target's time is earlier than the
                         ' source's DDL time, so the object changed after its last deployment and
                         ' is marked yellow.
-                        If Not IsDBNull(lastDeployTimeD) AndAlso DateDiff(DateInterval.Second, lastDdlTime, lastDeployTimeD) < 0 Then
+                        If Not IsDBNull(lastDeployTimeD) AndAlso Not IsDBNull(lastDdlTime) AndAlso DateDiff(DateInterval.Second, lastDdlTime, lastDeployTimeD) < 0 Then
                             pkgNode.BackColor = Color.Yellow
                         End If
                     End If

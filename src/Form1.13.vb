@@ -120,10 +120,15 @@ Partial Public Class Form1
                                 OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _currentObjectName) AndAlso _currentObjectName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
                                 Using dbAdapter = New OracleDataAdapter(OracleCommand)
                                     Try
+                                        Dim firstTargetRow As Integer = dt.Tables(0).Rows.Count
                                         ' Fill(DataSet) writes to the default table, the same one
                                         ' the copied source rows sit in, so target rows are
                                         ' appended to Tables(0) rather than creating a new table.
                                         dbAdapter.Fill(dt) ' getting all results .NET 4.5 and above.
+                                        ' Target rows take the source owner, so a remapped schema still groups with its source row.
+                                        For Each targetRow As DataRow In dt.Tables(0).Rows.Cast(Of DataRow).Skip(firstTargetRow)
+                                            targetRow("OWNER") = rowToCheckOnTarget("OWNER")
+                                        Next
                                         dependencyForm.TextArea.AppendText(".......")
                                     Catch ex As Exception
                                         MsgBox("Error executing query on: " & connection.ConnectionString.Substring(0, IIf(connection.ConnectionString.IndexOf("Password") = -1, connection.ConnectionString.IndexOf(";") + 1, connection.ConnectionString.IndexOf("Password")) - 1) & "..." & vbNewLine & ex.Message, MsgBoxStyle.Critical)
@@ -154,7 +159,8 @@ Partial Public Class Form1
         If dt.Tables.Count > 0 Then
 
             ' Source rows and target rows land in one group only when TYPE, NAME and OWNER are all
-            ' equal. A group with only a source row leaves TARGET_STATUS empty.
+            ' equal (target rows carry the source owner). A group with only a source row leaves
+            ' TARGET_STATUS empty.
             Dim ResultSet = (From r In dt.Tables(0)
                              Group r By REFERENCED_TYPE = r("TYPE"), REFERENCED_NAME = r("NAME"),
                                         REFERENCED_OWNER = r("OWNER") Into Groups = Group).ToList

@@ -57,6 +57,16 @@ Public Class ComparisonDependencyTests
                 Assert.Equal(Color.MistyRose, Node(main, "PROCEDURE", "P_BROKEN").BackColor)
                 Assert.Equal(Color.Empty, Node(main, "PACKAGE", "PKG_ORDERS").BackColor)
                 Assert.Equal(100, main.ProgressBarObjectComp.Value)
+                ' An object of the source tree that only the target lists keeps its colour.
+                Dim t As New DataTable
+                For Each c In {"ENVIRONMENT_TYPE", "OBJECT_TYPE", "OBJECT_NAME", "LAST_DDL_TIME", "STATUS"}
+                    t.Columns.Add(c, If(c = "LAST_DDL_TIME", GetType(DateTime), GetType(String)))
+                Next
+                t.Rows.Add("2", "PROCEDURE", "LOG_ORDER", DateTime.Now, "VALID")
+                For Each m In {"LoadEnvironmentComparison", "ColorComparisonRows"}
+                    GetType(Form1).GetMethod(m, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(main, If(m.StartsWith("Load"), {t}, Nothing))
+                Next
+                Assert.Equal(Color.Empty, Node(main, "PROCEDURE", "LOG_ORDER").BackColor)
 
                 ' The user unchecks Views and refreshes; the flag is kept for the next start.
                 main.lvList.Items(2).Checked = False
@@ -91,6 +101,16 @@ Public Class ComparisonDependencyTests
             window.sDataProjectContributorIsWriter = 0
             ProgramHarness.DoubleClickCell(grid, grid.Columns(2).Name, 2)
             Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER", window.TextArea.Text)
+
+            ' A target schema of another name: its objects pair with the source rows.
+            h.Query(Test.Replace("APP;", "APP2;"), "CREATE TABLE ORDERS (ID NUMBER)")
+            h.Query(ProgramHarness.RepoConnection, "UPDATE DBMAN_ENVIRONMENTS SET SCHEMA_NAME = 'APP2' WHERE ENVIRONMENT_ID = 2")
+            h.ClickAndLoad(main, main.imDeployManagerButtonRefresh)
+            Node(main, "PACKAGE", "PKG_ORDERS").Checked = True
+            main.btDependencyManagerDatabase.PerformClick()
+            grid = Application.OpenForms.OfType(Of DeployManagerDependencyAnalysis).Last().sDataGridDependencyComparison
+            Assert.Equal({"PACKAGE APP PKG_ORDERS OK ", "PROCEDURE APP LOG_ORDER OK ", "TABLE APP ORDERS OK VALID"},
+                         grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
         End Using
     End Sub
 
