@@ -11,6 +11,7 @@ Public Class DatabaseObjectsTests
     Private Const PkgA As String = "CREATE OR REPLACE PACKAGE PKG_A AS" & vbLf & "  PROCEDURE P1;" & vbLf & "END PKG_A;"
     Private Const PkgABody As String = "CREATE OR REPLACE PACKAGE BODY PKG_A AS" & vbLf & "  PROCEDURE P1 IS" & vbLf & "  BEGIN" & vbLf & "    PROC_B;" & vbLf & "  END;" & vbLf & "END PKG_A;"
     Private Const ViewC As String = "CREATE OR REPLACE VIEW V_C AS SELECT 4 / 2 AS X FROM DUAL"
+    Private Shared ReadOnly Tool As String = FileIO.SpecialDirectories.MyDocuments & "/DeployManager/WinMergePortable/App/WinMerge/WinMergeU.exe"
 
     ' Runs statements as the program deploys them.
     Private Shared Sub Run(ByVal connection As String, ParamArray statements() As String)
@@ -119,6 +120,25 @@ Public Class DatabaseObjectsTests
                          Rows(h, Repo, "SELECT RELATED_DB_OBJECT, DEPLOY_VERSION_NUMBER, DESCRIPTION FROM DBMAN_WORKLIST WHERE DATE_DEPLOY_TEST IS NOT NULL ORDER BY WORK_ID"))
             Assert.Single(Directory.GetFiles(h.Root & "/archive", "PROC_B_*_TEST.sql"))
             Environment.SetEnvironmentVariable("WINMERGE_COPY_TO_RIGHT", Nothing)
+        End Using
+    End Sub
+
+    ' In the compare tool the user edits the target script, which it saves in UTF-8: Yes runs it as
+    ' saved. Without the compare tool the deploy reports the error and its buttons work again.
+    <Fact>
+    Public Sub DeployRunsEditedScriptWithItsAccentsAndReportsMissingCompareTool()
+        Using h As New ProgramHarness
+            Dim main = Start(h, ProcB)
+            File.WriteAllText(Tool, "#!/bin/bash" & vbLf & "printf 'CREATE OR REPLACE PROCEDURE PROC_B IS\nBEGIN\n  NULL; -- café\nEND;\n/\n' > ""${2//\\//}""" & vbLf)
+            Check(main.TreeViewDatabase.Nodes(0))
+            h.ClickAndLoad(main, main.btDeployManagerDatabase)
+            Assert.Contains("NULL; -- café", Rows(h, Tst, "SELECT TEXT FROM ALL_SOURCE WHERE NAME = 'PROC_B' AND LINE = 3"))
+
+            File.Delete(Tool)
+            Check(main.TreeViewDatabase.Nodes(0))
+            h.ClickAndLoad(main, main.btDeployManagerDatabase)
+            Assert.Contains(h.Messages, Function(m) m.StartsWith("Error while deploying: "))
+            Assert.True(main.btDeployManagerDatabase.Enabled AndAlso main.btDeployManagerScriptCompare.Enabled AndAlso main.btDeployManagerCreateTest.Enabled)
         End Using
     End Sub
 
