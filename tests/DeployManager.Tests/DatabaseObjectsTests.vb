@@ -142,6 +142,26 @@ Public Class DatabaseObjectsTests
         End Using
     End Sub
 
+    ' An object dropped from the source since the tree was loaded starts no compare tool. Without the
+    ' compare tool the compare reports the error and the form works again.
+    <Fact>
+    Public Sub CompareSkipsObjectWithoutSourceAndReportsMissingCompareTool()
+        Using h As New ProgramHarness
+            Dim main = Start(h, ProcB)
+            Check(main.TreeViewDatabase.Nodes(0))
+            Run(Dev, "DROP PROCEDURE PROC_B")
+            h.ClickAndLoad(main, main.btDeployManagerScriptCompare)
+            Threading.Thread.Sleep(2000)
+            Assert.False(File.Exists(Path.Combine(h.Root, "diff.txt")))
+
+            Run(Dev, ProcB)
+            File.Delete(Tool)
+            h.ClickAndLoad(main, main.btDeployManagerScriptCompare)
+            Assert.Contains(h.Messages, Function(m) m.StartsWith("Error while comparing: "))
+            Assert.True(main.Enabled)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DateCellDeploysWorkItemScriptsOrArchivesThem()
         Using h As New ProgramHarness
