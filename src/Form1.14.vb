@@ -146,6 +146,7 @@ Partial Public Class Form1
                 environmentDetailsForm.txtConnString.Text = sDataGridEnvironments.Item("ENVIRONMENT_CONNECTION_STRING", e.RowIndex).Value
                 environmentDetailsForm.txtConnString.Refresh()
                 environmentDetailsForm.ShowDialog()
+                environmentDetailsForm.Dispose()
 
                 ' The grid is reloaded after the dialog closes, whether it was saved or cancelled.
                 LoadEnvironments()
@@ -153,6 +154,7 @@ Partial Public Class Form1
         Else
             Me.Focus()
             infoForm.fnShowMessage("You have read-only privileges for this module", 1)
+            infoForm.Dispose()
             Exit Sub
         End If
     End Sub
@@ -376,7 +378,7 @@ Partial Public Class Form1
 
     ''''USER ADMIN
     Private Sub SaveContributors(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btUserAdminAddNewUserContributorSave.Click
-        If Not IsNothing(sDataGridContributingUsers.Item("PROJECT_CONTRIBUTOR_ID", sDataGridContributingUsers.CurrentCell.RowIndex).Value) Then
+        If Not IsNothing(sDataGridContributingUsers.CurrentCell) AndAlso Not IsNothing(sDataGridContributingUsers.Item("PROJECT_CONTRIBUTOR_ID", sDataGridContributingUsers.CurrentCell.RowIndex).Value) Then
             'selected cell not empty 
             Using waitBox As MyMessageBox = New MyMessageBox()
                 ' Validate commits a cell still in edit mode into the DataTable. Without it, the
@@ -543,6 +545,8 @@ Partial Public Class Form1
             "Contact id: " & _encryptor.encrypt(TextBoxClientName.Text.Substring(4) & "||" & Global.Deployment.SettingsAccess.Settings.envRepoID.ToString & "||" & My.Computer.Info.OSFullName & "||" & IIf(_licenseData.Count() > 0, _licenseData(1), "-") & "||" & _contactReference & "||" & _targetSchemaName & "||" & _currentObjectName) &
             vbCrLf & "****************************************** "
         mymail.tbMailBody.Text = body
+        ' The subject is chosen in the dialog; its index in the body follows the choice.
+        AddHandler mymail.cbSubject.SelectedIndexChanged, Sub() mymail.tbMailBody.Text = System.Text.RegularExpressions.Regex.Replace(mymail.tbMailBody.Text, "Subject: \d+(?=\r?\nContact id: )", "Subject: " & mymail.cbSubject.SelectedIndex.ToString())
         mymail.ShowDialog()
     End Sub
 
