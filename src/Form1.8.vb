@@ -202,273 +202,273 @@ Partial Public Class Form1
                 Dim sScriptCurrent As String
 
                 Try
-                    Using pForm As New MyMessageBox
-                        Dim lstSelectedNodes As List(Of TreeNode) = GetCheckedNodes(TreeViewDatabase)
+                Using pForm As New MyMessageBox
+                    Dim lstSelectedNodes As List(Of TreeNode) = GetCheckedNodes(TreeViewDatabase)
 
-                        For Each selectedNode In lstSelectedNodes
+                    For Each selectedNode In lstSelectedNodes
 
-                            ' FullPath uses the TreeView's default "\" separator. For a child node,
-                            ' words(0) is the type node text and words(1) the object name. Type nodes
-                            ' are skipped.
-                            If IsNothing(selectedNode.Parent) Then Continue For
-                            Dim words As String() = selectedNode.FullPath.Split("\")
+                        ' FullPath uses the TreeView's default "\" separator. For a child node,
+                        ' words(0) is the type node text and words(1) the object name. Type nodes
+                        ' are skipped.
+                        If IsNothing(selectedNode.Parent) Then Continue For
+                        Dim words As String() = selectedNode.FullPath.Split("\")
 
-                            'Connect to source and get script of selected object
-                            _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conSourceConnectionString, words(0), words(1), _currentObjectName)
+                        'Connect to source and get script of selected object
+                        _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conSourceConnectionString, words(0), words(1), _currentObjectName)
 
-                            ' With no source text, the files, the compare and the deployment are
-                            ' skipped. The node is still unchecked and a worklist entry is still
-                            ' recorded.
-                            If _dataTable.Rows.Count > 0 Then
-                                'write script to file
-                                _connectionName = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerSourceDatabaseEnvironment.Text & ".sql"
-                                DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
+                        ' With no source text, the files, the compare and the deployment are
+                        ' skipped. The node is still unchecked and a worklist entry is still
+                        ' recorded.
+                        If _dataTable.Rows.Count > 0 Then
+                            'write script to file
+                            _connectionName = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerSourceDatabaseEnvironment.Text & ".sql"
+                            DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
 
-                                'Connect to target and get script of selected object & create file
-                                _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conTargetConnectionString, words(0), words(1), _targetSchemaName)
+                            'Connect to target and get script of selected object & create file
+                            _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conTargetConnectionString, words(0), words(1), _targetSchemaName)
 
-                                _sourceDatabase = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerTargetDatabaseEnvironment.Text & ".sql"
-                                DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
+                            _sourceDatabase = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerTargetDatabaseEnvironment.Text & ".sql"
+                            DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
 
-                                Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize")
-                                ' Blocks the UI thread for 2 seconds after launching the compare tool
-                                ' and before the prompt.
-                                System.Threading.Thread.Sleep(2000)
-                                Dim promptVal As MsgBoxResult = MessageBox.Show("Try to deploy target object automatically ? ", "Check", MessageBoxButtons.YesNoCancel)
-                                ' Continue_Loop lies after the For loop. Cancel here abandons every
-                                ' remaining selected object and skips "Finished deploying".
-                                If promptVal = DialogResult.Cancel Then
+                            Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize")
+                            ' Blocks the UI thread for 2 seconds after launching the compare tool
+                            ' and before the prompt.
+                            System.Threading.Thread.Sleep(2000)
+                            Dim promptVal As MsgBoxResult = MessageBox.Show("Try to deploy target object automatically ? ", "Check", MessageBoxButtons.YesNoCancel)
+                            ' Continue_Loop lies after the For loop. Cancel here abandons every
+                            ' remaining selected object and skips "Finished deploying".
+                            If promptVal = DialogResult.Cancel Then
+                                MessageBox.Show("Execution aborted!")
+                                GoTo Continue_Loop
+                            ElseIf promptVal = DialogResult.No Then
+                                Dim promptVal2 As MsgBoxResult = MessageBox.Show("Deploy target script manually, return to this window and then press OK", "Information", MessageBoxButtons.OKCancel)
+                                If promptVal2 = DialogResult.Cancel Then
                                     MessageBox.Show("Execution aborted!")
                                     GoTo Continue_Loop
-                                ElseIf promptVal = DialogResult.No Then
-                                    Dim promptVal2 As MsgBoxResult = MessageBox.Show("Deploy target script manually, return to this window and then press OK", "Information", MessageBoxButtons.OKCancel)
-                                    If promptVal2 = DialogResult.Cancel Then
-                                        MessageBox.Show("Execution aborted!")
-                                        GoTo Continue_Loop
-                                    End If
-                                ElseIf promptVal = DialogResult.Yes Then
-                                    ' Executes the file written from the target connection, as it
-                                    ' exists when Yes is pressed.
-                                    sScriptCurrent = System.IO.File.ReadAllText(_sourceDatabase, System.Text.Encoding.UTF8)
-                                    ' Splits on a "/" alone on its line, in either LF or CRLF form.
-                                    ' Example: "...END;\n/\nCREATE ...END;" gives two statements.
-                                    Dim lineBreakDelim As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)
+                                End If
+                            ElseIf promptVal = DialogResult.Yes Then
+                                ' Executes the file written from the target connection, as it
+                                ' exists when Yes is pressed.
+                                sScriptCurrent = System.IO.File.ReadAllText(_sourceDatabase, System.Text.Encoding.UTF8)
+                                ' Splits on a "/" alone on its line, in either LF or CRLF form.
+                                ' Example: "...END;\n/\nCREATE ...END;" gives two statements.
+                                Dim lineBreakDelim As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)
 
-                                    Using ocmd12 As New OracleCommand
-                                        Using oconnOra As New OracleConnection
-                                            oconnOra.ConnectionString = conTargetConnectionString
-                                            oconnOra.Open()
+                                Using ocmd12 As New OracleCommand
+                                    Using oconnOra As New OracleConnection
+                                        oconnOra.ConnectionString = conTargetConnectionString
+                                        oconnOra.Open()
 
-                                            pForm.fnShowMessageNoSleep("Deploying to target environment", 0)
-                                            ocmd12.Connection = oconnOra
-                                            ocmd12.CommandType = CommandType.Text
+                                        pForm.fnShowMessageNoSleep("Deploying to target environment", 0)
+                                        ocmd12.Connection = oconnOra
+                                        ocmd12.CommandType = CommandType.Text
 
-                                            ' Switches schema only when _filterText differs from the
-                                            ' target schema. dbms_assert.simple_sql_name rejects
-                                            ' anything but a simple identifier before it is
-                                            ' concatenated into the DDL. A failure is only shown, and
-                                            ' deployment continues in the login schema.
-                                            If String.Compare(_filterText, _targetSchemaName) <> 0 Then
-                                                ocmd12.CommandText = "begin execute immediate 'ALTER SESSION SET CURRENT_SCHEMA = ' || sys.dbms_assert.simple_sql_name(:schemaName); end;"
-                                                ocmd12.Parameters.Add("schemaName", OracleDbType.Varchar2).Value = _targetSchemaName
+                                        ' Switches schema only when _filterText differs from the
+                                        ' target schema. dbms_assert.simple_sql_name rejects
+                                        ' anything but a simple identifier before it is
+                                        ' concatenated into the DDL. A failure is only shown, and
+                                        ' deployment continues in the login schema.
+                                        If String.Compare(_filterText, _targetSchemaName) <> 0 Then
+                                            ocmd12.CommandText = "begin execute immediate 'ALTER SESSION SET CURRENT_SCHEMA = ' || sys.dbms_assert.simple_sql_name(:schemaName); end;"
+                                            ocmd12.Parameters.Add("schemaName", OracleDbType.Varchar2).Value = _targetSchemaName
+                                            Try
+                                                ocmd12.ExecuteNonQuery()
+                                            Catch ex As Exception
+                                                MsgBox(ex.Message, MsgBoxStyle.SystemModal)
+                                            End Try
+                                            ' Cleared so that "x" is the only bind on the reused
+                                            ' command.
+                                            ocmd12.Parameters.Clear()
+                                        End If
+
+                                        ' One CLOB parameter is created and its value replaced for
+                                        ' each statement.
+                                        ocmd12.Parameters.Add("x", OracleDbType.Clob).Value = " "
+
+                                        For i As Integer = 0 To lineBreakDelim.Length - 1
+                                            ' Chunks of 3 characters or fewer, such as a trailing
+                                            ' newline left by the split, are skipped.
+                                            If (lineBreakDelim(i).Length > 3) Then
                                                 Try
+                                                    ' Strips any leftover terminator lines and all CR
+                                                    ' characters, so execute immediate receives LF-only
+                                                    ' text.
+                                                    ocmd12.Parameters("x").Value = lineBreakDelim(i).Replace(vbLf + "/" + vbLf, "").Replace(Environment.NewLine & "/" & Environment.NewLine, "").Replace(vbCr, "")
+                                                    ocmd12.CommandText = "begin execute immediate :x; END;"
                                                     ocmd12.ExecuteNonQuery()
                                                 Catch ex As Exception
-                                                    MsgBox(ex.Message, MsgBoxStyle.SystemModal)
+                                                    ' The first failing statement ends this object's
+                                                    ' deployment. After the recompile, Continue_Sea_1
+                                                    ' also skips the remaining objects, the backup copy,
+                                                    ' the task history and the date updates.
+                                                    MsgBox("Error while deploying: " & ex.Message & vbCrLf & "Trying to recompile object...", MsgBoxStyle.SystemModal)
+                                                    RecompileInvalidObjects(oconnOra, _targetSchemaName, words(1))
+                                                    GoTo Continue_Sea_1
                                                 End Try
-                                                ' Cleared so that "x" is the only bind on the reused
-                                                ' command.
-                                                ocmd12.Parameters.Clear()
                                             End If
+                                        Next
 
-                                            ' One CLOB parameter is created and its value replaced for
-                                            ' each statement.
-                                            ocmd12.Parameters.Add("x", OracleDbType.Clob).Value = " "
+                                        ' Recompiles once after all statements succeed, for the
+                                        ' deployed object in the target schema.
+                                        RecompileInvalidObjects(oconnOra, _targetSchemaName, words(1))
+                                        oconnOra.Close()
 
-                                            For i As Integer = 0 To lineBreakDelim.Length - 1
-                                                ' Chunks of 3 characters or fewer, such as a trailing
-                                                ' newline left by the split, are skipped.
-                                                If (lineBreakDelim(i).Length > 3) Then
-                                                    Try
-                                                        ' Strips any leftover terminator lines and all CR
-                                                        ' characters, so execute immediate receives LF-only
-                                                        ' text.
-                                                        ocmd12.Parameters("x").Value = lineBreakDelim(i).Replace(vbLf + "/" + vbLf, "").Replace(Environment.NewLine & "/" & Environment.NewLine, "").Replace(vbCr, "")
-                                                        ocmd12.CommandText = "begin execute immediate :x; END;"
-                                                        ocmd12.ExecuteNonQuery()
-                                                    Catch ex As Exception
-                                                        ' The first failing statement ends this object's
-                                                        ' deployment. After the recompile, Continue_Sea_1
-                                                        ' also skips the remaining objects, the backup copy,
-                                                        ' the task history and the date updates.
-                                                        MsgBox("Error while deploying: " & ex.Message & vbCrLf & "Trying to recompile object...", MsgBoxStyle.SystemModal)
-                                                        RecompileInvalidObjects(oconnOra, _targetSchemaName, words(1))
-                                                        GoTo Continue_Sea_1
-                                                    End Try
-                                                End If
-                                            Next
-
-                                            ' Recompiles once after all statements succeed, for the
-                                            ' deployed object in the target schema.
-                                            RecompileInvalidObjects(oconnOra, _targetSchemaName, words(1))
-                                            oconnOra.Close()
-
-                                            pForm.fnShowMessageNoSleep("Copying to project file repo", 0)
-                                            Try
-                                                ' Overwrites a file of the same name in the project
-                                                ' repo.
-                                                My.Computer.FileSystem.CopyFile(_sourceDatabase, _projectFileRepo & "\" & System.IO.Path.GetFileName(_sourceDatabase), True)
-                                            Catch ex As Exception
-                                                MsgBox("Could not copy backup script to project file repo due to error: " & vbCrLf & ex.Message, MsgBoxStyle.Information)
-                                            End Try
-                                        End Using
+                                        pForm.fnShowMessageNoSleep("Copying to project file repo", 0)
+                                        Try
+                                            ' Overwrites a file of the same name in the project
+                                            ' repo.
+                                            My.Computer.FileSystem.CopyFile(_sourceDatabase, _projectFileRepo & "\" & System.IO.Path.GetFileName(_sourceDatabase), True)
+                                        Catch ex As Exception
+                                            MsgBox("Could not copy backup script to project file repo due to error: " & vbCrLf & ex.Message, MsgBoxStyle.Information)
+                                        End Try
                                     End Using
-                                End If
-                            End If
-
-                            'Uncheck TreeView Item
-                            selectedNode.Checked = False
-
-                            'Get Selected value of Target Rows
-                            Dim rowRow As DataRow
-                            Dim strTargetType, strSourceType As String
-                            Dim iDataTargetEnvironmentType As Short
-
-                            ' The target type is read from _environmentsTable and the source type from
-                            ' _environmentTable. Only types 1, 2 and 3 map to DEV, TEST and PROD.
-                            For Each rowRow In _environmentsTable.Rows
-                                If rowRow("ENVIRONMENT_ID") = cbDeployManagerTargetDatabaseEnvironment.SelectedValue Then
-                                    iDataTargetEnvironmentType = rowRow("ENVIRONMENT_TYPE")
-                                    Select Case rowRow("ENVIRONMENT_TYPE")
-                                        Case 1
-                                            strTargetType = "DEV"
-                                        Case 2
-                                            strTargetType = "TEST"
-                                        Case 3
-                                            strTargetType = "PROD"
-                                    End Select
-                                    Exit For
-                                End If
-                            Next
-
-                            For Each rowRow In _environmentTable.Rows
-                                If rowRow("ENVIRONMENT_ID") = cbDeployManagerSourceDatabaseEnvironment.SelectedValue Then
-                                    Select Case rowRow("ENVIRONMENT_TYPE")
-                                        Case 1
-                                            strSourceType = "DEV"
-                                        Case 2
-                                            strSourceType = "TEST"
-                                        Case 3
-                                            strSourceType = "PROD"
-                                    End Select
-                                    Exit For
-                                End If
-                            Next
-
-                            pForm.fnShowMessageNoSleep("Generating task history", 0)
-
-                            Dim lngNextWorkId As Long
-
-                            Using oconn As New OracleConnection
-                                'Get Next Work ID Number
-                                oconn.ConnectionString = conConnectionString
-                                oconn.Open()
-
-                                Using ocmd9 As New OracleCommand
-                                    ocmd9.Connection = oconn
-                                    ocmd9.CommandType = CommandType.Text
-                                    ocmd9.CommandText = "select SEQ_DBMAN_WORKLIST.NEXTVAL as VWORKID from dual "
-                                    Try
-                                        lngNextWorkId = Convert.ToInt64((ocmd9.ExecuteScalar.ToString))
-                                    Catch ex As Exception
-                                        MessageBox.Show("Error while getting the next work id with exception:" & ex.ToString)
-                                        GoTo Continue_Loop
-                                    End Try
                                 End Using
+                            End If
+                        End If
 
-                                'Insert Description and Work ID into DBMAN_WORKLIST
-                                Using ocmd4A As New OracleCommand
-                                    ocmd4A.Connection = oconn
-                                    ocmd4A.CommandType = CommandType.Text
-                                    ' Required because :PROJECT_ID and :DB_OBJECT_NAME each appear
-                                    ' twice in the statement.
-                                    ocmd4A.BindByName = True
-                                    ' Selecting from DUAL with a left join always yields a row. With
-                                    ' no active module for the object, PROJECT_MODULE_ID is null, and
-                                    ' with several, row_number keeps the one with the lowest
-                                    ' SUBMODULE. Exactly one task is inserted per object.
-                                    ocmd4A.CommandText =
-                                    "INSERT INTO DBMAN_WORKLIST(WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, DISCONTINUED, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, CREATED_DATE, UPDATED_DATE, RELATED_DB_OBJECT)
+                        'Uncheck TreeView Item
+                        selectedNode.Checked = False
+
+                        'Get Selected value of Target Rows
+                        Dim rowRow As DataRow
+                        Dim strTargetType, strSourceType As String
+                        Dim iDataTargetEnvironmentType As Short
+
+                        ' The target type is read from _environmentsTable and the source type from
+                        ' _environmentTable. Only types 1, 2 and 3 map to DEV, TEST and PROD.
+                        For Each rowRow In _environmentsTable.Rows
+                            If rowRow("ENVIRONMENT_ID") = cbDeployManagerTargetDatabaseEnvironment.SelectedValue Then
+                                iDataTargetEnvironmentType = rowRow("ENVIRONMENT_TYPE")
+                                Select Case rowRow("ENVIRONMENT_TYPE")
+                                    Case 1
+                                        strTargetType = "DEV"
+                                    Case 2
+                                        strTargetType = "TEST"
+                                    Case 3
+                                        strTargetType = "PROD"
+                                End Select
+                                Exit For
+                            End If
+                        Next
+
+                        For Each rowRow In _environmentTable.Rows
+                            If rowRow("ENVIRONMENT_ID") = cbDeployManagerSourceDatabaseEnvironment.SelectedValue Then
+                                Select Case rowRow("ENVIRONMENT_TYPE")
+                                    Case 1
+                                        strSourceType = "DEV"
+                                    Case 2
+                                        strSourceType = "TEST"
+                                    Case 3
+                                        strSourceType = "PROD"
+                                End Select
+                                Exit For
+                            End If
+                        Next
+
+                        pForm.fnShowMessageNoSleep("Generating task history", 0)
+
+                        Dim lngNextWorkId As Long
+
+                        Using oconn As New OracleConnection
+                            'Get Next Work ID Number
+                            oconn.ConnectionString = conConnectionString
+                            oconn.Open()
+
+                            Using ocmd9 As New OracleCommand
+                                ocmd9.Connection = oconn
+                                ocmd9.CommandType = CommandType.Text
+                                ocmd9.CommandText = "select SEQ_DBMAN_WORKLIST.NEXTVAL as VWORKID from dual "
+                                Try
+                                    lngNextWorkId = Convert.ToInt64((ocmd9.ExecuteScalar.ToString))
+                                Catch ex As Exception
+                                    MessageBox.Show("Error while getting the next work id with exception:" & ex.ToString)
+                                    GoTo Continue_Loop
+                                End Try
+                            End Using
+
+                            'Insert Description and Work ID into DBMAN_WORKLIST
+                            Using ocmd4A As New OracleCommand
+                                ocmd4A.Connection = oconn
+                                ocmd4A.CommandType = CommandType.Text
+                                ' Required because :PROJECT_ID and :DB_OBJECT_NAME each appear
+                                ' twice in the statement.
+                                ocmd4A.BindByName = True
+                                ' Selecting from DUAL with a left join always yields a row. With
+                                ' no active module for the object, PROJECT_MODULE_ID is null, and
+                                ' with several, row_number keeps the one with the lowest
+                                ' SUBMODULE. Exactly one task is inserted per object.
+                                ocmd4A.CommandText =
+                                "INSERT INTO DBMAN_WORKLIST(WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, DISCONTINUED, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, CREATED_DATE, UPDATED_DATE, RELATED_DB_OBJECT)
 select WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, DISCONTINUED, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, CREATED_DATE, UPDATED_DATE, RELATED_DB_OBJECT
 from ( 
 Select :WORK_ID as WORK_ID, :PROJECT_ID AS PROJECT_ID, :CONTRIBUTOR_ID AS CONTRIBUTOR_ID, 0 As DISCONTINUED, 0 As WORK_TYPE_ID, pm.PROJECT_MODULE_ID, 3 As PRIORITY, 100 As PERCENT_COMPLETE, :DESCRIPTION as DESCRIPTION,
 SYSDATE CREATED_DATE, SYSDATE UPDATED_DATE, :DB_OBJECT_NAME AS RELATED_DB_OBJECT, row_number() over (order by pm.SUBMODULE ASC) as rown
 from DUAL d Left Join DBMAN_PROJECT_MODULES pm ON pm.PROJECT_ID = :PROJECT_ID And pm.DB_OBJECT_NAME = :DB_OBJECT_NAME AND pm.IS_ACTIVE = 1) where rown = 1"
 
-                                    ocmd4A.Parameters.Add("WORK_ID", OracleDbType.Int64).Value = lngNextWorkId
-                                    ocmd4A.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                                    ocmd4A.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64).Value = _contributorId
-                                    ocmd4A.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 1000).Value = "Manual deployment from " & cbDeployManagerSourceDatabaseEnvironment.Text & " to " & cbDeployManagerTargetDatabaseEnvironment.Text
-                                    ocmd4A.Parameters.Add("DB_OBJECT_NAME", OracleDbType.Varchar2, 150).Value = words(1)
-                                    Try
-                                        ocmd4A.ExecuteNonQuery()
-                                    Catch ex As Exception
-                                        MessageBox.Show("Error while inserting deplyoment task with exception:" & ex.ToString)
-                                        ' An insert failure skips the remaining objects and the date
-                                        ' updates, the same as Cancel.
-                                        GoTo Continue_Loop
-                                    End Try
-                                End Using
+                                ocmd4A.Parameters.Add("WORK_ID", OracleDbType.Int64).Value = lngNextWorkId
+                                ocmd4A.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                                ocmd4A.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64).Value = _contributorId
+                                ocmd4A.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 1000).Value = "Manual deployment from " & cbDeployManagerSourceDatabaseEnvironment.Text & " to " & cbDeployManagerTargetDatabaseEnvironment.Text
+                                ocmd4A.Parameters.Add("DB_OBJECT_NAME", OracleDbType.Varchar2, 150).Value = words(1)
+                                Try
+                                    ocmd4A.ExecuteNonQuery()
+                                Catch ex As Exception
+                                    MessageBox.Show("Error while inserting deplyoment task with exception:" & ex.ToString)
+                                    ' An insert failure skips the remaining objects and the date
+                                    ' updates, the same as Cancel.
+                                    GoTo Continue_Loop
+                                End Try
+                            End Using
 
 
-                                pForm.fnShowMessageNoSleep("Updating deployment dates", 0)
+                            pForm.fnShowMessageNoSleep("Updating deployment dates", 0)
 
 
-                                'Update Revision Number
-                                Using ocmd8 As New OracleCommand
-                                    ocmd8.Connection = oconn
-                                    ocmd8.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                                    ocmd8.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                                    ocmd8.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                                    ocmd8.Parameters("P_WORK_ID").Value = lngNextWorkId
-                                    ocmd8.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                                    ocmd8.Parameters("P_ENVIRONMENT_TYPE_ID").Value = iDataTargetEnvironmentType
-                                    ' Receives the project, the new work id and the numeric target
-                                    ' environment type (1 to 3).
-                                    ocmd8.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
-                                    ocmd8.CommandType = CommandType.StoredProcedure
-                                    ocmd8.ExecuteNonQuery()
-                                End Using
+                            'Update Revision Number
+                            Using ocmd8 As New OracleCommand
+                                ocmd8.Connection = oconn
+                                ocmd8.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                                ocmd8.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                                ocmd8.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                                ocmd8.Parameters("P_WORK_ID").Value = lngNextWorkId
+                                ocmd8.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                                ocmd8.Parameters("P_ENVIRONMENT_TYPE_ID").Value = iDataTargetEnvironmentType
+                                ' Receives the project, the new work id and the numeric target
+                                ' environment type (1 to 3).
+                                ocmd8.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
+                                ocmd8.CommandType = CommandType.StoredProcedure
+                                ocmd8.ExecuteNonQuery()
+                            End Using
 
-                                pForm.fnShowMessageNoSleep("Updating tasks that relate to the same object", 0)
+                            pForm.fnShowMessageNoSleep("Updating tasks that relate to the same object", 0)
 
-                                Using ocmd12 As New OracleCommand
-                                    ocmd12.Connection = oconn
-                                    ocmd12.CommandType = CommandType.Text
-                                    ocmd12.BindByName = True
-                                    ' The column names are built only from the literals DEV, TEST and
-                                    ' PROD. Only completed tasks for this object that were already
-                                    ' deployed to the source stage and not yet to the target stage are
-                                    ' stamped. Example: TEST to PROD sets DATE_DEPLOY_PROD where
-                                    ' DATE_DEPLOY_TEST is set and DATE_DEPLOY_PROD is null.
-                                    ocmd12.CommandText = "update DBMAN_WORKLIST Set DATE_DEPLOY_" & strTargetType & "= SYSDATE where PROJECT_ID = :PROJECT_ID and PERCENT_COMPLETE = 100 AND RELATED_DB_OBJECT = :RELATED_DB_OBJECT and DATE_DEPLOY_" & strTargetType & " is null and DATE_DEPLOY_" & strSourceType & " is NOT null"
-                                    ocmd12.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                                    ocmd12.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2).Value = words(1)
+                            Using ocmd12 As New OracleCommand
+                                ocmd12.Connection = oconn
+                                ocmd12.CommandType = CommandType.Text
+                                ocmd12.BindByName = True
+                                ' The column names are built only from the literals DEV, TEST and
+                                ' PROD. Only completed tasks for this object that were already
+                                ' deployed to the source stage and not yet to the target stage are
+                                ' stamped. Example: TEST to PROD sets DATE_DEPLOY_PROD where
+                                ' DATE_DEPLOY_TEST is set and DATE_DEPLOY_PROD is null.
+                                ocmd12.CommandText = "update DBMAN_WORKLIST Set DATE_DEPLOY_" & strTargetType & "= SYSDATE where PROJECT_ID = :PROJECT_ID and PERCENT_COMPLETE = 100 AND RELATED_DB_OBJECT = :RELATED_DB_OBJECT and DATE_DEPLOY_" & strTargetType & " is null and DATE_DEPLOY_" & strSourceType & " is NOT null"
+                                ocmd12.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                                ocmd12.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2).Value = words(1)
 
-                                    ocmd12.ExecuteNonQuery()
+                                ocmd12.ExecuteNonQuery()
 
-                                    oconn.Close()
-
-                                End Using
+                                oconn.Close()
 
                             End Using
 
-                        Next
-                        ' Reached only when every selected object went through without a jump.
-                        pForm.fnShowMessage("Finished deploying", 1)
+                        End Using
+
+                    Next
+                    ' Reached only when every selected object went through without a jump.
+                    pForm.fnShowMessage("Finished deploying", 1)
 Continue_Loop:
 
-                    End Using
+                End Using
                 Catch ex As Exception
                     MsgBox("Error while deploying: " & ex.Message, MsgBoxStyle.Critical)
                 End Try

@@ -115,34 +115,34 @@ End;"
             Dim objectSet As List(Of TreeNode) = Me.GetCheckedNodes(TreeViewDatabase)
 
             Try
-                For Each element In objectSet
-                    ' FullPath joins levels with the tree's separator. Type nodes (one level) are
-                    ' skipped; their checked objects come as their own nodes.
-                    If IsNothing(element.Parent) Then Continue For
-                    Dim objectName() = element.FullPath.Split("\")
+            For Each element In objectSet
+                ' FullPath joins levels with the tree's separator. Type nodes (one level) are
+                ' skipped; their checked objects come as their own nodes.
+                If IsNothing(element.Parent) Then Continue For
+                Dim objectName() = element.FullPath.Split("\")
 
 
-                    _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _currentObjectName)
-                    If _dataTable.Rows.Count > 0 Then
+                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _currentObjectName)
+                If _dataTable.Rows.Count > 0 Then
 
 
-                        ' Each checked object gets its own two files, so the compare tool started for
-                        ' one object is not shown the next one's text.
-                        _connectionName = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_SOURCE.sql"
-                        fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
+                    ' Each checked object gets its own two files, so the compare tool started for
+                    ' one object is not shown the next one's text.
+                    _connectionName = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_SOURCE.sql"
+                    fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
 
 
-                        _dataTable = fnGetObjectSourceTextFromDB(conTargetConnectionString, objectName(0), objectName(1), _targetSchemaName)
+                    _dataTable = fnGetObjectSourceTextFromDB(conTargetConnectionString, objectName(0), objectName(1), _targetSchemaName)
 
-                        _sourceDatabase = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_TARGET.sql"
-                        fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
+                    _sourceDatabase = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_TARGET.sql"
+                    fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
 
-                        ' The file paths and the /dl and /dr labels are wrapped in quotes so that spaces
-                        ' survive as single arguments.
-                        Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize /dl """ & _currentObjectName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
-                    End If
+                ' The file paths and the /dl and /dr labels are wrapped in quotes so that spaces
+                ' survive as single arguments.
+                Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize /dl """ & _currentObjectName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
+                End If
 
-                Next
+            Next
             Catch ex As Exception
                 MsgBox("Error while comparing: " & ex.Message, MsgBoxStyle.Critical)
             End Try
