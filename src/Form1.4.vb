@@ -5,6 +5,8 @@ Imports Oracle.ManagedDataAccess.Client
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    Private _strikeoutFont As Font
+
 
     Private Sub InitializeMainForm(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
@@ -166,6 +168,7 @@ WHERE
 
             Catch ex As Exception
 
+                _databaseConnection.Close()
                 MsgBox("Could not connect to repository. Next window will help you check the validity of its connection string.", MsgBoxStyle.Critical, Me.Text)
 
                 ' The repository check runs again so the user can correct the connection string.
@@ -197,7 +200,8 @@ WHERE
 
         End If
 
-        'setup finished - show the app
+        'setup finished - show the app, enabled also when no project was loaded
+        Me.Enabled = True
         MyBase.Show()
 
     End Sub
@@ -235,10 +239,11 @@ WHERE
                     TabAppUsers.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
                     TabEnvironments.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
 
-                    ' A struck-out copy of rbDatabase's font marks an option that is disabled for
-                    ' lack of rights.
-                    rbScripts.Font = IIf(_dataCompareAuthLevel = 0, New Font(rbDatabase.Font, FontStyle.Strikeout), rbDatabase.Font)
-                    rbProcedureTester.Font = IIf(_accessLevel = 0, New Font(rbDatabase.Font, FontStyle.Strikeout), rbDatabase.Font)
+                    ' A struck-out copy of rbDatabase's font, made once, marks an option that is
+                    ' disabled for lack of rights.
+                    _strikeoutFont = If(_strikeoutFont, New Font(rbDatabase.Font, FontStyle.Strikeout))
+                    rbScripts.Font = IIf(_dataCompareAuthLevel = 0, _strikeoutFont, rbDatabase.Font)
+                    rbProcedureTester.Font = IIf(_accessLevel = 0, _strikeoutFont, rbDatabase.Font)
 
                     txPersonalScriptFolder.Text = "Personal script folder: " & sDataProjectContributorFileRepo
                     txPersonalScriptFolder.Refresh()
@@ -313,7 +318,10 @@ WHERE
                 con.Close()
             End Using
 
-            'start repo load
+            'start repo load, once the previous project's loads have ended (a busy worker throws)
+            Do While loadRunWorker.IsBusy Or loadRunWorkerObjectsComparison.IsBusy
+                Application.DoEvents()
+            Loop
             loadRunWorker.RunWorkerAsync()
 
             'reset load flag

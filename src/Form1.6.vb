@@ -254,9 +254,13 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Loads script details with id 0 for the selected project, then shows the dialog modally. If
-    ''' no project is selected, Integer.Parse throws, and this handler has no Catch.
+    ''' no project is selected, a message asks for one instead.
     ''' </summary>
     Private Sub OpenScriptWorkDialog(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewScriptWork.Click
+        If IsNothing(cbDeployManagerProject.SelectedValue) Then
+            MsgBox("Please select a project first.", MsgBoxStyle.Information, Me.Text)
+            Exit Sub
+        End If
         Call LoadScriptDetails(System.Convert.ToInt32(0), Integer.Parse(CStr(cbDeployManagerProject.SelectedValue)), 0)
         _scriptWorkForm.ShowDialog()
     End Sub

@@ -33,11 +33,15 @@ Public Class RepositoryTests
             Next
             h.AddEnvironment(1, "TEST", 1, second)
             h.AddEnvironment(2, "PROD", 2, second)
+            h.AddEnvironment(3, "DEV", 1)
             h.Query("Data Source=TEST;User ID=APP;Password=app", "CREATE OR REPLACE VIEW V_SECOND AS SELECT 1 AS X FROM DUAL")
             ' Set up as in use: no message box about the paths, whose wait would let the first project's load end in time.
             Repo(h, "UPDATE DBMAN_PROJECTS SET PROJECT_FILE_REPO = '/tmp'")
             Repo(h, "UPDATE DBMAN_CONTRIBUTORS SET WIN_MERGE_CMD_PATH = '/bin/sh'")
             Dim main As Form1 = h.StartProgramAgain()
+            ' Switched again while the previous project still loads.
+            main.cbDeployManagerProject.SelectedValue = CDec(second)
+            main.cbDeployManagerProject.SelectedValue = CDec(1)
             main.cbDeployManagerProject.SelectedValue = CDec(second)
             h.WaitForLoad(main)
             Assert.False(main.rbProcedureTester.Enabled)

@@ -14,4 +14,18 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StartWhoseProjectQueryFailsShowsAUsableFormWithoutProject()
+        Using h As New ProgramHarness
+            h.StartProgram()
+            h.Query(ProgramHarness.RepoConnection, "DROP TABLE DBMAN_PROJECT_CONTRIBUTORS")
+            Dim main As Form1 = h.StartProgramAgain()
+            Assert.Contains(h.Messages, Function(m) m.StartsWith("Could not connect to repository."))
+            Assert.True(main.Enabled)
+            ' A new work item needs a project (the button of a licensed user; the trial, without project data, is expired).
+            ProgramHarness.Click(main.btnNewScriptWork)
+            Assert.Contains("Please select a project first.", h.Messages)
+        End Using
+    End Sub
+
 End Class
