@@ -29,7 +29,7 @@ Partial Public Class Form1
 
                     'First Splitting the string on - and taking the first part, since we separate module from ID
                     If filterModuleWithAll.Checked = False Then
-                        filterModuleInner = filterModuleInner.Split(New String() {" -"}, StringSplitOptions.RemoveEmptyEntries)(0).ToString()
+                        filterModuleInner = If(filterModuleInner.Split(New String() {" -"}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault(), "")
                     End If
 
                     ' ODP.NET binds parameters by position unless BindByName is set. The Add order
@@ -40,9 +40,8 @@ Partial Public Class Form1
                     ' refreshed.
                     cmd.Parameters("P_PROJECT_ID").Value = Int32.Parse(cbDeployManagerProject.SelectedValue)
                     cmd.Parameters.Add(New OracleParameter("P_FILTERSTATUS", OracleDbType.Int64)).Direction = ParameterDirection.Input
-                    ' IIf evaluates both branches. filterStatus must hold a parseable value even
-                    ' when all statuses is checked.
-                    cmd.Parameters("P_FILTERSTATUS").Value = IIf(filterStatusesAllchk.Checked, Nothing, Int32.Parse(filterStatus.SelectedValue))
+                    ' The status is parsed only when all statuses is unchecked.
+                    cmd.Parameters("P_FILTERSTATUS").Value = If(filterStatusesAllchk.Checked, Nothing, CObj(Int32.Parse(filterStatus.SelectedValue)))
                     cmd.Parameters.Add(New OracleParameter("P_CONTRIBUTOR_ID", OracleDbType.Int64)).Direction = ParameterDirection.Input
                     ' When the contributor list has no items, -999999 is sent instead of a
                     ' selected id.
@@ -89,7 +88,7 @@ Partial Public Class Form1
                         .Columns.Add("ASSOCIATED_SCRIPTS", GetType(System.String))
                         .Columns.Add("PROJECT_ID", GetType(System.Int64))
                     End With
-                    ' A failure while reading is swallowed. The grid is still bound, showing the
+                    ' A failure while reading is reported. The grid is still bound, showing the
                     ' rows read before the error.
                     Try
                         Dim dr As OracleDataReader = cmd.ExecuteReader()
@@ -116,6 +115,7 @@ Partial Public Class Form1
                             dr.Close()
                         End If
                     Catch ex As Exception
+                        MsgBox("Error while refreshing grid." & ex.Message, MsgBoxStyle.Critical, Me.Text)
                     End Try
 
                     Dim GridViewDataSource As DataView
@@ -147,8 +147,11 @@ Partial Public Class Form1
 
         Dim dgvr As DataGridViewRow = DataGridViewScripts.Rows(e.RowIndex)
 
-        ' A cell holding Nothing compares as 0, so it takes the Else colour.
-        If dgvr.Cells("PRIORITY").Value = 1 Then
+        ' A cell holding Nothing compares as 0, so it takes the Else colour. DBNull, which cannot be
+        ' compared, gets that colour first.
+        If IsDBNull(dgvr.Cells("PRIORITY").Value) Then
+            dgvr.Cells("PRIORITY").Style.BackColor = Color.MediumSeaGreen
+        ElseIf dgvr.Cells("PRIORITY").Value = 1 Then
             dgvr.Cells("PRIORITY").Style.BackColor = Color.MistyRose
         ElseIf dgvr.Cells("PRIORITY").Value = 2 Then
             dgvr.Cells("PRIORITY").Style.BackColor = Color.LemonChiffon

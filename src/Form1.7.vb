@@ -330,7 +330,8 @@ Partial Public Class Form1
             ' PERCENT_COMPLETE is stored as a fraction, so 0.25 shows as 25.
             _scriptWorkForm.scriptWorkPercOfCompletion.Value = Me.DataGridViewScripts("PERCENT_COMPLETE", iRowIndex).Value * 100
             _scriptWorkForm.tbScriptWorkDescription.Text = Me.DataGridViewScripts("DESCRIPTION", iRowIndex).Value
-            _scriptWorkForm.scriptWorkPriority.Value = Me.DataGridViewScripts("PRIORITY", iRowIndex).Value
+            ' An item without a priority shows the lowest one, whose colour it has in the grid.
+            _scriptWorkForm.scriptWorkPriority.Value = If(IsDBNull(Me.DataGridViewScripts("PRIORITY", iRowIndex).Value), _scriptWorkForm.scriptWorkPriority.Maximum, Me.DataGridViewScripts("PRIORITY", iRowIndex).Value)
             _scriptWorkForm.scriptWorkLink.Tag = Me.DataGridViewScripts("LINK", iRowIndex).Value
             _scriptWorkForm.txScriptWorkLastChangeDate.Text = Date.Now.ToString(_dateFormat & " " & _timeFormat, CultureInfo.InvariantCulture)
             If IsDBNull(Me.DataGridViewScripts("RELATED_DB_OBJECT", iRowIndex).Value) Then

@@ -119,6 +119,15 @@ Public Class WorklistTests
             Assert.Equal({"A", "B", "E", "D", "C"}, Column(grid, "DESCRIPTION"))
             grid.Refresh()
             Assert.Equal({Color.LemonChiffon, Color.MistyRose, Color.MediumSeaGreen, Color.MistyRose, Color.LemonChiffon}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("PRIORITY").Style.BackColor))
+            ' An item without a priority takes the last colour and opens with the lowest priority.
+            h.Query(Repo, "INSERT INTO DBMAN_WORKLIST (WORK_ID, PROJECT_ID, DESCRIPTION, CONTRIBUTOR_ID, PROJECT_MODULE_ID, WORK_TYPE_ID) VALUES (7, 1, 'G', 1, 1, 1)")
+            main.btnRefreshScriptWorkGrid.PerformClick()
+            grid.Refresh()
+            Assert.Equal(Color.MediumSeaGreen, grid.Rows(0).Cells("PRIORITY").Style.BackColor)
+            Dim priority As Decimal
+            OnWorkItem(h, Sub(d) priority = d.scriptWorkPriority.Value)
+            ProgramHarness.DoubleClickCell(grid, "DESCRIPTION", 0)
+            Assert.Equal(5D, priority)
         End Using
     End Sub
 
