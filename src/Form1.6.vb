@@ -12,6 +12,8 @@ Imports Oracle.ManagedDataAccess.Client
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    Private ReadOnly _testGridFont As New Font("Arial", 8, FontStyle.Regular)
+
     ''' <summary>
     ''' Runs on every change of rbProcedureTester, both when it becomes checked and when it becomes
     ''' unchecked. Only access level 1 reaches either branch.
@@ -154,7 +156,11 @@ Partial Public Class Form1
 
 
                     ' Adding the relation also adds constraints by default, so every TEST_ID in
-                    ' Table2 must exist in Table1.
+                    ' Table2 must exist in Table1. Arguments of tests that the row limit left out
+                    ' of Table1 are removed from Table2 (not deleted, so the database keeps them).
+                    For Each arg As DataRow In _sourceDataSet.Tables("Table2").Select().Where(Function(a) Not _sourceDataSet.Tables("Table1").Rows.Cast(Of DataRow).Any(Function(t) t("TEST_ID") = a("TEST_ID")))
+                        _sourceDataSet.Tables("Table2").Rows.Remove(arg)
+                    Next
                     Dim cParent As DataColumn = _sourceDataSet.Tables("Table1").Columns("TEST_ID")
                     Dim cChild As DataColumn = _sourceDataSet.Tables("Table2").Columns("TEST_ID")
                     Dim pcRelation As DataRelation = New DataRelation("TestID", cParent, cChild)
@@ -178,8 +184,8 @@ Partial Public Class Form1
                     'ASSOCIate the child data grid with datasource relationship ChildBindingSource
                     sDataGridTestConfigChild.DataSource = ChildBindingSource
 
-                    sDataGridTestConfig.Font = New Font("Arial", 8, FontStyle.Regular)
-                    sDataGridTestConfigChild.Font = New Font("Arial", 8, FontStyle.Regular)
+                    sDataGridTestConfig.Font = _testGridFont
+                    sDataGridTestConfigChild.Font = _testGridFont
 
                     sDataGridTestConfig.RowsDefaultCellStyle.BackColor = System.Drawing.Color.White
                     sDataGridTestConfig.AlternatingRowsDefaultCellStyle.BackColor = System.Drawing.Color.FloralWhite
@@ -243,9 +249,10 @@ Partial Public Class Form1
                 MsgBox("Error while refreshing tests: " + ex.Message, MsgBoxStyle.Critical, Text)
             End Try
 
-        Else
+        ElseIf rbProcedureTester.Checked Then
             MsgBox("You don't have privilege to use this module", MsgBoxStyle.Information)
-            ' Clicking rbDatabase unchecks rbProcedureTester, which raises this handler again.
+            ' Clicking rbDatabase unchecks rbProcedureTester, which raises this handler again. Unchecked,
+            ' it shows nothing.
             rbDatabase.PerformClick()
             Exit Sub
         End If

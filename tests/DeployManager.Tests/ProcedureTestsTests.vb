@@ -133,6 +133,21 @@ Public Class ProcedureTestsTests
     End Sub
 
     <Fact>
+    Public Sub TesterLoadsWhenTheTrialLimitLeavesTestsWithArgumentsOut()
+        Using h As New ProgramHarness
+            Dim main As Form1 = Start(h)
+            For i = 1 To 20
+                h.Query(Repo, "INSERT INTO DBMAN_PROC_TEST_CONFIG (TEST_ID, ENVIRONMENT_ID, OWNER, OBJECT_NAME, PACKAGE_NAME) VALUES (:1, 1, 'APP', 'P_STAT', 'PKG_T')", i)
+                h.Query(Repo, "INSERT INTO DBMAN_PROC_ARG_DEFINITION (TEST_ID, ARGUMENT_NAME, POSITION) VALUES (:1, 'P_STATUS', 1)", i)
+            Next
+            main.rbProcedureTester.Checked = True
+            Assert.DoesNotContain(h.Messages, Function(m) m.StartsWith("Error"))
+            Assert.Equal(19, main.sDataGridTestConfig.Rows.Count)
+            Assert.Equal(1, main.sDataGridTestConfigChild.Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CallShapesStoreStatusRowCountAndErrors()
         Using h As New ProgramHarness
             Dim main As Form1 = Start(h)
