@@ -132,7 +132,7 @@ Partial Public Class Form1
                             cmdDbDep.Connection = conDbdep
                             cmdDbDep.CommandText = deployEnvironmentSelect
                             cmdDbDep.CommandType = CommandType.Text
-                            cmdDbDep.Parameters.Add(":PROJECT_ID", OracleDbType.Clob).Direction = ParameterDirection.Input
+                            cmdDbDep.Parameters.Add(":PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
                             cmdDbDep.Parameters(":PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
                             cmdDbDep.Parameters.Add(":ENVIRONMENT_TYPE", OracleDbType.Int16).Direction = ParameterDirection.Input
                             cmdDbDep.Parameters(":ENVIRONMENT_TYPE").Value = deployEnvironmentId
