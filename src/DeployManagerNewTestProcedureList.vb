@@ -159,7 +159,7 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
             sDataGridCreateTestProcedures.Refresh()
             Me.Refresh()
 
-            If sTestPackages.Tables(0).Rows.Count = 1 Then
+            If sDataTable.Rows.Count = 1 Then
                 sDataGridCreateTestProcedures.CurrentCell = sDataGridCreateTestProcedures.Rows(0).Cells(0)
                 sDataGridCreateTestProcedures.Rows(0).Selected = True
             End If
@@ -198,23 +198,19 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
                 sUpdateCmd.CommandText = "select SEQ_DBMAN_PROC_TEST_CONFIG.NEXTVAL as VTESTID from dual "
 
-                With sUpdateCmd.Parameters
-
-                    .Add("VWORKID", OracleDbType.Int64).Direction = ParameterDirection.Output
-
-                End With
-
                 Try
                     sTEST_ID = Convert.ToInt64(sUpdateCmd.ExecuteScalar.ToString)
 
                 Catch ex As Exception
 
                     MsgBox("Getting sequence value failed with error: " & ex.Message, MsgBoxStyle.Critical, Me.Text)
+                    Me.Close()
+                    Exit Sub
 
                 End Try
 
 
-                ' Removes the sequence query's parameter so it is not bound to the INSERT.
+                ' The INSERT below binds only the parameters it adds itself.
                 sUpdateCmd.Parameters.Clear()
 
                 ' The configuration row and all its argument rows are committed together, or none
