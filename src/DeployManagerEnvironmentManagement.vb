@@ -88,10 +88,10 @@ Public Class DeployManagerEnvironmentManagement
         ' "=" is kept.
         Dim reg_expression_tns As String = "[\s]*[^\(][a-zA-Z0-9_.]+[\s]*=[\s]*\([\s]*DESCRIPTION"
         GetTNSNAMESORAFilePath()
-        If strTNSNAMESORAFilePath.Equals("") Then
+        If strTNSNAMESORAFilePath.Equals("") OrElse Not System.IO.File.Exists(strTNSNAMESORAFilePath) Then
             DeployManagerService.Log("LoadTNSNames TNS_ADMIN environment variable", logWriter)
-            ' TNS_ADMIN is consulted only when no Oracle home path was found. If the variable is
-            ' unset, the path stays Nothing and the message below is shown.
+            ' TNS_ADMIN is consulted when no names file was found under an Oracle home. If the
+            ' variable is unset, the path stays Nothing and the message below is shown.
             strTNSNAMESORAFilePath = System.Environment.GetEnvironmentVariable("TNS_ADMIN")
             If Not IsNothing(strTNSNAMESORAFilePath) Then
                 strTNSNAMESORAFilePath = IO.Path.Combine(strTNSNAMESORAFilePath, "tnsnames.ora")
