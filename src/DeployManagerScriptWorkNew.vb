@@ -44,6 +44,7 @@ Public Class DeployManagerScriptWorkNew
                 myState = CheckState.Checked
                 btScriptWorkRemoveSelected.Visible = True
             End If
+            DeployScriptAssociatedCheckedList.SetItemCheckState(iIndex, myState)
         End If
     End Sub
 
@@ -144,6 +145,7 @@ Public Class DeployManagerScriptWorkNew
             DeployScriptAssociatedCheckedList.Items.Clear()
             scriptWorkPercOfCompletion.Value = 0
         Catch ex As Exception
+            DBConnDeployScriptEnvironmentNew.Close()
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         End Try
     End Sub
@@ -176,6 +178,7 @@ Public Class DeployManagerScriptWorkNew
                 DBConnDeployScriptEnvironmentNew.Close()
                 Form1.fnDataGridWorklist_Refresh()
             Catch ex As Exception
+                DBConnDeployScriptEnvironmentNew.Close()
                 MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
             End Try
         End If

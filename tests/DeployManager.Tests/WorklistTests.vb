@@ -100,6 +100,31 @@ Public Class WorklistTests
     End Sub
 
     <Fact>
+    Public Sub SaveThatFailsLeavesTheDialogReadyForTheNextItem()
+        Using h As New ProgramHarness
+            Dim main As Form1 = h.StartProgram()
+            main.rbScripts.Checked = True
+            ' An item stored without the sequence holds the id the sequence gives next, so saving a new item fails.
+            h.Query(Repo, "INSERT INTO DBMAN_WORKLIST (WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION) VALUES (1, 1, 1, 1, 1, 3, 0, 'Imported')")
+            main.fnDataGridWorklist_Refresh()
+            OnWorkItem(h, Sub(d)
+                              d.tbScriptWorkDescription.Text = "Fix login"
+                              d.btnDeployScriptSave.PerformClick()
+                          End Sub)
+            main.btnNewScriptWork.PerformClick()
+            Assert.Contains(h.Messages, Function(m) m.StartsWith("ORA-00001"))
+            ' The same dialog then saves an edit of the stored item (and is closed should that fail too).
+            OnWorkItem(h, Sub(d)
+                              d.tbScriptWorkDescription.Text = "Imported v2"
+                              d.btnDeployScriptSave.PerformClick()
+                              d.btnDeployScriptClose.PerformClick()
+                          End Sub)
+            ProgramHarness.DoubleClickCell(main.DataGridViewScripts, "DESCRIPTION", 0)
+            Assert.Equal("Imported v2", h.Query(Repo, "SELECT DESCRIPTION FROM DBMAN_WORKLIST").Rows(0)(0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GridRefreshShowsStatusesSortedWithPriorityColoursAndProgress()
         Using h As New ProgramHarness
             Dim main As Form1 = StartWithItems(h)
