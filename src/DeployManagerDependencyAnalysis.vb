@@ -102,12 +102,12 @@ Public Class DeployManagerDependencyAnalysis
     Private Sub sDataGrid2_RowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs) Handles sDataGridDependencyComparison.RowPrePaint
         Dim row As DataGridViewRow = sDataGridDependencyComparison.Rows(e.RowIndex)
         ' Only the exact text "INVALID" is highlighted in the source column.
-        row.Cells("SOURCE_STATUS").Style.BackColor = IIf(sDataGridDependencyComparison.Rows(e.RowIndex).Cells("SOURCE_STATUS").Value = "INVALID", Color.MistyRose, Nothing)
+        row.Cells("SOURCE_STATUS").Style.BackColor = IIf(sDataGridDependencyComparison.Rows(e.RowIndex).Cells("SOURCE_STATUS").Value.ToString = "INVALID", Color.MistyRose, Nothing)
 
 
         ' An empty or one-character target status marks an object missing from the target, so it
         ' is highlighted like INVALID.
-        row.Cells("TARGET_STATUS").Style.BackColor = IIf(sDataGridDependencyComparison.Rows(e.RowIndex).Cells("TARGET_STATUS").Value.ToString.Length < 2 Or sDataGridDependencyComparison.Rows(e.RowIndex).Cells("TARGET_STATUS").Value = "INVALID", Color.MistyRose, Nothing)
+        row.Cells("TARGET_STATUS").Style.BackColor = IIf(sDataGridDependencyComparison.Rows(e.RowIndex).Cells("TARGET_STATUS").Value.ToString.Length < 2 OrElse sDataGridDependencyComparison.Rows(e.RowIndex).Cells("TARGET_STATUS").Value = "INVALID", Color.MistyRose, Nothing)
         row = Nothing
     End Sub
 

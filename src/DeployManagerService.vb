@@ -147,8 +147,8 @@ Public Class DeployManagerService
 
                     ' DURATION is non-null only for global temporary tables. SYS$SESSION maps to
                     ' ON COMMIT PRESERVE ROWS and anything else to DELETE ROWS. DATA_LENGTH is
-                    ' appended only to types containing CHAR. rtrim removes the comma after the
-                    ' last column.
+                    ' appended to types containing CHAR and to RAW, precision and scale to NUMBER.
+                    ' rtrim removes the comma after the last column.
                     odaCommand.CommandText = vbCrLf & _
                    "DECLARE TYPE curtype IS REF CURSOR; " & vbCrLf & _
                    "P_REZULTAT  curtype; " & vbCrLf & _
@@ -163,7 +163,7 @@ Public Class DeployManagerService
                    "	t.TABLE_NAME," & vbCrLf & _
                    "	t.DURATION," & vbCrLf & _
                    "	'CREATE' || CASE WHEN DURATION IS NOT NULL THEN ' GLOBAL TEMPORARY' ELSE '' END || ' TABLE ' || t.TABLE_NAME || ' ( ' AS QUERY_PART_I," & vbCrLf & _
-                   "CASE WHEN DURATION IS NOT NULL THEN 'ON COMMIT ' || CASE WHEN t.DURATION = 'SYS$SESSION' THEN 'PRESERVE' ELSE 'DELETE' END || ' ROWS; ' ELSE ';' END AS QUERY_PART_III" & vbCrLf & _
+                   "CASE WHEN DURATION IS NOT NULL THEN 'ON COMMIT ' || CASE WHEN t.DURATION = 'SYS$SESSION' THEN 'PRESERVE' ELSE 'DELETE' END || ' ROWS' ELSE '' END AS QUERY_PART_III" & vbCrLf & _
                    "from" & vbCrLf & _
                    "	all_tables t" & vbCrLf & _
                    "WHERE" & vbCrLf & _
@@ -183,10 +183,12 @@ Public Class DeployManagerService
                    "			c.COLUMN_NAME," & vbCrLf & _
                    "			c.DATA_TYPE," & vbCrLf & _
                    "			c.DATA_LENGTH," & vbCrLf & _
+                   "			c.DATA_PRECISION," & vbCrLf & _
+                   "			c.DATA_SCALE," & vbCrLf & _
                    "			c.DATA_DEFAULT," & vbCrLf & _
                    "			c.NULLABLE" & vbCrLf & _
                    "		from" & vbCrLf & _
-                   "			all_tab_cols c " & vbCrLf & _
+                   "			all_tab_columns c " & vbCrLf & _
                    "		WHERE" & vbCrLf & _
                    "			c.TABLE_NAME = t.TABLE_NAME and c.owner = t.OWNER" & vbCrLf & _
                    "		ORDER BY " & vbCrLf & _
@@ -195,7 +197,7 @@ Public Class DeployManagerService
                    "	)" & vbCrLf & _
                    "	LOOP" & vbCrLf & _
                    "vquery:= vquery || '" & vbCrLf & _
-                   "    ' || c.COLUMN_NAME || ' ' || c.DATA_TYPE || case when c.DATA_TYPE like '%CHAR%' then '(' || c.DATA_LENGTH || ')' END " & vbCrLf & _
+                   "    ' || c.COLUMN_NAME || ' ' || c.DATA_TYPE || case when c.DATA_TYPE like '%CHAR%' or c.DATA_TYPE = 'RAW' then '(' || c.DATA_LENGTH || ')' when c.DATA_TYPE = 'NUMBER' and c.DATA_SCALE is not null then '(' || NVL(TO_CHAR(c.DATA_PRECISION), '*') || ',' || c.DATA_SCALE || ')' END " & vbCrLf & _
                    "|| case when c.DATA_DEFAULT is not null then ' DEFAULT ' || c.DATA_DEFAULT else '' end || ' '  || case when c.NULLABLE = 'N' then 'NOT NULL' else '' end" & vbCrLf & _
                    "|| ',' ;" & vbCrLf & _
                    "	  " & vbCrLf & _
@@ -216,7 +218,7 @@ Public Class DeployManagerService
                    "	" & vbCrLf & _
                    "	" & vbCrLf & _
                    "select" & vbCrLf & _
-                   "	'TABLE' AS TYPE, c.TABLE_NAME AS NAME, 'ALTER TABLE ' || c.TABLE_NAME || ' ADD CONSTRAINT ' || c.CONSTRAINT_NAME || ' PRIMARY KEY (' || c.TEXT || ');' AS TEXT, " & vbCrLf & _
+                   "	'TABLE' AS TYPE, c.TABLE_NAME AS NAME, 'ALTER TABLE ' || c.TABLE_NAME || ' ADD CONSTRAINT ' || c.CONSTRAINT_NAME || ' PRIMARY KEY (' || c.TEXT || ')' AS TEXT, " & vbCrLf & _
                    "	1 AS LINE, 2 AS ROWN, 1 AS ROWNDESC	  " & vbCrLf & _
                    "FROM" & vbCrLf & _
                    "(" & vbCrLf & _
@@ -279,8 +281,8 @@ Public Class DeployManagerService
     Public Shared Function fnFormatSQLOrWriteToFile(ByVal sTable As DataTable, ByVal sFilename As String)
 
         Dim sTableReturn As New DataTable
-        ' Encoding.ASCII writes any non-ASCII character in the source as "?".
-        Dim encoding = System.Text.Encoding.ASCII()
+        ' UTF-8 without a byte order mark keeps every character of the source.
+        Dim encoding = New System.Text.UTF8Encoding(False)
 
         ' With a file name, the rows are written to that file, overwriting it, and the function
         ' returns Nothing. Without one, they are returned as a new ID/TEXT table.

@@ -7,6 +7,7 @@ Public Class ComparisonDependencyTests
 
     Private Const Dev As String = "Data Source=DEV;User ID=APP;Password=app"
     Private Const Test As String = "Data Source=TEST;User ID=APP;Password=app"
+    Private Const Prod As String = "Data Source=PROD;User ID=APP;Password=app"
 
     ' DEV: a package that reads a table and calls a procedure, an invalid procedure and a view changed
     ' after its TEST deployment; TEST: the table, the package (deployed after DEV's) and the old view.
@@ -15,7 +16,7 @@ Public Class ComparisonDependencyTests
         h.AddEnvironment(1, "DEV", 1)
         h.AddEnvironment(2, "TEST", 2)
         For Each db In {Dev, Test}
-            h.Query(db, "CREATE TABLE ORDERS (ID NUMBER PRIMARY KEY, AMOUNT NUMBER)")
+            h.Query(db, "CREATE TABLE ORDERS (ID NUMBER(10) CONSTRAINT ORDERS_PK PRIMARY KEY, AMOUNT NUMBER(12,2), TOKEN RAW(16))")
             h.Query(db, "CREATE OR REPLACE VIEW V_ORDERS AS SELECT ID FROM ORDERS")
         Next
         h.Query(Dev, "CREATE OR REPLACE PROCEDURE LOG_ORDER(p_id NUMBER) IS BEGIN UPDATE ORDERS SET AMOUNT = 0 WHERE ID = p_id; END;")
@@ -85,12 +86,27 @@ Public Class ComparisonDependencyTests
                          grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
             Assert.Equal({"DEV", "TEST"}, {grid.Columns("SOURCE_STATUS").HeaderText, grid.Columns("TARGET_STATUS").HeaderText})
 
+            ' Status cells the user clears hold database nulls: the missing target is marked, the source is not.
+            grid("SOURCE_STATUS", 1).Value = DBNull.Value
+            grid("TARGET_STATUS", 1).Value = DBNull.Value
+            grid.Refresh()
+            Assert.Equal({Color.Empty, Color.MistyRose}, {grid("SOURCE_STATUS", 1).Style.BackColor, grid("TARGET_STATUS", 1).Style.BackColor})
+
             ProgramHarness.DoubleClickCell(grid, grid.Columns(2).Name, 1)
             Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER(p_id NUMBER)", window.TextArea.Text)
             ' A non-writer gets the read-only message and the editor keeps its text.
             window.sDataProjectContributorIsWriter = 0
             ProgramHarness.DoubleClickCell(grid, grid.Columns(2).Name, 2)
             Assert.StartsWith("CREATE OR REPLACE PROCEDURE LOG_ORDER", window.TextArea.Text)
+
+            ' The table's DDL, run as the program runs a script (each statement before a "/" line), makes the same columns.
+            window.sDataProjectContributorIsWriter = 1
+            ProgramHarness.DoubleClickCell(grid, grid.Columns(2).Name, 2)
+            For Each statement In window.TextArea.Text.Split({vbLf & "/" & vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                h.Query(Prod, "begin execute immediate :1; end;", statement)
+            Next
+            Dim columns = Function(db As String) h.Query(db, "SELECT COLUMN_NAME, DATA_TYPE, DATA_LENGTH, DATA_PRECISION, DATA_SCALE, NULLABLE FROM ALL_TAB_COLS WHERE TABLE_NAME = 'ORDERS' ORDER BY COLUMN_ID").Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)).ToArray()
+            Assert.Equal(columns(Dev), columns(Prod))
         End Using
     End Sub
 

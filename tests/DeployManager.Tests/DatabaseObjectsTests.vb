@@ -152,7 +152,9 @@ Public Class DatabaseObjectsTests
     <Fact>
     Public Sub FetchAddsRelatedObjectSourceFileToWorkItemScripts()
         Using h As New ProgramHarness
-            Dim main = Start(h, ProcB, PkgA, PkgABody)
+            ' A non-ASCII character in the source reaches the file as it is.
+            Dim body = PkgABody.Replace("P1 IS", "P1 IS -- caf" & ChrW(233))
+            Dim main = Start(h, ProcB, PkgA, body)
             AddWorkItem(h, main, DBNull.Value)
             h.OnDialog(Of DeployManagerScriptWorkNew)(Sub(d)
                                                           ProgramHarness.Click(d.btScriptWorkDBObject2Script)
@@ -161,7 +163,7 @@ Public Class DatabaseObjectsTests
             ProgramHarness.DoubleClickCell(main.DataGridViewScripts, "DESCRIPTION", 0)
             Dim scripts = Rows(h, Repo, "SELECT ASSOCIATED_SCRIPTS FROM DBMAN_WORKLIST WHERE WORK_ID = 7")
             Assert.Matches("PKG_A_\d{8}_\d{6}_DEV\.sql$", scripts)
-            Assert.StartsWith(String.Join(vbLf & "/" & vbLf & vbLf & vbLf, {PkgA, PkgABody}).Replace("  ", ""), File.ReadAllText(scripts))
+            Assert.StartsWith(String.Join(vbLf & "/" & vbLf & vbLf & vbLf, {PkgA, body}).Replace("  ", ""), File.ReadAllText(scripts))
         End Using
     End Sub
 
