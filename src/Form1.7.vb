@@ -177,7 +177,7 @@ Partial Public Class Form1
                             'Deploy script
                             Dim filestring As String
                             For fileCount As Integer = 0 To values.Length - 1
-                                filestring = File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.ASCII)
+                                filestring = File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.UTF8)
                                 ' Writes the live source of the related object to
                                 ' TMP_CURRENT_OBJECT_CODE.sql in the contributor folder. The
                                 ' compare tool then shows it beside the script file.
@@ -220,8 +220,7 @@ Partial Public Class Form1
                                 ' ends in LF or CRLF, so each PL/SQL block or statement runs on
                                 ' its own. For example "CREATE ... END;\r\n/\r\nGRANT
                                 ' ...\r\n/\r\n" gives two statements and a trailing empty piece.
-                                ' Encoding.ASCII reads any non-ASCII byte as "?".
-                                Dim variable() As String = System.Text.RegularExpressions.Regex.Split(File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.ASCII), "" & vbLf & "/" & vbLf & "|" & vbCrLf & "/" & vbCrLf)
+                                Dim variable() As String = System.Text.RegularExpressions.Regex.Split(File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.UTF8), "" & vbLf & "/" & vbLf & "|" & vbCrLf & "/" & vbCrLf)
                                 For queryCount As Integer = 0 To variable.Length - 1
                                     If Regex.Match(variable(queryCount), "\w").Success Then
                                         cmdDBApply.Parameters.Clear()

@@ -166,14 +166,15 @@ Public Class DatabaseObjectsTests
     Public Sub DateCellDeploysWorkItemScriptsOrArchivesThem()
         Using h As New ProgramHarness
             Dim main = Start(h)
-            ' CRLF lines: only a line holding just "/" ends a statement ("4 / 2" stays in the view).
+            ' CRLF lines: only a line holding just "/" ends a statement ("4 / 2" stays in the view); a non-ASCII character arrives as written.
             Dim script = h.Root & "/w1.sql"
-            File.WriteAllText(script, String.Join(vbLf & "/" & vbLf, {ProcB, PkgA, PkgABody, ViewC, ""}).Replace(vbLf, vbCrLf))
+            File.WriteAllText(script, String.Join(vbLf & "/" & vbLf, {ProcB, PkgA, PkgABody.Replace("P1 IS", "P1 IS -- caf" & ChrW(233)), ViewC, ""}).Replace(vbLf, vbCrLf))
             AddWorkItem(h, main, script)
             ProgramHarness.DoubleClickCell(main.DataGridViewScripts, "DATE_DEPLOY_DEV", 0)
             Assert.DoesNotContain(h.Messages, Function(m) m.StartsWith("Query not executed") OrElse m.Contains("remained invalid"))
             Assert.Equal("PKG_A PACKAGE VALID;PKG_A PACKAGE BODY VALID;PROC_B PROCEDURE VALID;V_C VIEW VALID", Rows(h, Dev, "SELECT OBJECT_NAME, OBJECT_TYPE, STATUS FROM ALL_OBJECTS WHERE OWNER = 'APP' ORDER BY 1, 2"))
             Assert.Equal("2", Rows(h, Dev, "SELECT X FROM V_C"))
+            Assert.Equal("1", Rows(h, Dev, "SELECT COUNT(*) FROM ALL_SOURCE WHERE NAME = 'PKG_A' AND TEXT LIKE :1", "%caf" & ChrW(233) & "%"))
             Dim archived = h.Root & "/archive/w1.sql"
             Assert.True(File.Exists(archived))
             Assert.Equal("0.0.1", Rows(h, Repo, "SELECT DEPLOY_VERSION_NUMBER FROM DBMAN_WORKLIST WHERE DATE_DEPLOY_DEV IS NOT NULL"))
