@@ -107,7 +107,7 @@ End;"
 
     Private Sub CompareSelectedObjects(sender As Object, e As EventArgs) Handles btDeployManagerScriptCompare.Click
 
-        If _dataCompareAuthLevel = 1 Or _adminFlag = 1 Then
+        If _isReader = 1 Or _isAdmin = 1 Then
 
             Me.Enabled = False
 
@@ -122,24 +122,24 @@ End;"
                 Dim objectName() = element.FullPath.Split("\")
 
 
-                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _currentObjectName)
+                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _sourceSchemaName)
                 If _dataTable.Rows.Count > 0 Then
 
 
                     ' Each checked object gets its own two files, so the compare tool started for
                     ' one object is not shown the next one's text.
-                    _connectionName = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_SOURCE.sql"
-                    fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
+                    _sourceScriptFile = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_SOURCE.sql"
+                    fnFormatSQLOrWriteToFile(_dataTable, _sourceScriptFile)
 
 
                     _dataTable = fnGetObjectSourceTextFromDB(conTargetConnectionString, objectName(0), objectName(1), _targetSchemaName)
 
-                    _sourceDatabase = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_TARGET.sql"
-                    fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
+                    _targetScriptFile = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_TARGET.sql"
+                    fnFormatSQLOrWriteToFile(_dataTable, _targetScriptFile)
 
                 ' The file paths and the /dl and /dr labels are wrapped in quotes so that spaces
                 ' survive as single arguments.
-                Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize /dl """ & _currentObjectName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
+                Process.Start(_compareToolPath, """" & _sourceScriptFile & """ """ & _targetScriptFile & """ /s /e /x /wl /maximize /dl """ & _sourceSchemaName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
                 End If
 
             Next
@@ -242,7 +242,7 @@ End;"
     Function fnScriptWorkDBObject2Script() As Tuple(Of String, String, String, String)
 
         ' Tuple order: source environment, file repository, source connection string, object name.
-        Return (New Tuple(Of String, String, String, String)(cbDeployManagerSourceDatabaseEnvironment.Text, sDataProjectContributorFileRepo, conSourceConnectionString, _currentObjectName))
+        Return (New Tuple(Of String, String, String, String)(cbDeployManagerSourceDatabaseEnvironment.Text, sDataProjectContributorFileRepo, conSourceConnectionString, _sourceSchemaName))
 
     End Function
 

@@ -11,26 +11,26 @@ Partial Public Class Form1
 
     Private _appName As String = "Deploy Manager for Oracle"
     Private _appVersion As String = "1.2"
-    Private _sourceDataSet As New DataSet
+    Private _testDataSet As New DataSet
 
     Public conSource As New OracleConnection
     Private _targetConnection As New OracleConnection
     Private _databaseConnection As New OracleConnection
 
-    Private _busyFlag As Object = True
+    Private _fillingTargetEnvironments As Object = True
     Private _falseFlag As Object = False
 
     Private _scriptWorkForm As New DeployManagerScriptWorkNew
     Private _loadingForm As New LoadingScreen
     Private _encryptor As New Encrypt
 
-    Private _selectedIndex As Integer = -1
+    Private _selectedProjectId As Integer = -1
     Private _configStore As Object = New mycfg()
     ''' <summary>
     ''' Field initializers run in declaration order, so _configStore must stay declared above this
     ''' line; the call is late-bound through Object and runs before InitializeComponent.
     ''' </summary>
-    Private _checkedFlags As List(Of String) = _configStore.ReadList("DDL_OBJECTS_INCLUDED")
+    Private _objectTypesIncluded As List(Of String) = _configStore.ReadList("DDL_OBJECTS_INCLUDED")
     Private _blinkCount As Short = 0
 
 #End Region

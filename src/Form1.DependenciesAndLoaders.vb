@@ -10,7 +10,7 @@ Partial Public Class Form1
     ' One window per checked object; type nodes are skipped.
     Private Sub RunDependencyAnalysis(sender As Object, e As EventArgs) Handles btDependencyManagerDatabase.Click
         For Each node As TreeNode In GetCheckedNodes(TreeViewDatabase)
-            If Not IsNothing(node.Parent) Then DependencyAnalysis(_currentObjectName, node.Parent.Text, node.Text)
+            If Not IsNothing(node.Parent) Then DependencyAnalysis(_sourceSchemaName, node.Parent.Text, node.Text)
         Next
     End Sub
 
@@ -114,10 +114,10 @@ Partial Public Class Form1
                                 OracleCommand.Parameters.Add("ENVIRONMENT_TYPE", OracleDbType.Int16).Value = row("ENVIRONMENT_TYPE")
                                 OracleCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = rowToCheckOnTarget("TYPE")
                                 OracleCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = rowToCheckOnTarget("NAME")
-                                ' When the dependency's owner equals _currentObjectName and differs from
+                                ' When the dependency's owner equals _sourceSchemaName and differs from
                                 ' _targetSchemaName, the object is looked up under
                                 ' _targetSchemaName on the target.
-                                OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _currentObjectName) AndAlso _currentObjectName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
+                                OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _sourceSchemaName) AndAlso _sourceSchemaName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
                                 Using dbAdapter = New OracleDataAdapter(OracleCommand)
                                     Try
                                         Dim firstTargetRow As Integer = dt.Tables(0).Rows.Count
@@ -149,7 +149,7 @@ Partial Public Class Form1
         dependencyForm.txObjectToAnalyze.Text = objectTypeToSearch & "   " & ownerToSearch & "." & objectNameToSearch
         dependencyForm.conSourceConnectionString = conSourceConnectionString
         dependencyForm.conTargetConnectionString = conTargetConnectionString
-        dependencyForm.sDataProjectContributorIsWriter = _deployRoleLevel
+        dependencyForm.sDataProjectContributorIsWriter = _isWriter
 
         dependencyForm.sDataGridDependencyComparison.ScrollBars = ScrollBars.Both
         dependencyForm.sDataGridDependencyComparison.Enabled = True

@@ -111,11 +111,11 @@ Partial Public Class Form1
             ' Restores the checkbox states. This needs at least five list items and five flags,
             ' and only the exact string "True" checks a box.
             Invoke(New MethodInvoker(Sub()
-            lvList.Items.Item(0).Checked = IIf(_checkedFlags(0) = "True", True, False)
-            lvList.Items.Item(1).Checked = IIf(_checkedFlags(1) = "True", True, False)
-            lvList.Items.Item(2).Checked = IIf(_checkedFlags(2) = "True", True, False)
-            lvList.Items.Item(3).Checked = IIf(_checkedFlags(3) = "True", True, False)
-            lvList.Items.Item(4).Checked = IIf(_checkedFlags(4) = "True", True, False)
+            lvList.Items.Item(0).Checked = IIf(_objectTypesIncluded(0) = "True", True, False)
+            lvList.Items.Item(1).Checked = IIf(_objectTypesIncluded(1) = "True", True, False)
+            lvList.Items.Item(2).Checked = IIf(_objectTypesIncluded(2) = "True", True, False)
+            lvList.Items.Item(3).Checked = IIf(_objectTypesIncluded(3) = "True", True, False)
+            lvList.Items.Item(4).Checked = IIf(_objectTypesIncluded(4) = "True", True, False)
 
             ' These are re-enabled in OnObjectsLoadCompleted.
             cbDeployManagerProject.Enabled = False

@@ -20,9 +20,9 @@ Partial Public Class Form1
         If Not IsNothing(TreeViewDatabase.ImageList) Then TreeViewDatabase.ImageList.Dispose()
         TreeViewDatabase.ImageList = imlList
 
-        ' Exits only after the tree is already cleared, so a call made while _busyFlag is True
+        ' Exits only after the tree is already cleared, so a call made while _fillingTargetEnvironments is True
         ' leaves the tree empty.
-        If _busyFlag = True Then
+        If _fillingTargetEnvironments = True Then
             Exit Sub
         End If
 
@@ -37,7 +37,7 @@ Partial Public Class Form1
                     ' that some row matched.
                     If cbDeployManagerSourceDatabaseEnvironment.SelectedValue = row("ENVIRONMENT_ID") Then
                         sDataSourceEnvironmentConnString = row("ENVIRONMENT_CONNECTION_STRING") + ";User ID=" + row("ENVIRONMENT_USER") + ";Password=" + _encryptor.decrypt(row("ENVIRONMENT_PASSWORD")) + ";"
-                        _currentObjectName = row("SCHEMA_NAME")
+                        _sourceSchemaName = row("SCHEMA_NAME")
                         iCount = 1
                     End If
                 Next
@@ -55,7 +55,7 @@ Partial Public Class Form1
 
                         ' ODP.NET binds by position unless BindByName is set, so "@OWNER" fills :x
                         ' regardless of its name.
-                        ocmd1.Parameters.Add("@OWNER", OracleDbType.Char).Value = _currentObjectName
+                        ocmd1.Parameters.Add("@OWNER", OracleDbType.Char).Value = _sourceSchemaName
                         Dim dadapterProj1 = New OracleDataAdapter(ocmd1)
                         Using (dadapterProj1)
                             Using dset1 As New DataSet
@@ -93,28 +93,28 @@ Partial Public Class Form1
                 End If
             End Using
 
-            _busyFlag = True
-            If Not IsNothing(_environmentsTable) Then _environmentsTable.Dispose()
-            _environmentsTable = New System.Data.DataTable
+            _fillingTargetEnvironments = True
+            If Not IsNothing(_targetEnvironmentsTable) Then _targetEnvironmentsTable.Dispose()
+            _targetEnvironmentsTable = New System.Data.DataTable
             ' Clone copies only the columns. The loop below adds every environment except the
             ' selected source, so the source can never be picked as the target.
-            _environmentsTable = _environmentTable.Clone()
+            _targetEnvironmentsTable = _environmentTable.Clone()
 
             'Loop source dataGridTarget and filter environment from datagrid
             For i As Integer = 0 To (_environmentTable.Rows.Count - 1)
                 If cbDeployManagerSourceDatabaseEnvironment.SelectedValue = _environmentTable.Rows(i)("ENVIRONMENT_ID") Then
 
                 Else
-                    _environmentsTable.ImportRow(_environmentTable.Rows(i))
+                    _targetEnvironmentsTable.ImportRow(_environmentTable.Rows(i))
                 End If
             Next
 
             'Load target dataGridTarget into combobox
             cbDeployManagerTargetDatabaseEnvironment.DataSource = Nothing
-            cbDeployManagerTargetDatabaseEnvironment.DataSource = _environmentsTable
+            cbDeployManagerTargetDatabaseEnvironment.DataSource = _targetEnvironmentsTable
             cbDeployManagerTargetDatabaseEnvironment.ValueMember = "ENVIRONMENT_ID"
             cbDeployManagerTargetDatabaseEnvironment.DisplayMember = "ENVIRONMENT_NAME"
-            _busyFlag = False
+            _fillingTargetEnvironments = False
 
             ' The target handler receives the project combobox as sender.
             OnTargetEnvironmentChanged(cbDeployManagerProject, New System.EventArgs)
@@ -125,7 +125,7 @@ Partial Public Class Form1
 
     Private Sub RefreshProject(sender As System.Object, e As System.EventArgs) Handles imDeployManagerButtonRefresh.Click
         Using pForm As New MyMessageBox
-            _selectedIndex = cbDeployManagerProject.SelectedValue
+            _selectedProjectId = cbDeployManagerProject.SelectedValue
             Me.Enabled = False
             pForm.fnShowMessageNoSleep("Refreshing entire project", 0)
             InitializeMainForm(cbDeployManagerProject, New System.EventArgs)
@@ -133,7 +133,7 @@ Partial Public Class Form1
             Do While loadRunWorker.IsBusy Or loadRunWorkerObjectsComparison.IsBusy
                 Application.DoEvents()
             Loop
-            cbDeployManagerProject.SelectedValue = CDec(_selectedIndex)
+            cbDeployManagerProject.SelectedValue = CDec(_selectedProjectId)
             Me.Enabled = True
         End Using
     End Sub
@@ -191,8 +191,8 @@ Partial Public Class Form1
 
     Private Sub DeployToTarget(sender As System.Object, e As System.EventArgs) Handles btDeployManagerDatabase.Click
         ' Deploying needs either the admin flag or deploy role level 1.
-        If _adminFlag = 1 Or _deployRoleLevel = 1 Then
-            If Not (IsNothing(_targetSchemaName) Or IsNothing(_currentObjectName)) Then
+        If _isAdmin = 1 Or _isWriter = 1 Then
+            If Not (IsNothing(_targetSchemaName) Or IsNothing(_sourceSchemaName)) Then
 
                 ' These buttons are re-enabled at Continue_Sea_1. Every exit path, the GoTo jumps
                 ' included, ends there.
@@ -214,23 +214,23 @@ Partial Public Class Form1
                         Dim words As String() = selectedNode.FullPath.Split("\")
 
                         'Connect to source and get script of selected object
-                        _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conSourceConnectionString, words(0), words(1), _currentObjectName)
+                        _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conSourceConnectionString, words(0), words(1), _sourceSchemaName)
 
                         ' With no source text, the files, the compare and the deployment are
                         ' skipped. The node is still unchecked and a worklist entry is still
                         ' recorded.
                         If _dataTable.Rows.Count > 0 Then
                             'write script to file
-                            _connectionName = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerSourceDatabaseEnvironment.Text & ".sql"
-                            DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
+                            _sourceScriptFile = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerSourceDatabaseEnvironment.Text & ".sql"
+                            DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _sourceScriptFile)
 
                             'Connect to target and get script of selected object & create file
                             _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(conTargetConnectionString, words(0), words(1), _targetSchemaName)
 
-                            _sourceDatabase = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerTargetDatabaseEnvironment.Text & ".sql"
-                            DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _sourceDatabase)
+                            _targetScriptFile = sDataProjectContributorFileRepo & "\" & words(1) & "_" & DateTime.Now.ToString("yyyyMMdd_HHmmss_") & cbDeployManagerTargetDatabaseEnvironment.Text & ".sql"
+                            DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _targetScriptFile)
 
-                            Process.Start(_compareToolPath, """" & _connectionName & """ """ & _sourceDatabase & """ /s /e /x /wl /maximize")
+                            Process.Start(_compareToolPath, """" & _sourceScriptFile & """ """ & _targetScriptFile & """ /s /e /x /wl /maximize")
                             ' Blocks the UI thread for 2 seconds after launching the compare tool
                             ' and before the prompt.
                             System.Threading.Thread.Sleep(2000)
@@ -249,7 +249,7 @@ Partial Public Class Form1
                             ElseIf promptVal = DialogResult.Yes Then
                                 ' Executes the file written from the target connection, as it
                                 ' exists when Yes is pressed.
-                                sScriptCurrent = System.IO.File.ReadAllText(_sourceDatabase, System.Text.Encoding.UTF8)
+                                sScriptCurrent = System.IO.File.ReadAllText(_targetScriptFile, System.Text.Encoding.UTF8)
                                 ' Splits on a "/" alone on its line, in either LF or CRLF form.
                                 ' Example: "...END;\n/\nCREATE ...END;" gives two statements.
                                 Dim lineBreakDelim As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)
@@ -263,12 +263,12 @@ Partial Public Class Form1
                                         ocmd12.Connection = oconnOra
                                         ocmd12.CommandType = CommandType.Text
 
-                                        ' Switches schema only when _filterText differs from the
+                                        ' Switches schema only when _targetEnvironmentUser differs from the
                                         ' target schema. dbms_assert.simple_sql_name rejects
                                         ' anything but a simple identifier before it is
                                         ' concatenated into the DDL. A failure is only shown, and
                                         ' deployment continues in the login schema.
-                                        If String.Compare(_filterText, _targetSchemaName) <> 0 Then
+                                        If String.Compare(_targetEnvironmentUser, _targetSchemaName) <> 0 Then
                                             ocmd12.CommandText = "begin execute immediate 'ALTER SESSION SET CURRENT_SCHEMA = ' || sys.dbms_assert.simple_sql_name(:schemaName); end;"
                                             ocmd12.Parameters.Add("schemaName", OracleDbType.Varchar2).Value = _targetSchemaName
                                             Try
@@ -317,7 +317,7 @@ Partial Public Class Form1
                                         Try
                                             ' Overwrites a file of the same name in the project
                                             ' repo.
-                                            My.Computer.FileSystem.CopyFile(_sourceDatabase, _projectFileRepo & "\" & System.IO.Path.GetFileName(_sourceDatabase), True)
+                                            My.Computer.FileSystem.CopyFile(_targetScriptFile, _projectFileRepo & "\" & System.IO.Path.GetFileName(_targetScriptFile), True)
                                         Catch ex As Exception
                                             MsgBox("Could not copy backup script to project file repo due to error: " & vbCrLf & ex.Message, MsgBoxStyle.Information)
                                         End Try
@@ -334,9 +334,9 @@ Partial Public Class Form1
                         Dim strTargetType, strSourceType As String
                         Dim iDataTargetEnvironmentType As Short
 
-                        ' The target type is read from _environmentsTable and the source type from
+                        ' The target type is read from _targetEnvironmentsTable and the source type from
                         ' _environmentTable. Only types 1, 2 and 3 map to DEV, TEST and PROD.
-                        For Each rowRow In _environmentsTable.Rows
+                        For Each rowRow In _targetEnvironmentsTable.Rows
                             If rowRow("ENVIRONMENT_ID") = cbDeployManagerTargetDatabaseEnvironment.SelectedValue Then
                                 iDataTargetEnvironmentType = rowRow("ENVIRONMENT_TYPE")
                                 Select Case rowRow("ENVIRONMENT_TYPE")

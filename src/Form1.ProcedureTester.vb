@@ -21,7 +21,7 @@ Partial Public Class Form1
     Private Sub RefreshTests(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbProcedureTester.CheckedChanged
 
 
-        If _accessLevel = 1 Then
+        If _isTester = 1 Then
 
             Try
 
@@ -45,8 +45,8 @@ Partial Public Class Form1
 
                     ' A new DataSet each time lets "Table1", "Table2" and the "TestID" relation be
                     ' added again without name clashes.
-                    _sourceDataSet.Dispose()
-                    _sourceDataSet = New DataSet()
+                    _testDataSet.Dispose()
+                    _testDataSet = New DataSet()
 
                     Dim OradbConnection As OracleConnection = New OracleConnection()
                     OradbConnection.ConnectionString = conConnectionString
@@ -60,56 +60,56 @@ Partial Public Class Form1
                     ' shows the message.
                     selectCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16).Value = Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue))
 
-                    _sourceDataAdapter = New OracleDataAdapter(selectCommand)
+                    _testConfigAdapter = New OracleDataAdapter(selectCommand)
                     Dim tab1 As DataTable = New DataTable
 
 
                     Dim UpdateCmd As New OracleCommand("update DBMAN_PROC_TEST_CONFIG Set ENVIRONMENT_ID=:ENVIRONMENT_ID, OWNER=:OWNER, OBJECT_NAME=:OBJECT_NAME, PACKAGE_NAME=:PACKAGE_NAME, PERC_OF_TEST_ARGS=:PERC_OF_TEST_ARGS, OUT_STATUS_ARGUMENT=:OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT=:OUT_CURSOR_ARGUMENT, OUT_CURSOR2_ARGUMENT=:OUT_CURSOR2_ARGUMENT, ABORT_TEST_AFTER_SEC=:ABORT_TEST_AFTER_SEC, NUM_OF_EXECUTION_RUNS=:NUM_OF_EXECUTION_RUNS, TEST_DESCRIPTION=:TEST_DESCRIPTION where TEST_ID=:TEST_ID", OradbConnection)
-                    _sourceDataAdapter.UpdateCommand = UpdateCmd
+                    _testConfigAdapter.UpdateCommand = UpdateCmd
                     ' BindByName makes parameters match by their ":NAME" in the SQL. Without it
                     ' they bind by position, and the Add order here differs from the SQL order.
-                    _sourceDataAdapter.UpdateCommand.BindByName = True
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16, 4, "ENVIRONMENT_ID")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 50, "OWNER")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2, 50, "OBJECT_NAME")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("PACKAGE_NAME", OracleDbType.Varchar2, 250, "PACKAGE_NAME")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("PERC_OF_TEST_ARGS", OracleDbType.Int64, 5, "PERC_OF_TEST_ARGS")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("OUT_STATUS_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_STATUS_ARGUMENT")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("OUT_CURSOR_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR_ARGUMENT")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("OUT_CURSOR2_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR2_ARGUMENT")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("ABORT_TEST_AFTER_SEC", OracleDbType.Int16, 4, "ABORT_TEST_AFTER_SEC")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("NUM_OF_EXECUTION_RUNS", OracleDbType.Int16, 4, "NUM_OF_EXECUTION_RUNS")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("TEST_DESCRIPTION", OracleDbType.Varchar2, 100, "TEST_DESCRIPTION")
-                    _sourceDataAdapter.UpdateCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
+                    _testConfigAdapter.UpdateCommand.BindByName = True
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16, 4, "ENVIRONMENT_ID")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 50, "OWNER")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2, 50, "OBJECT_NAME")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("PACKAGE_NAME", OracleDbType.Varchar2, 250, "PACKAGE_NAME")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("PERC_OF_TEST_ARGS", OracleDbType.Int64, 5, "PERC_OF_TEST_ARGS")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("OUT_STATUS_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_STATUS_ARGUMENT")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("OUT_CURSOR_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR_ARGUMENT")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("OUT_CURSOR2_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR2_ARGUMENT")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("ABORT_TEST_AFTER_SEC", OracleDbType.Int16, 4, "ABORT_TEST_AFTER_SEC")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("NUM_OF_EXECUTION_RUNS", OracleDbType.Int16, 4, "NUM_OF_EXECUTION_RUNS")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("TEST_DESCRIPTION", OracleDbType.Varchar2, 100, "TEST_DESCRIPTION")
+                    _testConfigAdapter.UpdateCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
 
                     ' Deletes by TEST_ID only. The delete does not touch this test's rows in
                     ' DBMAN_PROC_ARG_DEFINITION.
                     Dim DelCmd As New OracleCommand("delete from DBMAN_PROC_TEST_CONFIG where TEST_ID = :TEST_ID", OradbConnection)
-                    _sourceDataAdapter.DeleteCommand = DelCmd
-                    _sourceDataAdapter.DeleteCommand.BindByName = True
-                    _sourceDataAdapter.DeleteCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
+                    _testConfigAdapter.DeleteCommand = DelCmd
+                    _testConfigAdapter.DeleteCommand.BindByName = True
+                    _testConfigAdapter.DeleteCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
 
 
                     ' TEST_ID comes from the sequence, not from the grid row. The new id is not
                     ' read back, so it shows only after the grids are reloaded.
                     Dim InsCmd As New OracleCommand("insert into DBMAN_PROC_TEST_CONFIG (TEST_ID,TEST_DESCRIPTION,ENVIRONMENT_ID,OWNER, OBJECT_NAME, PACKAGE_NAME, PERC_OF_TEST_ARGS, NUM_OF_EXECUTION_RUNS, ABORT_TEST_AFTER_SEC, OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT, OUT_CURSOR2_ARGUMENT) values (SEQ_DBMAN_PROC_TEST_CONFIG.NEXTVAL,:TEST_DESCRIPTION,:ENVIRONMENT_ID,:OWNER, :OBJECT_NAME, :PACKAGE_NAME, :PERC_OF_TEST_ARGS, :NUM_OF_EXECUTION_RUNS, :ABORT_TEST_AFTER_SEC, :OUT_STATUS_ARGUMENT, :OUT_CURSOR_ARGUMENT, :OUT_CURSOR2_ARGUMENT)", OradbConnection)
-                    _sourceDataAdapter.InsertCommand = InsCmd
-                    _sourceDataAdapter.InsertCommand.BindByName = True
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("TEST_DESCRIPTION", OracleDbType.Varchar2, 100, "TEST_DESCRIPTION")
+                    _testConfigAdapter.InsertCommand = InsCmd
+                    _testConfigAdapter.InsertCommand.BindByName = True
+                    _testConfigAdapter.InsertCommand.Parameters.Add("TEST_DESCRIPTION", OracleDbType.Varchar2, 100, "TEST_DESCRIPTION")
                     ' ENVIRONMENT_ID has no source column. Its value is fixed when the grids load,
                     ' so inserted rows go to that environment even if the combo changes later.
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16, 4)
-                    _sourceDataAdapter.InsertCommand.Parameters("ENVIRONMENT_ID").Value = Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue))
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 50, "OWNER")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2, 50, "OBJECT_NAME")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("PACKAGE_NAME", OracleDbType.Varchar2, 250, "PACKAGE_NAME")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("PERC_OF_TEST_ARGS", OracleDbType.Int16, 5, "PERC_OF_TEST_ARGS")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("OUT_STATUS_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_STATUS_ARGUMENT")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("OUT_CURSOR_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR_ARGUMENT")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("OUT_CURSOR2_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR2_ARGUMENT")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("ABORT_TEST_AFTER_SEC", OracleDbType.Int16, 4, "ABORT_TEST_AFTER_SEC")
-                    _sourceDataAdapter.InsertCommand.Parameters.Add("NUM_OF_EXECUTION_RUNS", OracleDbType.Int16, 4, "NUM_OF_EXECUTION_RUNS")
-                    _sourceDataAdapter.Fill(_sourceDataSet, "Table1")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16, 4)
+                    _testConfigAdapter.InsertCommand.Parameters("ENVIRONMENT_ID").Value = Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue))
+                    _testConfigAdapter.InsertCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 50, "OWNER")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2, 50, "OBJECT_NAME")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("PACKAGE_NAME", OracleDbType.Varchar2, 250, "PACKAGE_NAME")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("PERC_OF_TEST_ARGS", OracleDbType.Int16, 5, "PERC_OF_TEST_ARGS")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("OUT_STATUS_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_STATUS_ARGUMENT")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("OUT_CURSOR_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR_ARGUMENT")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("OUT_CURSOR2_ARGUMENT", OracleDbType.Varchar2, 30, "OUT_CURSOR2_ARGUMENT")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("ABORT_TEST_AFTER_SEC", OracleDbType.Int16, 4, "ABORT_TEST_AFTER_SEC")
+                    _testConfigAdapter.InsertCommand.Parameters.Add("NUM_OF_EXECUTION_RUNS", OracleDbType.Int16, 4, "NUM_OF_EXECUTION_RUNS")
+                    _testConfigAdapter.Fill(_testDataSet, "Table1")
 
                     Dim selectCommand2 As New OracleCommand
                     selectCommand2.Connection = OradbConnection
@@ -152,24 +152,24 @@ Partial Public Class Form1
                     _argDefinitionAdapter.DeleteCommand.BindByName = True
                     _argDefinitionAdapter.DeleteCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
                     _argDefinitionAdapter.DeleteCommand.Parameters.Add("ARGUMENT_NAME", OracleDbType.Varchar2, 50, "ARGUMENT_NAME")
-                    _argDefinitionAdapter.Fill(_sourceDataSet, "Table2")
+                    _argDefinitionAdapter.Fill(_testDataSet, "Table2")
 
 
                     ' Adding the relation also adds constraints by default, so every TEST_ID in
                     ' Table2 must exist in Table1. Arguments of tests that the row limit left out
                     ' of Table1 are removed from Table2 (not deleted, so the database keeps them).
-                    For Each arg As DataRow In _sourceDataSet.Tables("Table2").Select().Where(Function(a) Not _sourceDataSet.Tables("Table1").Rows.Cast(Of DataRow).Any(Function(t) t("TEST_ID") = a("TEST_ID")))
-                        _sourceDataSet.Tables("Table2").Rows.Remove(arg)
+                    For Each arg As DataRow In _testDataSet.Tables("Table2").Select().Where(Function(a) Not _testDataSet.Tables("Table1").Rows.Cast(Of DataRow).Any(Function(t) t("TEST_ID") = a("TEST_ID")))
+                        _testDataSet.Tables("Table2").Rows.Remove(arg)
                     Next
-                    Dim cParent As DataColumn = _sourceDataSet.Tables("Table1").Columns("TEST_ID")
-                    Dim cChild As DataColumn = _sourceDataSet.Tables("Table2").Columns("TEST_ID")
+                    Dim cParent As DataColumn = _testDataSet.Tables("Table1").Columns("TEST_ID")
+                    Dim cChild As DataColumn = _testDataSet.Tables("Table2").Columns("TEST_ID")
                     Dim pcRelation As DataRelation = New DataRelation("TestID", cParent, cChild)
-                    _sourceDataSet.Relations.Add(pcRelation)
+                    _testDataSet.Relations.Add(pcRelation)
 
                     Dim ScriptParentBindingSource As New BindingSource
                     Dim ChildBindingSource As New BindingSource
                     'BIND THE FIRST GRID TO THE TABLE DBMAN_PROC_TEST_CONFIG
-                    ScriptParentBindingSource.DataSource = _sourceDataSet
+                    ScriptParentBindingSource.DataSource = _testDataSet
                     ScriptParentBindingSource.DataMember = "Table1"
 
                     'BIND THE SECOND GRID TO THE RELATION 'TestID'

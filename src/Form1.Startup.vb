@@ -73,7 +73,7 @@ Partial Public Class Form1
 
         ' _configStore is late-bound Object. Values convert implicitly to Short, so non-numeric
         ' text or a number above 32767 throws here.
-        _connectionIndex = _configStore.GetValue("PERC_OF_TEST_ARGS")
+        _percentOfTestArgs = _configStore.GetValue("PERC_OF_TEST_ARGS")
         _executionRuns = _configStore.GetValue("NUM_OF_EXECUTION_RUNS")
         _abortTestAfterSec = _configStore.GetValue("ABORT_TEST_AFTER_SEC")
 
@@ -153,7 +153,7 @@ WHERE
 
                 ' Cleared before binding, because the bind below starts the first project switch,
                 ' and that switch sets the flag again.
-                _busyFlag = False
+                _fillingTargetEnvironments = False
 
                 'BindProjects
                 With cbDeployManagerProject
@@ -208,7 +208,7 @@ WHERE
 
     Private Sub OnProjectChanged(sender As System.Object, e As System.EventArgs) Handles cbDeployManagerProject.SelectedIndexChanged
 
-        _busyFlag = True
+        _fillingTargetEnvironments = True
 
         'disable form during loading
         Me.Enabled = False
@@ -225,25 +225,25 @@ WHERE
                     sDataProjectContributorFileRepo = row("PROJECT_CONTRIBUTOR_FILE_REPO")
                     _compareToolPath = row("WIN_MERGE_CMD_PATH")
                     _contributorId = row("CONTRIBUTOR_ID")
-                    _adminFlag = row("IS_ADMIN")
-                    _dataCompareAuthLevel = row("IS_READER")
-                    _deployRoleLevel = row("IS_WRITER")
-                    _accessLevel = row("IS_TESTER")
+                    _isAdmin = row("IS_ADMIN")
+                    _isReader = row("IS_READER")
+                    _isWriter = row("IS_WRITER")
+                    _isTester = row("IS_TESTER")
 
                     ' IS_READER gates the script, database tree, target, users and environment
                     ' areas. IS_TESTER gates only the procedure tester.
-                    rbScripts.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
-                    rbProcedureTester.Enabled = IIf(_accessLevel = 0, False, True)
-                    TreeViewDatabase.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
-                    targetPanel.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
-                    TabAppUsers.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
-                    TabEnvironments.Enabled = IIf(_dataCompareAuthLevel = 0, False, True)
+                    rbScripts.Enabled = IIf(_isReader = 0, False, True)
+                    rbProcedureTester.Enabled = IIf(_isTester = 0, False, True)
+                    TreeViewDatabase.Enabled = IIf(_isReader = 0, False, True)
+                    targetPanel.Enabled = IIf(_isReader = 0, False, True)
+                    TabAppUsers.Enabled = IIf(_isReader = 0, False, True)
+                    TabEnvironments.Enabled = IIf(_isReader = 0, False, True)
 
                     ' A struck-out copy of rbDatabase's font, made once, marks an option that is
                     ' disabled for lack of rights.
                     _strikeoutFont = If(_strikeoutFont, New Font(rbDatabase.Font, FontStyle.Strikeout))
-                    rbScripts.Font = IIf(_dataCompareAuthLevel = 0, _strikeoutFont, rbDatabase.Font)
-                    rbProcedureTester.Font = IIf(_accessLevel = 0, _strikeoutFont, rbDatabase.Font)
+                    rbScripts.Font = IIf(_isReader = 0, _strikeoutFont, rbDatabase.Font)
+                    rbProcedureTester.Font = IIf(_isTester = 0, _strikeoutFont, rbDatabase.Font)
 
                     txPersonalScriptFolder.Text = "Personal script folder: " & sDataProjectContributorFileRepo
                     txPersonalScriptFolder.Refresh()
@@ -325,7 +325,7 @@ WHERE
             loadRunWorker.RunWorkerAsync()
 
             'reset load flag
-            _busyFlag = False
+            _fillingTargetEnvironments = False
 
             ' The environment switch is called directly, with the project combo as sender, so the
             ' grid follows the new project.

@@ -8,7 +8,7 @@ Partial Public Class Form1
         Dim nodeList As List(Of TreeNode)
 
         ' Either a level-1 access right or admin rights allows creating tests.
-        If _accessLevel = 1 Or _adminFlag = 1 Then
+        If _isTester = 1 Or _isAdmin = 1 Then
 
             nodeList = GetCheckedNodes(TreeViewDatabase)
 
@@ -21,7 +21,7 @@ Partial Public Class Form1
                     ' the type and the name. A node text containing "\" would shift these parts.
                     Dim procedureArray = mainTreeNode.FullPath.Split("\")
 
-                    Using DeployProcedureListForm As DeployManagerNewTestProcedureList = New DeployManagerNewTestProcedureList(Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue)), _connectionIndex, _executionRuns, _abortTestAfterSec, conConnectionString, conSourceConnectionString, _currentObjectName, procedureArray(0), procedureArray(1))
+                    Using DeployProcedureListForm As DeployManagerNewTestProcedureList = New DeployManagerNewTestProcedureList(Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue)), _percentOfTestArgs, _executionRuns, _abortTestAfterSec, conConnectionString, conSourceConnectionString, _sourceSchemaName, procedureArray(0), procedureArray(1))
 
                         ' A zero return means the procedure list is empty, and no dialog is shown.
                         If DeployProcedureListForm.fnGetProcedureList(1) = 0 Then
@@ -114,7 +114,7 @@ Partial Public Class Form1
     Private Sub EditEnvironmentOnCellClick(ByVal sender As Object, e As DataGridViewCellMouseEventArgs) Handles sDataGridEnvironments.CellMouseDoubleClick
         Dim infoForm As New MyMessageBox
         Dim settingsOraConnection = New OracleConnection()
-        If _adminFlag = 1 Then
+        If _isAdmin = 1 Then
 
             ' Header cells report an index of -1, so double-clicking them does nothing.
             If (e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0) Then
@@ -161,7 +161,7 @@ Partial Public Class Form1
 
 
     Private Sub CreateEnvironment(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btNewEnvironment.Click
-        If _adminFlag = 1 Then
+        If _isAdmin = 1 Then
             Dim environmentDetailsForm As DeployManagerEnvironmentManagement = New DeployManagerEnvironmentManagement()
             environmentDetailsForm.LoadTNSNames()
             environmentDetailsForm.ShowDialog()
@@ -175,7 +175,7 @@ Partial Public Class Form1
     ' Duplicates the selected environment into the current project, or creates the project named in
     ' txCopyProjectName with all the current project's environments and the current user's rights.
     Private Sub CopyEnvironments(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbCopy.Click
-        If _adminFlag <> 1 Then
+        If _isAdmin <> 1 Then
             MsgBox("You are not authorized to copy environments. Please contact your repository administrator.", MsgBoxStyle.Information)
             Exit Sub
         End If
@@ -224,7 +224,7 @@ Partial Public Class Form1
     ' Selected tab, not Enter: see ShowProjectUsers.
     Private Sub ShowEnvironments(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
         If TabControl1.SelectedTab IsNot TabEnvironments Then
-        ElseIf _dataCompareAuthLevel = 1 Then
+        ElseIf _isReader = 1 Then
             ' The grid is reloaded every time the tab is entered, so edits by others show up.
             LoadEnvironments()
         Else
@@ -286,7 +286,7 @@ Partial Public Class Form1
     ' shown (the column settings were lost) and at every focus move inside it (unsaved edits were lost).
     Private Sub ShowProjectUsers(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
         If TabControl1.SelectedTab IsNot TabAppUsers Then
-        ElseIf _dataCompareAuthLevel = 1 Then
+        ElseIf _isReader = 1 Then
             LoadProjectUsers()
         Else
             MsgBox("You are not authorized to view project users. Please contact your repository administrator.", MsgBoxStyle.Information)
@@ -310,28 +310,28 @@ Partial Public Class Form1
                 cmd.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
                 cmd.Parameters("PROJECT_ID").Value = Integer.Parse(CStr(cbDeployManagerProject.SelectedValue))
                 '''''''''''''''''' grid 1 users by project'''''''''''''''''''''
-                _configDataSet = New DataSet
-                _configDataAdapter = New OracleDataAdapter(cmd)
+                _contributorsDataSet = New DataSet
+                _contributorsAdapter = New OracleDataAdapter(cmd)
                 ' The update command uses _databaseConnection, not conCentral, because conCentral
                 ' is disposed when this method ends while the adapter lives on in a field for
                 ' SaveContributors.
-                _configDataAdapter.UpdateCommand = New OracleCommand("update DBMAN_PROJECT_CONTRIBUTORS set PROJECT_CONTRIBUTOR_FILE_REPO=:PROJECT_CONTRIBUTOR_FILE_REPO,IS_ACTIVE=:IS_ACTIVE, IS_ADMIN=:IS_ADMIN, IS_READER=:IS_READER, IS_WRITER=:IS_WRITER, IS_TESTER=:IS_TESTER where PROJECT_CONTRIBUTOR_ID=:PROJECT_CONTRIBUTOR_ID", Me._databaseConnection)
+                _contributorsAdapter.UpdateCommand = New OracleCommand("update DBMAN_PROJECT_CONTRIBUTORS set PROJECT_CONTRIBUTOR_FILE_REPO=:PROJECT_CONTRIBUTOR_FILE_REPO,IS_ACTIVE=:IS_ACTIVE, IS_ADMIN=:IS_ADMIN, IS_READER=:IS_READER, IS_WRITER=:IS_WRITER, IS_TESTER=:IS_TESTER where PROJECT_CONTRIBUTOR_ID=:PROJECT_CONTRIBUTOR_ID", Me._databaseConnection)
                 ' ODP.NET binds parameters by position unless BindByName is set. The parameters
                 ' below are added in a different order from the placeholders in the SQL.
-                _configDataAdapter.UpdateCommand.BindByName = True
+                _contributorsAdapter.UpdateCommand.BindByName = True
                 ' The last argument names the DataTable column each parameter reads from on
                 ' Update, so it must match the SELECT column names.
-                _configDataAdapter.UpdateCommand.Parameters.Add("PROJECT_CONTRIBUTOR_ID", OracleDbType.Int64, 10, "PROJECT_CONTRIBUTOR_ID")
-                _configDataAdapter.UpdateCommand.Parameters.Add("PROJECT_CONTRIBUTOR_FILE_REPO", OracleDbType.Varchar2, 1000, "PROJECT_CONTRIBUTOR_FILE_REPO")
-                _configDataAdapter.UpdateCommand.Parameters.Add("IS_ACTIVE", OracleDbType.Int16, 1, "IS_ACTIVE")
-                _configDataAdapter.UpdateCommand.Parameters.Add("IS_ADMIN", OracleDbType.Int16, 1, "IS_ADMIN")
-                _configDataAdapter.UpdateCommand.Parameters.Add("IS_READER", OracleDbType.Int16, 1, "IS_READER")
-                _configDataAdapter.UpdateCommand.Parameters.Add("IS_WRITER", OracleDbType.Int16, 1, "IS_WRITER")
-                _configDataAdapter.UpdateCommand.Parameters.Add("IS_TESTER", OracleDbType.Int16, 1, "IS_TESTER")
-                ' The table name "Table1" must match the name used by _configDataAdapter.Update in
+                _contributorsAdapter.UpdateCommand.Parameters.Add("PROJECT_CONTRIBUTOR_ID", OracleDbType.Int64, 10, "PROJECT_CONTRIBUTOR_ID")
+                _contributorsAdapter.UpdateCommand.Parameters.Add("PROJECT_CONTRIBUTOR_FILE_REPO", OracleDbType.Varchar2, 1000, "PROJECT_CONTRIBUTOR_FILE_REPO")
+                _contributorsAdapter.UpdateCommand.Parameters.Add("IS_ACTIVE", OracleDbType.Int16, 1, "IS_ACTIVE")
+                _contributorsAdapter.UpdateCommand.Parameters.Add("IS_ADMIN", OracleDbType.Int16, 1, "IS_ADMIN")
+                _contributorsAdapter.UpdateCommand.Parameters.Add("IS_READER", OracleDbType.Int16, 1, "IS_READER")
+                _contributorsAdapter.UpdateCommand.Parameters.Add("IS_WRITER", OracleDbType.Int16, 1, "IS_WRITER")
+                _contributorsAdapter.UpdateCommand.Parameters.Add("IS_TESTER", OracleDbType.Int16, 1, "IS_TESTER")
+                ' The table name "Table1" must match the name used by _contributorsAdapter.Update in
                 ' SaveContributors.
-                _configDataAdapter.Fill(_configDataSet, "Table1")
-                sDataGridContributingUsers.DataSource = _configDataSet.Tables("Table1")
+                _contributorsAdapter.Fill(_contributorsDataSet, "Table1")
+                sDataGridContributingUsers.DataSource = _contributorsDataSet.Tables("Table1")
 
                 sDataGridContributingUsers.RowsDefaultCellStyle.BackColor = Color.WhiteSmoke
                 sDataGridContributingUsers.AlternatingRowsDefaultCellStyle.BackColor = Color.Beige
@@ -385,7 +385,7 @@ Partial Public Class Form1
                 ' last edited value would not be in the row that Update sends.
                 Me.Validate() 'ends editing mode (works better than endedit() method)
                 ' Mono's Validate does nothing; this ends the current row's edit so Update sees it.
-                Me.BindingContext(_configDataSet.Tables("Table1")).EndCurrentEdit()
+                Me.BindingContext(_contributorsDataSet.Tables("Table1")).EndCurrentEdit()
                 Me.BindingContext(_usersDataSet.Tables("Table1")).EndCurrentEdit()
                 ' The adapter opens a closed connection by itself, but the explicit open here
                 ' pairs with the Close call after Update.
@@ -394,7 +394,7 @@ Partial Public Class Form1
                 End If
                 ' Update sends only rows whose RowState is Modified. Unchanged rows produce no
                 ' SQL.
-                _configDataAdapter.Update(_configDataSet, "Table1")
+                _contributorsAdapter.Update(_contributorsDataSet, "Table1")
                 _usersDataAdapter.Update(_usersDataSet, "Table1")
                 _databaseConnection.Close()
                 waitBox.fnShowMessage("Saved!", 1)
@@ -410,9 +410,9 @@ Partial Public Class Form1
 
             ' A non-admin may open only their own row. There, the rights and active flags are
             ' locked, and the file repository column stays editable.
-            If _adminFlag = 1 Or sDataGridContributingUsers.Item("CONTRIBUTOR_ID", e.RowIndex).Value = _contributorId Then
+            If _isAdmin = 1 Or sDataGridContributingUsers.Item("CONTRIBUTOR_ID", e.RowIndex).Value = _contributorId Then
                 ' username cannot change admin privileges for other usernames regardless of higher datalvl the higher datalvl can change their own priviliges 
-                If _adminFlag <> 1 Then
+                If _isAdmin <> 1 Then
                     ' Locks are set per cell, so they stay in place if the user moves to another
                     ' row.
                     sDataGridContributingUsers.Item("IS_ADMIN", e.RowIndex).ReadOnly = True
@@ -459,7 +459,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub AddProjectContributor(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btUserAdminAddNewProjContributor.Click
-        If _adminFlag <> 1 Then
+        If _isAdmin <> 1 Then
             MsgBox("You are not authorized to add project contributors. Please contact your repository administrator.", MsgBoxStyle.Information)
         ElseIf Not IsNothing(sDataGridUsers.CurrentRow) Then
             ' The rights start from the table defaults (active reader); a user already on the project is not added twice.
@@ -470,7 +470,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub AddNewUser(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btUserAdminAddNew.Click
-        If _adminFlag <> 1 Then
+        If _isAdmin <> 1 Then
             MsgBox("You are not authorized to add users. Please contact your repository administrator.", MsgBoxStyle.Information)
             Exit Sub
         End If
@@ -542,7 +542,7 @@ Partial Public Class Form1
         Dim mymail As DeployManagerContactAuthor = New DeployManagerContactAuthor()
         Dim body As String = vbCrLf & vbCrLf & "********************* PLEASE INCLUDE THIS INFO ************************" & vbCrLf & _appName & "," & _appVersion & vbCrLf &
             "Subject: " & mymail.cbSubject.SelectedIndex.ToString() & vbCrLf &
-            "Contact id: " & _encryptor.encrypt(TextBoxClientName.Text.Substring(4) & "||" & Global.Deployment.SettingsAccess.Settings.envRepoID.ToString & "||" & My.Computer.Info.OSFullName & "||" & IIf(_licenseData.Count() > 0, _licenseData(1), "-") & "||" & _contactReference & "||" & _targetSchemaName & "||" & _currentObjectName) &
+            "Contact id: " & _encryptor.encrypt(TextBoxClientName.Text.Substring(4) & "||" & Global.Deployment.SettingsAccess.Settings.envRepoID.ToString & "||" & My.Computer.Info.OSFullName & "||" & IIf(_licenseData.Count() > 0, _licenseData(1), "-") & "||" & _contactReference & "||" & _targetSchemaName & "||" & _sourceSchemaName) &
             vbCrLf & "****************************************** "
         mymail.tbMailBody.Text = body
         ' The subject is chosen in the dialog; its index in the body follows the choice.
@@ -598,10 +598,10 @@ Partial Public Class Form1
         If loadRunWorkerObjectsComparison.IsBusy Then
             Exit Sub
         Else
-            ' _checkedFlags is indexed by list position, so it must have the same length and order
+            ' _objectTypesIncluded is indexed by list position, so it must have the same length and order
             ' as lvList.Items. Flags are stored as the strings "True" or "False".
-            _checkedFlags(e.Index) = CStr(Not lvList.Items(e.Index).Checked)
-            _configStore.SetList("DDL_OBJECTS_INCLUDED", _checkedFlags.ToArray)
+            _objectTypesIncluded(e.Index) = CStr(Not lvList.Items(e.Index).Checked)
+            _configStore.SetList("DDL_OBJECTS_INCLUDED", _objectTypesIncluded.ToArray)
             _configStore.UpdateConfig()
         End If
     End Sub

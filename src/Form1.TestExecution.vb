@@ -235,23 +235,23 @@ StartPoint:
             If testArgConnection.State = ConnectionState.Closed Then
                 testArgConnection.Open()
             End If
-            _sourceCommand = New OracleCommand
-            _sourceCommand.Connection = testArgConnection
-            _sourceCommand = testArgConnection.CreateCommand
+            _testRunCommand = New OracleCommand
+            _testRunCommand.Connection = testArgConnection
+            _testRunCommand = testArgConnection.CreateCommand
             'Declare parameters: 
-            _sourceCommand.Parameters.Add("P_TEST_RUN_GROUP_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _sourceCommand.Parameters("P_TEST_RUN_GROUP_ID").Value = testGroupNumber
-            _sourceCommand.Parameters.Add("P_TEST_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _sourceCommand.Parameters("P_TEST_ID").Value = TestID
-            _sourceCommand.Parameters.Add("P_TEST_RUN_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _sourceCommand.Parameters("P_TEST_RUN_ID").Value = queryRunStart
-            _sourceCommand.Parameters.Add("P_QUERY", OracleDbType.Varchar2, 4000).Direction = System.Data.ParameterDirection.Output
+            _testRunCommand.Parameters.Add("P_TEST_RUN_GROUP_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
+            _testRunCommand.Parameters("P_TEST_RUN_GROUP_ID").Value = testGroupNumber
+            _testRunCommand.Parameters.Add("P_TEST_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
+            _testRunCommand.Parameters("P_TEST_ID").Value = TestID
+            _testRunCommand.Parameters.Add("P_TEST_RUN_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
+            _testRunCommand.Parameters("P_TEST_RUN_ID").Value = queryRunStart
+            _testRunCommand.Parameters.Add("P_QUERY", OracleDbType.Varchar2, 4000).Direction = System.Data.ParameterDirection.Output
             'Execute procedure command
-            _sourceCommand.CommandText = "DBMAN_PROC_TEST_EXEC_PREP"
-            _sourceCommand.CommandType = CommandType.StoredProcedure
+            _testRunCommand.CommandText = "DBMAN_PROC_TEST_EXEC_PREP"
+            _testRunCommand.CommandType = CommandType.StoredProcedure
             Try
-                _sourceCommand.ExecuteNonQuery()
-                queryText = _sourceCommand.Parameters("P_QUERY").Value.ToString
+                _testRunCommand.ExecuteNonQuery()
+                queryText = _testRunCommand.Parameters("P_QUERY").Value.ToString
             Catch errorl As Exception
                 ' If preparing fails, the run still goes ahead with this marker text, which is
                 ' also what gets stored in QUERY for the run.

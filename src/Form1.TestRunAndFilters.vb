@@ -298,11 +298,11 @@ Partial Public Class Form1
 
                 End If
 
-                _sourceDataAdapter.Update(_sourceDataSet, "Table1")
+                _testConfigAdapter.Update(_testDataSet, "Table1")
                 ' Every updated Table2 row is written with the TEST_ID of the currently selected
                 ' test row.
                 _argDefinitionAdapter.UpdateCommand.Parameters("TEST_ID").Value = Integer.Parse(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value)
-                _argDefinitionAdapter.Update(_sourceDataSet, "Table2")
+                _argDefinitionAdapter.Update(_testDataSet, "Table2")
 
                 _databaseConnection.Close()
 
@@ -402,20 +402,20 @@ ORDER BY
 
                         End Using
 
-                        Dim productRows = From row In _sourceDataSet.Tables("Table2")
+                        Dim productRows = From row In _testDataSet.Tables("Table2")
                              Where row("TEST_ID") = Integer.Parse(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value)
                              Select row
 
                         ' ToList takes a snapshot first, because removing rows while still
                         ' enumerating the query would change the collection under it.
                         For Each rowToDelete In productRows.ToList
-                            _sourceDataSet.Tables("Table2").Rows.Remove(rowToDelete)
+                            _testDataSet.Tables("Table2").Rows.Remove(rowToDelete)
                         Next
 
 
                         While OracleReader.Read
                             ' The order of these values must match the column order of Table2.
-                            _sourceDataSet.Tables("Table2").Rows.Add(New Object() _
+                            _testDataSet.Tables("Table2").Rows.Add(New Object() _
                                                               {OracleReader.Item("TEST_ID"),
                                                                OracleReader.Item("ARGUMENT_NAME"),
                                                                OracleReader.Item("POSITION"),
@@ -428,7 +428,7 @@ ORDER BY
 
                         End While
 
-                        _argDefinitionAdapter.Update(_sourceDataSet, "Table2")
+                        _argDefinitionAdapter.Update(_testDataSet, "Table2")
 
                     Else
                         MsgBox("No rows returned for owner: " & sDataGridTestConfig.Item("OWNER", sDataGridTestConfig.CurrentCell.RowIndex).Value & " and object name: " & sDataGridTestConfig.Item("OBJECT_NAME", sDataGridTestConfig.CurrentCell.RowIndex).Value)
@@ -447,7 +447,7 @@ ORDER BY
 
         End Using
 
-        _argDefinitionAdapter.Update(_sourceDataSet, "Table2")
+        _argDefinitionAdapter.Update(_testDataSet, "Table2")
         ' This runs the save handler so Table1 and Table2 are written and the confirmation is
         ' shown.
         SaveTestChanges.PerformClick()

@@ -11,7 +11,7 @@ Partial Public Class Form1
 
     Private Sub HandleScriptCellClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles DataGridViewScripts.CellMouseDoubleClick
         'only super user 
-        If _deployRoleLevel = 1 Or _adminFlag = 1 Then
+        If _isWriter = 1 Or _isAdmin = 1 Then
             'Deploy
             Dim conDbDeploy As New Oracle.ManagedDataAccess.Client.OracleConnection()
             Dim deployEnvironmentSelect As String
@@ -138,9 +138,9 @@ Partial Public Class Form1
                             cmdDbDep.Parameters(":ENVIRONMENT_TYPE").Value = deployEnvironmentId
 
                             Dim oraDadapter As OracleDataAdapter = New OracleDataAdapter(cmdDbDep)
-                            _environmentDataSet = New DataSet
-                            oraDadapter.Fill(_environmentDataSet)
-                            _dataTable = _environmentDataSet.Tables(0)
+                            _deployEnvironmentDataSet = New DataSet
+                            oraDadapter.Fill(_deployEnvironmentDataSet)
+                            _dataTable = _deployEnvironmentDataSet.Tables(0)
                             conDbdep.Close()
                         End Using 'get environment for schema/user selection
 
@@ -182,9 +182,9 @@ Partial Public Class Form1
                                 ' TMP_CURRENT_OBJECT_CODE.sql in the contributor folder. The
                                 ' compare tool then shows it beside the script file.
                                 _dataTable = DeployManagerService.fnGetObjectSourceTextFromDB(deployEnvironmentSelect, Nothing, databaseObjectWithoutSchema, schemaName)
-                                _connectionName = String.Concat(sDataProjectContributorFileRepo, "\TMP_CURRENT_OBJECT_CODE.sql")
-                                DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _connectionName)
-                                System.Diagnostics.Process.Start(Me._compareToolPath, """" & _connectionName & """ """ & values(fileCount).Replace(Environment.NewLine, "") & """ /s /e /x /wl /maximize ")
+                                _sourceScriptFile = String.Concat(sDataProjectContributorFileRepo, "\TMP_CURRENT_OBJECT_CODE.sql")
+                                DeployManagerService.fnFormatSQLOrWriteToFile(_dataTable, _sourceScriptFile)
+                                System.Diagnostics.Process.Start(Me._compareToolPath, """" & _sourceScriptFile & """ """ & values(fileCount).Replace(Environment.NewLine, "") & """ /s /e /x /wl /maximize ")
                                 ' Gives the compare tool time to open before the modal prompt
                                 ' covers it.
                                 Thread.Sleep(2000)
@@ -267,20 +267,20 @@ Partial Public Class Form1
                     Using con As New OracleConnection
                         con.ConnectionString = conConnectionString
                         con.Open()
-                        _sourceCommand = New OracleCommand
-                        _sourceCommand = con.CreateCommand
+                        _testRunCommand = New OracleCommand
+                        _testRunCommand = con.CreateCommand
                         ' BindByName is left at its default here, so these parameters bind by
                         ' position. Their order must match the parameter order of
                         ' DBMAN_UPDATE_REVISION_NUMBER, whatever the names are.
-                        _sourceCommand.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _sourceCommand.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                        _sourceCommand.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _sourceCommand.Parameters("P_WORK_ID").Value = DataGridViewScripts(0, e.RowIndex).Value
-                        _sourceCommand.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _sourceCommand.Parameters("P_ENVIRONMENT_TYPE_ID").Value = deployEnvironmentId
-                        _sourceCommand.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
-                        _sourceCommand.CommandType = CommandType.StoredProcedure
-                        _sourceCommand.ExecuteNonQuery()
+                        _testRunCommand.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                        _testRunCommand.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                        _testRunCommand.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                        _testRunCommand.Parameters("P_WORK_ID").Value = DataGridViewScripts(0, e.RowIndex).Value
+                        _testRunCommand.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                        _testRunCommand.Parameters("P_ENVIRONMENT_TYPE_ID").Value = deployEnvironmentId
+                        _testRunCommand.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
+                        _testRunCommand.CommandType = CommandType.StoredProcedure
+                        _testRunCommand.ExecuteNonQuery()
                         con.Close()
                     End Using 'deploy status - revision number
                     ' Reloads the grid so the new deploy date and revision show.
@@ -359,21 +359,21 @@ Partial Public Class Form1
     Private Sub OnTargetEnvironmentChanged(sender As Object, e As EventArgs) Handles cbDeployManagerTargetDatabaseEnvironment.SelectedIndexChanged
         ' Set while the combo box is being filled or bound, so changes made by the code do not
         ' rebuild the connection.
-        If _busyFlag = True Then
+        If _fillingTargetEnvironments = True Then
             Return
         End If
         Try
-            For Each drow In _environmentsTable.Rows
+            For Each drow In _targetEnvironmentsTable.Rows
                 ' If several rows match, the last one wins. If none match, the previous connection
                 ' text and schema are kept.
                 If cbDeployManagerTargetDatabaseEnvironment.SelectedValue = drow.Item("ENVIRONMENT_ID") Then
-                    _targetConnectionText = drow.Item("ENVIRONMENT_CONNECTION_STRING") + ";User ID=" + drow.Item("ENVIRONMENT_USER") +
+                    _targetEnvironmentConnectionString = drow.Item("ENVIRONMENT_CONNECTION_STRING") + ";User ID=" + drow.Item("ENVIRONMENT_USER") +
                         ";Password=" + _encryptor.decrypt(drow.Item("ENVIRONMENT_PASSWORD")) + ";"
                     _targetSchemaName = drow.Item("SCHEMA_NAME")
-                    _filterText = drow.Item("ENVIRONMENT_USER")
+                    _targetEnvironmentUser = drow.Item("ENVIRONMENT_USER")
                 End If
             Next
-            conTargetConnectionString = _targetConnectionText
+            conTargetConnectionString = _targetEnvironmentConnectionString
         Catch ex As Exception
             MsgBox("Error while switching target environment." & ex.Message, MsgBoxStyle.Critical, Me.Text)
         End Try

@@ -43,22 +43,22 @@ Partial Public Class Form1
     ''' safe to write to from the background workers and the UI thread at the same time.
     ''' </summary>
     Private _logWriter As StreamWriter
-    Private _sourceDataAdapter As OracleDataAdapter
+    Private _testConfigAdapter As OracleDataAdapter
     Private _argDefinitionAdapter As OracleDataAdapter
-    Private _configDataAdapter As OracleDataAdapter
-    Private _configDataSet As System.Data.DataSet
+    Private _contributorsAdapter As OracleDataAdapter
+    Private _contributorsDataSet As System.Data.DataSet
     Private _usersDataAdapter As OracleDataAdapter
     Private _usersDataSet As System.Data.DataSet
     Private _environmentTable As System.Data.DataTable
-    Private _environmentsTable As System.Data.DataTable
+    Private _targetEnvironmentsTable As System.Data.DataTable
     Public sDataProjectModules As System.Data.DataTable
     Private _projectsTable As System.Data.DataTable
     Private _projectFileRepo As String
     Public sDataProjectContributorFileRepo As String
     Private _compareToolPath As String
     Private _contributorId As Integer
-    Private _connectionName As String
-    Private _sourceDatabase As String
+    Private _sourceScriptFile As String
+    Private _targetScriptFile As String
     Public conSourceConnectionString As String
     Public conTargetConnectionString As String
     Public conConnectionString As String
@@ -67,23 +67,23 @@ Partial Public Class Form1
     ''' These level fields are Shorts that start at 0 until assigned. Any check against them sees 0
     ''' before the values are loaded.
     ''' </summary>
-    Private _adminFlag As Short
-    Private _dataCompareAuthLevel As Short
-    Private _deployRoleLevel As Short
-    Private _accessLevel As Short
+    Private _isAdmin As Short
+    Private _isReader As Short
+    Private _isWriter As Short
+    Private _isTester As Short
     Public sDataSourceEnvironmentConnString As String
-    Private _targetConnectionText As String
-    Private _currentObjectName As String
+    Private _targetEnvironmentConnectionString As String
+    Private _sourceSchemaName As String
     Private _targetSchemaName As String
-    Private _filterText As String
-    Private _sourceCommand As OracleCommand
+    Private _targetEnvironmentUser As String
+    Private _testRunCommand As OracleCommand
     Private _testAdapter As OracleDataAdapter
-    Private _environmentDataSet As System.Data.DataSet
+    Private _deployEnvironmentDataSet As System.Data.DataSet
     Private _dataTable As System.Data.DataTable
     Private _targetCommand As OracleCommand
     Private _dateFormat As String
     Private _timeFormat As String
-    Private _connectionIndex As Short
+    Private _percentOfTestArgs As Short
     ''' <summary>
     ''' This is a Short with the same 32767 ceiling, so a run count above that overflows on
     ''' assignment. Until it is set, it holds 0.
