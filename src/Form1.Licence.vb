@@ -460,7 +460,7 @@ Partial Public Class Form1
         Return result
     End Function
 
-    Private Sub HandleRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
+    Private Sub RepaintOnTabChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
         ' Repaints the form whenever the selected tab changes.
         Me.Invalidate()
     End Sub
