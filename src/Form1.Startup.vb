@@ -280,7 +280,7 @@ WHERE
                 con.Open()
 
                 'Load environment list
-                AlignWindows(con)
+                LoadEnvironments(con)
 
                 Using cmd As New OracleCommand
                     'bind modules
@@ -352,7 +352,7 @@ WHERE
         End If
     End Sub
 
-    Private Sub AlignWindows(con As OracleConnection)
+    Private Sub LoadEnvironments(con As OracleConnection)
         Using cmd As New OracleCommand
             With cmd
                 .Connection = con
