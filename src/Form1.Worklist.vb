@@ -10,8 +10,7 @@ Partial Public Class Form1
 #Region "Form controls events handlers"
 
     Public Sub fnDataGridWorklist_Refresh()
-        Dim filterModuleInner As String = filterModule.Text.ToString()
-        Dim hsl As New DataTable
+        Dim moduleFilterText As String = filterModule.Text.ToString()
 
         ' Once the grid has a DataSource, Rows.Clear throws. The error is ignored because the new
         ' DataSource set below replaces every row anyway.
@@ -29,7 +28,7 @@ Partial Public Class Form1
 
                     'First Splitting the string on - and taking the first part, since we separate module from ID
                     If filterModuleWithAll.Checked = False Then
-                        filterModuleInner = If(filterModuleInner.Split(New String() {" -"}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault(), "")
+                        moduleFilterText = If(moduleFilterText.Split(New String() {" -"}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault(), "")
                     End If
 
                     ' ODP.NET binds parameters by position unless BindByName is set. The Add order
@@ -47,7 +46,7 @@ Partial Public Class Form1
                     ' selected id.
                     cmd.Parameters("P_CONTRIBUTOR_ID").Value = Int32.Parse(IIf(filterContributor.Items.Count = 0, -999999, filterContributor.SelectedValue))
                     cmd.Parameters.Add(New OracleParameter("P_FILTERMODULE", OracleDbType.Varchar2, 500)).Direction = ParameterDirection.Input
-                    cmd.Parameters("P_FILTERMODULE").Value = IIf(filterModuleWithAll.Checked, Nothing, filterModuleInner & "%")
+                    cmd.Parameters("P_FILTERMODULE").Value = IIf(filterModuleWithAll.Checked, Nothing, moduleFilterText & "%")
                     cmd.Parameters.Add(New OracleParameter("P_FILTERLASTUPDDATEFROM", OracleDbType.Date)).Direction = ParameterDirection.Input
                     ' An unchecked date picker sends DBNull, so that bound is passed to the
                     ' procedure as null. The same holds for the three date pickers below.
@@ -97,7 +96,6 @@ Partial Public Class Form1
                         Dim GridImage As Bitmap = New Bitmap(Global.Deployment.LocalizedResources.grid_icon_other_new)
                         If dr.HasRows Then
                             While dr.Read
-                                Dim work_type As Integer = 8
                                 ' Only type ids 1 to 3 have their own icon. Any other id gets the
                                 ' "other" icon.
                                 Select Case dr("WORK_TYPE_ID")
@@ -145,24 +143,24 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub ColorPriorityCell(ByVal sender As Object, ByVal e As DataGridViewRowPrePaintEventArgs) Handles DataGridViewScripts.RowPrePaint
 
-        Dim dgvr As DataGridViewRow = DataGridViewScripts.Rows(e.RowIndex)
+        Dim row As DataGridViewRow = DataGridViewScripts.Rows(e.RowIndex)
 
         ' A cell holding Nothing compares as 0, so it takes the Else colour. DBNull, which cannot be
         ' compared, gets that colour first.
-        If IsDBNull(dgvr.Cells("PRIORITY").Value) Then
-            dgvr.Cells("PRIORITY").Style.BackColor = Color.MediumSeaGreen
-        ElseIf dgvr.Cells("PRIORITY").Value = 1 Then
-            dgvr.Cells("PRIORITY").Style.BackColor = Color.MistyRose
-        ElseIf dgvr.Cells("PRIORITY").Value = 2 Then
-            dgvr.Cells("PRIORITY").Style.BackColor = Color.LemonChiffon
-        ElseIf dgvr.Cells("PRIORITY").Value = 3 Then
-            dgvr.Cells("PRIORITY").Style.BackColor = Color.GreenYellow
-        ElseIf dgvr.Cells("PRIORITY").Value = 4 Then
-            dgvr.Cells("PRIORITY").Style.BackColor = Color.LightGreen
+        If IsDBNull(row.Cells("PRIORITY").Value) Then
+            row.Cells("PRIORITY").Style.BackColor = Color.MediumSeaGreen
+        ElseIf row.Cells("PRIORITY").Value = 1 Then
+            row.Cells("PRIORITY").Style.BackColor = Color.MistyRose
+        ElseIf row.Cells("PRIORITY").Value = 2 Then
+            row.Cells("PRIORITY").Style.BackColor = Color.LemonChiffon
+        ElseIf row.Cells("PRIORITY").Value = 3 Then
+            row.Cells("PRIORITY").Style.BackColor = Color.GreenYellow
+        ElseIf row.Cells("PRIORITY").Value = 4 Then
+            row.Cells("PRIORITY").Style.BackColor = Color.LightGreen
         Else
-            dgvr.Cells("PRIORITY").Style.BackColor = Color.MediumSeaGreen
+            row.Cells("PRIORITY").Style.BackColor = Color.MediumSeaGreen
         End If
-        dgvr = Nothing
+        row = Nothing
     End Sub
 
     ''' <summary>
