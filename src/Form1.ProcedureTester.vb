@@ -61,11 +61,9 @@ Partial Public Class Form1
                     selectCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16).Value = Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue))
 
                     _testConfigAdapter = New OracleDataAdapter(selectCommand)
-                    Dim tab1 As DataTable = New DataTable
 
 
-                    Dim UpdateCmd As New OracleCommand("update DBMAN_PROC_TEST_CONFIG Set ENVIRONMENT_ID=:ENVIRONMENT_ID, OWNER=:OWNER, OBJECT_NAME=:OBJECT_NAME, PACKAGE_NAME=:PACKAGE_NAME, PERC_OF_TEST_ARGS=:PERC_OF_TEST_ARGS, OUT_STATUS_ARGUMENT=:OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT=:OUT_CURSOR_ARGUMENT, OUT_CURSOR2_ARGUMENT=:OUT_CURSOR2_ARGUMENT, ABORT_TEST_AFTER_SEC=:ABORT_TEST_AFTER_SEC, NUM_OF_EXECUTION_RUNS=:NUM_OF_EXECUTION_RUNS, TEST_DESCRIPTION=:TEST_DESCRIPTION where TEST_ID=:TEST_ID", OradbConnection)
-                    _testConfigAdapter.UpdateCommand = UpdateCmd
+                    _testConfigAdapter.UpdateCommand = New OracleCommand("update DBMAN_PROC_TEST_CONFIG Set ENVIRONMENT_ID=:ENVIRONMENT_ID, OWNER=:OWNER, OBJECT_NAME=:OBJECT_NAME, PACKAGE_NAME=:PACKAGE_NAME, PERC_OF_TEST_ARGS=:PERC_OF_TEST_ARGS, OUT_STATUS_ARGUMENT=:OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT=:OUT_CURSOR_ARGUMENT, OUT_CURSOR2_ARGUMENT=:OUT_CURSOR2_ARGUMENT, ABORT_TEST_AFTER_SEC=:ABORT_TEST_AFTER_SEC, NUM_OF_EXECUTION_RUNS=:NUM_OF_EXECUTION_RUNS, TEST_DESCRIPTION=:TEST_DESCRIPTION where TEST_ID=:TEST_ID", OradbConnection)
                     ' BindByName makes parameters match by their ":NAME" in the SQL. Without it
                     ' they bind by position, and the Add order here differs from the SQL order.
                     _testConfigAdapter.UpdateCommand.BindByName = True
@@ -84,16 +82,14 @@ Partial Public Class Form1
 
                     ' Deletes by TEST_ID only. The delete does not touch this test's rows in
                     ' DBMAN_PROC_ARG_DEFINITION.
-                    Dim DelCmd As New OracleCommand("delete from DBMAN_PROC_TEST_CONFIG where TEST_ID = :TEST_ID", OradbConnection)
-                    _testConfigAdapter.DeleteCommand = DelCmd
+                    _testConfigAdapter.DeleteCommand = New OracleCommand("delete from DBMAN_PROC_TEST_CONFIG where TEST_ID = :TEST_ID", OradbConnection)
                     _testConfigAdapter.DeleteCommand.BindByName = True
                     _testConfigAdapter.DeleteCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
 
 
                     ' TEST_ID comes from the sequence, not from the grid row. The new id is not
                     ' read back, so it shows only after the grids are reloaded.
-                    Dim InsCmd As New OracleCommand("insert into DBMAN_PROC_TEST_CONFIG (TEST_ID,TEST_DESCRIPTION,ENVIRONMENT_ID,OWNER, OBJECT_NAME, PACKAGE_NAME, PERC_OF_TEST_ARGS, NUM_OF_EXECUTION_RUNS, ABORT_TEST_AFTER_SEC, OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT, OUT_CURSOR2_ARGUMENT) values (SEQ_DBMAN_PROC_TEST_CONFIG.NEXTVAL,:TEST_DESCRIPTION,:ENVIRONMENT_ID,:OWNER, :OBJECT_NAME, :PACKAGE_NAME, :PERC_OF_TEST_ARGS, :NUM_OF_EXECUTION_RUNS, :ABORT_TEST_AFTER_SEC, :OUT_STATUS_ARGUMENT, :OUT_CURSOR_ARGUMENT, :OUT_CURSOR2_ARGUMENT)", OradbConnection)
-                    _testConfigAdapter.InsertCommand = InsCmd
+                    _testConfigAdapter.InsertCommand = New OracleCommand("insert into DBMAN_PROC_TEST_CONFIG (TEST_ID,TEST_DESCRIPTION,ENVIRONMENT_ID,OWNER, OBJECT_NAME, PACKAGE_NAME, PERC_OF_TEST_ARGS, NUM_OF_EXECUTION_RUNS, ABORT_TEST_AFTER_SEC, OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT, OUT_CURSOR2_ARGUMENT) values (SEQ_DBMAN_PROC_TEST_CONFIG.NEXTVAL,:TEST_DESCRIPTION,:ENVIRONMENT_ID,:OWNER, :OBJECT_NAME, :PACKAGE_NAME, :PERC_OF_TEST_ARGS, :NUM_OF_EXECUTION_RUNS, :ABORT_TEST_AFTER_SEC, :OUT_STATUS_ARGUMENT, :OUT_CURSOR_ARGUMENT, :OUT_CURSOR2_ARGUMENT)", OradbConnection)
                     _testConfigAdapter.InsertCommand.BindByName = True
                     _testConfigAdapter.InsertCommand.Parameters.Add("TEST_DESCRIPTION", OracleDbType.Varchar2, 100, "TEST_DESCRIPTION")
                     ' ENVIRONMENT_ID has no source column. Its value is fixed when the grids load,
@@ -111,24 +107,23 @@ Partial Public Class Form1
                     _testConfigAdapter.InsertCommand.Parameters.Add("NUM_OF_EXECUTION_RUNS", OracleDbType.Int16, 4, "NUM_OF_EXECUTION_RUNS")
                     _testConfigAdapter.Fill(_testDataSet, "Table1")
 
-                    Dim selectCommand2 As New OracleCommand
-                    selectCommand2.Connection = OradbConnection
-                    selectCommand2.CommandType = CommandType.Text
+                    Dim argDefinitionSelectCommand As New OracleCommand
+                    argDefinitionSelectCommand.Connection = OradbConnection
+                    argDefinitionSelectCommand.CommandType = CommandType.Text
                     ' QUERY_VALUE is the largest value within a test's argument group. Ungrouped
                     ' arguments use minus their POSITION as the group key, so each stands alone.
                     ' Example: positions 1 and 2 in group "1", with a query only on position 1,
                     ' both show that query. Rows are ordered by TEST_ID, then POSITION.
-                    selectCommand2.CommandText = "select d.TEST_ID, d.ARGUMENT_NAME, d.POSITION, d.DATA_TYPE, d.IN_OUT, d.IS_REQUIRED, d.DEFAULT_VALUE, d.GROUP_ID, MAX(d.QUERY_VALUE) OVER (partition by d.TEST_ID, NVL(d.GROUP_ID,d.POSITION*(-1))) as QUERY_VALUE" +
+                    argDefinitionSelectCommand.CommandText = "select d.TEST_ID, d.ARGUMENT_NAME, d.POSITION, d.DATA_TYPE, d.IN_OUT, d.IS_REQUIRED, d.DEFAULT_VALUE, d.GROUP_ID, MAX(d.QUERY_VALUE) OVER (partition by d.TEST_ID, NVL(d.GROUP_ID,d.POSITION*(-1))) as QUERY_VALUE" +
                     " FROM DBMAN_PROC_ARG_DEFINITION d inner join DBMAN_PROC_TEST_CONFIG c on c.TEST_ID = d.TEST_ID and c.ENVIRONMENT_ID =:ENVIRONMENT_ID ORDER BY 1,3"
-                    selectCommand2.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16).Value = Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue))
+                    argDefinitionSelectCommand.Parameters.Add("ENVIRONMENT_ID", OracleDbType.Int16).Value = Integer.Parse(CStr(cbDeployManagerSourceDatabaseEnvironment.SelectedValue))
 
-                    _argDefinitionAdapter = New OracleDataAdapter(selectCommand2)
+                    _argDefinitionAdapter = New OracleDataAdapter(argDefinitionSelectCommand)
 
 
                     ' MERGE is keyed on TEST_ID plus POSITION. A row with a null ARGUMENT_NAME or
                     ' POSITION never matches, so it always goes to the INSERT branch.
-                    Dim UpdateCmd2 As New OracleCommand("MERGE INTO DBMAN_PROC_ARG_DEFINITION e USING (SELECT :TEST_ID AS TEST_ID, :ARGUMENT_NAME AS ARGUMENT_NAME, :POSITION AS POSITION, :DATA_TYPE AS DATA_TYPE, :IN_OUT AS IN_OUT, :IS_REQUIRED AS IS_REQUIRED, :DEFAULT_VALUE AS DEFAULT_VALUE, :GROUP_ID AS GROUP_ID, :QUERY_VALUE as QUERY_VALUE FROM dual )rs " & Chr(13) & Chr(10) & "ON (rs.TEST_ID = e.TEST_ID AND e.POSITION = rs.POSITION and rs.ARGUMENT_NAME is not null and rs.POSITION is not null)" & Chr(13) & Chr(10) & "WHEN MATCHED THEN UPDATE SET e.ARGUMENT_NAME = rs.ARGUMENT_NAME,e.DATA_TYPE = rs.DATA_TYPE,e.IN_OUT=rs.IN_OUT,e.IS_REQUIRED=rs.IS_REQUIRED,e.DEFAULT_VALUE=rs.DEFAULT_VALUE,e.GROUP_ID=rs.GROUP_ID,e.QUERY_VALUE=rs.QUERY_VALUE" & Chr(13) & Chr(10) & "WHEN NOT MATCHED THEN INSERT (TEST_ID, ARGUMENT_NAME, POSITION, DATA_TYPE, IN_OUT, IS_REQUIRED, DEFAULT_VALUE, GROUP_ID, QUERY_VALUE) " & Chr(13) & Chr(10) & "VALUES (rs.TEST_ID, rs.ARGUMENT_NAME, rs.POSITION, rs.DATA_TYPE, rs.IN_OUT, rs.IS_REQUIRED, rs.DEFAULT_VALUE, rs.GROUP_ID, rs.QUERY_VALUE)", OradbConnection)
-                    _argDefinitionAdapter.UpdateCommand = UpdateCmd2
+                    _argDefinitionAdapter.UpdateCommand = New OracleCommand("MERGE INTO DBMAN_PROC_ARG_DEFINITION e USING (SELECT :TEST_ID AS TEST_ID, :ARGUMENT_NAME AS ARGUMENT_NAME, :POSITION AS POSITION, :DATA_TYPE AS DATA_TYPE, :IN_OUT AS IN_OUT, :IS_REQUIRED AS IS_REQUIRED, :DEFAULT_VALUE AS DEFAULT_VALUE, :GROUP_ID AS GROUP_ID, :QUERY_VALUE as QUERY_VALUE FROM dual )rs " & Chr(13) & Chr(10) & "ON (rs.TEST_ID = e.TEST_ID AND e.POSITION = rs.POSITION and rs.ARGUMENT_NAME is not null and rs.POSITION is not null)" & Chr(13) & Chr(10) & "WHEN MATCHED THEN UPDATE SET e.ARGUMENT_NAME = rs.ARGUMENT_NAME,e.DATA_TYPE = rs.DATA_TYPE,e.IN_OUT=rs.IN_OUT,e.IS_REQUIRED=rs.IS_REQUIRED,e.DEFAULT_VALUE=rs.DEFAULT_VALUE,e.GROUP_ID=rs.GROUP_ID,e.QUERY_VALUE=rs.QUERY_VALUE" & Chr(13) & Chr(10) & "WHEN NOT MATCHED THEN INSERT (TEST_ID, ARGUMENT_NAME, POSITION, DATA_TYPE, IN_OUT, IS_REQUIRED, DEFAULT_VALUE, GROUP_ID, QUERY_VALUE) " & Chr(13) & Chr(10) & "VALUES (rs.TEST_ID, rs.ARGUMENT_NAME, rs.POSITION, rs.DATA_TYPE, rs.IN_OUT, rs.IS_REQUIRED, rs.DEFAULT_VALUE, rs.GROUP_ID, rs.QUERY_VALUE)", OradbConnection)
                     _argDefinitionAdapter.UpdateCommand.BindByName = True
                     _argDefinitionAdapter.UpdateCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
                     _argDefinitionAdapter.UpdateCommand.Parameters.Add("ARGUMENT_NAME", OracleDbType.Varchar2, 50, "ARGUMENT_NAME")
@@ -147,8 +142,7 @@ Partial Public Class Form1
 
                     ' Deletes by TEST_ID and ARGUMENT_NAME, not POSITION. Every argument of that
                     ' test with the same name is removed.
-                    Dim DelCmd2 As New OracleCommand("delete from DBMAN_PROC_ARG_DEFINITION where TEST_ID = :TEST_ID and ARGUMENT_NAME = :ARGUMENT_NAME", OradbConnection)
-                    _argDefinitionAdapter.DeleteCommand = DelCmd2
+                    _argDefinitionAdapter.DeleteCommand = New OracleCommand("delete from DBMAN_PROC_ARG_DEFINITION where TEST_ID = :TEST_ID and ARGUMENT_NAME = :ARGUMENT_NAME", OradbConnection)
                     _argDefinitionAdapter.DeleteCommand.BindByName = True
                     _argDefinitionAdapter.DeleteCommand.Parameters.Add("TEST_ID", OracleDbType.Int64, 15, "TEST_ID")
                     _argDefinitionAdapter.DeleteCommand.Parameters.Add("ARGUMENT_NAME", OracleDbType.Varchar2, 50, "ARGUMENT_NAME")
@@ -163,26 +157,25 @@ Partial Public Class Form1
                     Next
                     Dim cParent As DataColumn = _testDataSet.Tables("Table1").Columns("TEST_ID")
                     Dim cChild As DataColumn = _testDataSet.Tables("Table2").Columns("TEST_ID")
-                    Dim pcRelation As DataRelation = New DataRelation("TestID", cParent, cChild)
-                    _testDataSet.Relations.Add(pcRelation)
+                    _testDataSet.Relations.Add(New DataRelation("TestID", cParent, cChild))
 
-                    Dim ScriptParentBindingSource As New BindingSource
-                    Dim ChildBindingSource As New BindingSource
+                    Dim parentBindingSource As New BindingSource
+                    Dim childBindingSource As New BindingSource
                     'BIND THE FIRST GRID TO THE TABLE DBMAN_PROC_TEST_CONFIG
-                    ScriptParentBindingSource.DataSource = _testDataSet
-                    ScriptParentBindingSource.DataMember = "Table1"
+                    parentBindingSource.DataSource = _testDataSet
+                    parentBindingSource.DataMember = "Table1"
 
                     'BIND THE SECOND GRID TO THE RELATION 'TestID'
-                    ChildBindingSource.DataSource = ScriptParentBindingSource
+                    childBindingSource.DataSource = parentBindingSource
                     ' Binding the child through the parent BindingSource and the relation limits
                     ' the child grid to the arguments of the current parent row.
-                    ChildBindingSource.DataMember = "TestID" 'name of the DataRelation object
+                    childBindingSource.DataMember = "TestID" 'name of the DataRelation object
 
-                    'ASSOCIate the main data grid with datasource ScriptParentBindingSource
-                    sDataGridTestConfig.DataSource = ScriptParentBindingSource
+                    'ASSOCIate the main data grid with datasource parentBindingSource
+                    sDataGridTestConfig.DataSource = parentBindingSource
 
-                    'ASSOCIate the child data grid with datasource relationship ChildBindingSource
-                    sDataGridTestConfigChild.DataSource = ChildBindingSource
+                    'ASSOCIate the child data grid with datasource relationship childBindingSource
+                    sDataGridTestConfigChild.DataSource = childBindingSource
 
                     sDataGridTestConfig.Font = _testGridFont
                     sDataGridTestConfigChild.Font = _testGridFont
@@ -268,7 +261,7 @@ Partial Public Class Form1
             MsgBox("Please select a project first.", MsgBoxStyle.Information, Me.Text)
             Exit Sub
         End If
-        Call LoadScriptDetails(System.Convert.ToInt32(0), Integer.Parse(CStr(cbDeployManagerProject.SelectedValue)), 0)
+        Call LoadScriptDetails(0, Integer.Parse(CStr(cbDeployManagerProject.SelectedValue)), 0)
         _scriptWorkForm.ShowDialog()
     End Sub
 
