@@ -9,13 +9,13 @@ Imports System.Threading
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub HandleScriptCellClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles DataGridViewScripts.CellMouseDoubleClick
+    Private Sub HandleScriptCellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles DataGridViewScripts.CellMouseDoubleClick
         'only super user 
         If _isWriter = 1 Or _isAdmin = 1 Then
             'Deploy
             Dim conDbDeploy As New Oracle.ManagedDataAccess.Client.OracleConnection()
             Dim deployEnvironmentSelect As String
-            Dim schemaName, currentUserName As String
+            Dim schemaName, environmentUser As String
             Dim databaseObjectWithoutSchema As String
             Dim values As String()
             Dim columnIndex As Integer
@@ -23,40 +23,40 @@ Partial Public Class Form1
                 Dim row As DataGridViewRow = Me.DataGridViewScripts.Rows(e.RowIndex)
                 Dim col As String = DataGridViewScripts.Columns(e.ColumnIndex).DataPropertyName
                 Dim deployEnvironmentName As String
-                Dim deployEnvironmentId As Integer = 0
+                Dim deployEnvironmentType As Integer = 0
                 ' The three date columns map to environment types 1 to 3. The same id filters
                 ' DBMAN_ENVIRONMENTS and is passed to the revision procedure. ASSOCIATED_SCRIPTS
                 ' and LINK only open a file, and any other column opens the work item dialog.
                 Select Case col
                     Case "DATE_DEPLOY_DEV"
-                        deployEnvironmentId = 1
+                        deployEnvironmentType = 1
                         deployEnvironmentName = "DEV"
                     Case "DATE_DEPLOY_TEST"
-                        deployEnvironmentId = 2
+                        deployEnvironmentType = 2
                         deployEnvironmentName = "TEST"
                     Case "DATE_DEPLOY_PROD"
-                        deployEnvironmentId = 3
+                        deployEnvironmentType = 3
                         deployEnvironmentName = "PROD"
                     Case "ASSOCIATED_SCRIPTS"
-                        deployEnvironmentId = 0
+                        deployEnvironmentType = 0
                     Case "LINK"
-                        deployEnvironmentId = 0
+                        deployEnvironmentType = 0
                     Case Else
-                        deployEnvironmentId = -1
+                        deployEnvironmentType = -1
                 End Select
 
-                If deployEnvironmentId = -1 Then
+                If deployEnvironmentType = -1 Then
                     ' Column 0 holds the work id.
                     Call LoadScriptDetails(DataGridViewScripts(0, e.RowIndex).Value, Integer.Parse(cbDeployManagerProject.SelectedValue), e.RowIndex)
                     _scriptWorkForm.ShowDialog()
-                ElseIf deployEnvironmentId = 0 Then
+                ElseIf deployEnvironmentType = 0 Then
                     Try
                         ' Only the first line of a multi-line cell is opened. A null cell throws,
                         ' and that ends in the message below.
                         values = DataGridViewScripts(e.ColumnIndex, e.RowIndex).Value.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
                         'use this code instead of Process.Start to avoid problems when default "open file" program on returns an error when opening SVN files.
                         Dim openFile As Process = New Process()
-                        Dim openFileInfo As ProcessStartInfo = New ProcessStartInfo(values(0).Replace(Environment.NewLine, "").ToString())
+                        Dim openFileInfo As ProcessStartInfo = New ProcessStartInfo(values(0).Replace(Environment.NewLine, ""))
                         openFileInfo.UseShellExecute = True
                         openFileInfo.WindowStyle = ProcessWindowStyle.Normal
                         openFile.StartInfo = openFileInfo
@@ -65,23 +65,23 @@ Partial Public Class Form1
                         MsgBox("No data to read. When not empty, link or file can be opened. ", MsgBoxStyle.Information, Me.Text)
                     End Try
                 Else
-                    Dim dialogresult As Integer
+                    Dim answer As Integer
                     ' MessageBox returns 6 for Yes, 7 for No and 2 for Cancel. Yes deploys
                     ' automatically, and No archives files after a manual deploy.
-                    dialogresult = MessageBox.Show("Try to deploy this script to " & deployEnvironmentName & " automatically ? " & vbNewLine &
+                    answer = MessageBox.Show("Try to deploy this script to " & deployEnvironmentName & " automatically ? " & vbNewLine &
                                                    "Use with caution if deploying a DML script. " & vbNewLine & vbNewLine &
                                                    "If pressed No, you will have to deploy the script manually.", "Deploy options",
                                                    MessageBoxButtons.YesNoCancel)
                     ' Cancel leaves before the revision number update. Both the Yes and No paths
                     ' reach that update.
-                    If dialogresult = 2 Then
+                    If answer = DialogResult.Cancel Then
                         Return
-                    ElseIf dialogresult = 7 Then
+                    ElseIf answer = DialogResult.No Then
                         'No
-                        Dim dialogresult2 As Integer
-                        dialogresult2 = MessageBox.Show("Deploy target script manually, return to this window and press OK", "caption", MessageBoxButtons.OKCancel)
+                        Dim manualDeployAnswer As Integer
+                        manualDeployAnswer = MessageBox.Show("Deploy target script manually, return to this window and press OK", "caption", MessageBoxButtons.OKCancel)
                         ' Cancelling here also skips the archive copy and the revision update.
-                        If dialogresult2 = 2 Then
+                        If manualDeployAnswer = DialogResult.Cancel Then
                             MessageBox.Show("Execution aborted!")
                             Return
                         End If
@@ -105,8 +105,8 @@ Partial Public Class Form1
                                 If values(scriptCount).Length > 5 Then
                                     ' Overwrites an archived copy of the same file name. A failed
                                     ' copy is reported, and the next file is still tried.
-                                    My.Computer.FileSystem.CopyFile(values(scriptCount).Replace(Environment.NewLine, "").ToString,
-                                                                        Me._projectFileRepo & "\" & Path.GetFileName(values(scriptCount).Replace(Environment.NewLine, "").ToString), True)
+                                    My.Computer.FileSystem.CopyFile(values(scriptCount).Replace(Environment.NewLine, ""),
+                                                                        Me._projectFileRepo & "\" & Path.GetFileName(values(scriptCount).Replace(Environment.NewLine, "")), True)
                                     ' The WScript popup closes by itself after 2 seconds, so it
                                     ' does not block the loop.
                                     CreateObject("WScript.Shell").Popup("Successfully copied to " & Me._projectFileRepo, 2, "Script archiving")
@@ -120,28 +120,28 @@ Partial Public Class Form1
                         deployEnvironmentSelect = "select ENVIRONMENT_ID, ENVIRONMENT_CONNECTION_STRING, ENVIRONMENT_USER, ENVIRONMENT_PASSWORD,SCHEMA_NAME " &
                             "from DBMAN_ENVIRONMENTS o WHERE o.PROJECT_ID = :PROJECT_ID AND o.IS_ACTIVE = 1 and ENVIRONMENT_TYPE = :ENVIRONMENT_TYPE order by 1"
 
-                        Using conDbdep As New OracleConnection()
-                            conDbdep.ConnectionString = Me.conConnectionString
-                            conDbdep.Open()
-                            Dim cmdDbDep As OracleCommand
+                        Using repositoryConnection As New OracleConnection()
+                            repositoryConnection.ConnectionString = Me.conConnectionString
+                            repositoryConnection.Open()
+                            Dim environmentCommand As OracleCommand
 
-                            cmdDbDep = New OracleCommand()
+                            environmentCommand = New OracleCommand()
                             ' Parameters bind by name, so the ":NAME" strings must match the
                             ' placeholders in the query.
-                            cmdDbDep.BindByName = True
-                            cmdDbDep.Connection = conDbdep
-                            cmdDbDep.CommandText = deployEnvironmentSelect
-                            cmdDbDep.CommandType = CommandType.Text
-                            cmdDbDep.Parameters.Add(":PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                            cmdDbDep.Parameters(":PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                            cmdDbDep.Parameters.Add(":ENVIRONMENT_TYPE", OracleDbType.Int16).Direction = ParameterDirection.Input
-                            cmdDbDep.Parameters(":ENVIRONMENT_TYPE").Value = deployEnvironmentId
+                            environmentCommand.BindByName = True
+                            environmentCommand.Connection = repositoryConnection
+                            environmentCommand.CommandText = deployEnvironmentSelect
+                            environmentCommand.CommandType = CommandType.Text
+                            environmentCommand.Parameters.Add(":PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                            environmentCommand.Parameters(":PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                            environmentCommand.Parameters.Add(":ENVIRONMENT_TYPE", OracleDbType.Int16).Direction = ParameterDirection.Input
+                            environmentCommand.Parameters(":ENVIRONMENT_TYPE").Value = deployEnvironmentType
 
-                            Dim oraDadapter As OracleDataAdapter = New OracleDataAdapter(cmdDbDep)
+                            Dim adapter As OracleDataAdapter = New OracleDataAdapter(environmentCommand)
                             _deployEnvironmentDataSet = New DataSet
-                            oraDadapter.Fill(_deployEnvironmentDataSet)
+                            adapter.Fill(_deployEnvironmentDataSet)
                             _dataTable = _deployEnvironmentDataSet.Tables(0)
-                            conDbdep.Close()
+                            repositoryConnection.Close()
                         End Using 'get environment for schema/user selection
 
                         ' With several active rows for this project and environment type, the last
@@ -151,12 +151,12 @@ Partial Public Class Form1
                                 ";Password=" + _encryptor.decrypt(drow.Item("ENVIRONMENT_PASSWORD")) + ";"
                             '1. Find selected column index for DB OBJECT NAME, USER, PASSWORD.
                             schemaName = drow.Item("SCHEMA_NAME")
-                            currentUserName = drow.Item("ENVIRONMENT_USER")
+                            environmentUser = drow.Item("ENVIRONMENT_USER")
                         Next
                         conDbDeploy.ConnectionString = deployEnvironmentSelect
 
                         For Each columnObject In DataGridViewScripts.Columns
-                            If (CBool(columnObject.DataPropertyName = "ASSOCIATED_SCRIPTS" AndAlso Not IsDBNull(DataGridViewScripts(DataGridViewScripts.Columns.IndexOf(columnObject), e.RowIndex).Value))) Then
+                            If (columnObject.DataPropertyName = "ASSOCIATED_SCRIPTS" AndAlso Not IsDBNull(DataGridViewScripts(DataGridViewScripts.Columns.IndexOf(columnObject), e.RowIndex).Value)) Then
                                 columnIndex = DataGridViewScripts.Columns.IndexOf(columnObject)
                                 If IsDBNull(DataGridViewScripts(columnIndex, e.RowIndex).Value) Then
                                     ReDim values(0)
@@ -164,7 +164,7 @@ Partial Public Class Form1
                                 Else
                                     values = DataGridViewScripts(columnIndex, e.RowIndex).Value.Split(New String() {System.Environment.NewLine}, StringSplitOptions.None)
                                 End If
-                            ElseIf CBool(columnObject.DataPropertyName = "RELATED_DB_OBJECT" AndAlso Not IsDBNull(DataGridViewScripts(DataGridViewScripts.Columns.IndexOf(columnObject), e.RowIndex).Value)) Then
+                            ElseIf columnObject.DataPropertyName = "RELATED_DB_OBJECT" AndAlso Not IsDBNull(DataGridViewScripts(DataGridViewScripts.Columns.IndexOf(columnObject), e.RowIndex).Value) Then
                                 databaseObjectWithoutSchema = DataGridViewScripts(DataGridViewScripts.Columns.IndexOf(columnObject), e.RowIndex).Value
                             End If
                         Next
@@ -177,7 +177,7 @@ Partial Public Class Form1
                             'Deploy script
                             Dim filestring As String
                             For fileCount As Integer = 0 To values.Length - 1
-                                filestring = File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.UTF8)
+                                filestring = File.ReadAllText(values(fileCount).Replace(Environment.NewLine, ""), Encoding.UTF8)
                                 ' Writes the live source of the related object to
                                 ' TMP_CURRENT_OBJECT_CODE.sql in the contributor folder. The
                                 ' compare tool then shows it beside the script file.
@@ -188,10 +188,10 @@ Partial Public Class Form1
                                 ' Gives the compare tool time to open before the modal prompt
                                 ' covers it.
                                 Thread.Sleep(2000)
-                                dialogresult = MessageBox.Show("Compare deployment script with existing target object And press OK when you're done.", "Compare and continue", MessageBoxButtons.OKCancel)
+                                answer = MessageBox.Show("Compare deployment script with existing target object And press OK when you're done.", "Compare and continue", MessageBoxButtons.OKCancel)
                                 ' Cancel stops here. Files earlier in the list are already
                                 ' deployed and archived, and the revision number is not updated.
-                                If dialogresult = 2 Then
+                                If answer = DialogResult.Cancel Then
                                     Return
                                 End If
                                 conDbDeploy.Open()
@@ -202,7 +202,7 @@ Partial Public Class Form1
                                 ' converts to True. The session schema is switched only when the
                                 ' login user and the target schema differ, and the comparison is
                                 ' case-sensitive.
-                                If String.Compare(currentUserName, schemaName) Then
+                                If String.Compare(environmentUser, schemaName) Then
                                     ' dbms_assert.simple_sql_name raises an error for anything
                                     ' that is not a simple SQL name, so the schema value cannot
                                     ' add more text to the ALTER SESSION. If it fails, only a
@@ -220,9 +220,9 @@ Partial Public Class Form1
                                 ' ends in LF or CRLF, so each PL/SQL block or statement runs on
                                 ' its own. For example "CREATE ... END;\r\n/\r\nGRANT
                                 ' ...\r\n/\r\n" gives two statements and a trailing empty piece.
-                                Dim variable() As String = System.Text.RegularExpressions.Regex.Split(File.ReadAllText(values(fileCount).Replace(Environment.NewLine, "").ToString(), Encoding.UTF8), "" & vbLf & "/" & vbLf & "|" & vbCrLf & "/" & vbCrLf)
-                                For queryCount As Integer = 0 To variable.Length - 1
-                                    If Regex.Match(variable(queryCount), "\w").Success Then
+                                Dim statements() As String = System.Text.RegularExpressions.Regex.Split(File.ReadAllText(values(fileCount).Replace(Environment.NewLine, ""), Encoding.UTF8), "" & vbLf & "/" & vbLf & "|" & vbCrLf & "/" & vbCrLf)
+                                For queryCount As Integer = 0 To statements.Length - 1
+                                    If Regex.Match(statements(queryCount), "\w").Success Then
                                         cmdDBApply.Parameters.Clear()
                                         ' Parameters.Clear also removes schema_name, so x is added
                                         ' again for each statement. Binding it as a CLOB keeps
@@ -231,14 +231,14 @@ Partial Public Class Form1
                                         cmdDBApply.CommandText = "begin execute immediate :x; END;"
                                         ' Strips the "/" separator lines and every CR, so Oracle
                                         ' receives LF-only text without the trailing slash.
-                                        cmdDBApply.Parameters("x").Value = variable(queryCount).Replace("" & vbLf & "/" & vbLf, "").Replace("" & Environment.NewLine & "/" & Environment.NewLine, "").Replace(Chr(13), "")
+                                        cmdDBApply.Parameters("x").Value = statements(queryCount).Replace("" & vbLf & "/" & vbLf, "").Replace("" & Environment.NewLine & "/" & Environment.NewLine, "").Replace(Chr(13), "")
                                         Try
                                             cmdDBApply.ExecuteNonQuery()
                                         Catch ex As Exception
                                             ' A failed statement is reported and the loop moves on
                                             ' to the next one. Statements that already ran stay
                                             ' applied.
-                                            MsgBox("Query not executed!" & vbNewLine & variable(queryCount).Replace(Chr(13), ""), MsgBoxStyle.SystemModal, Nothing)
+                                            MsgBox("Query not executed!" & vbNewLine & statements(queryCount).Replace(Chr(13), ""), MsgBoxStyle.SystemModal, Nothing)
                                         End Try
                                     End If
                                     ' Recompiles after every piece, not once per file. This only
@@ -253,8 +253,8 @@ Partial Public Class Form1
                                 Try
                                     ' Each script file is archived right after its own statements
                                     ' have run.
-                                    My.Computer.FileSystem.CopyFile(values(fileCount).Replace(Environment.NewLine, "").ToString,
-                                                                                   Me._projectFileRepo & "\" & Path.GetFileName(values(fileCount).Replace(Environment.NewLine, "").ToString), True)
+                                    My.Computer.FileSystem.CopyFile(values(fileCount).Replace(Environment.NewLine, ""),
+                                                                                   Me._projectFileRepo & "\" & Path.GetFileName(values(fileCount).Replace(Environment.NewLine, "")), True)
                                     CreateObject("WScript.Shell").Popup("Successfully copied to " & Me._projectFileRepo, 2, "Script archiving")
                                 Catch ex As Exception
                                     MsgBox("File not copied to project folder due to error: " & ex.Message, MsgBoxStyle.Critical, Me.Text)
@@ -267,7 +267,6 @@ Partial Public Class Form1
                     Using con As New OracleConnection
                         con.ConnectionString = conConnectionString
                         con.Open()
-                        _testRunCommand = New OracleCommand
                         _testRunCommand = con.CreateCommand
                         ' BindByName is left at its default here, so these parameters bind by
                         ' position. Their order must match the parameter order of
@@ -277,7 +276,7 @@ Partial Public Class Form1
                         _testRunCommand.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
                         _testRunCommand.Parameters("P_WORK_ID").Value = DataGridViewScripts(0, e.RowIndex).Value
                         _testRunCommand.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _testRunCommand.Parameters("P_ENVIRONMENT_TYPE_ID").Value = deployEnvironmentId
+                        _testRunCommand.Parameters("P_ENVIRONMENT_TYPE_ID").Value = deployEnvironmentType
                         _testRunCommand.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
                         _testRunCommand.CommandType = CommandType.StoredProcedure
                         _testRunCommand.ExecuteNonQuery()
@@ -296,10 +295,10 @@ Partial Public Class Form1
     ''' Fills the shared work item form before it is shown. Work id 0 sets defaults for a new item;
     ''' any other id copies the values from the grid row at iRowIndex.
     ''' </summary>
-    Private Sub LoadScriptDetails(sDeployScriptWorkId As Integer, iProjectId As Integer, iRowIndex As Integer)
+    Private Sub LoadScriptDetails(iDeployScriptWorkId As Integer, iProjectId As Integer, iRowIndex As Integer)
         _scriptWorkForm.txtDeployScriptProjectID.Text = iProjectId
         _scriptWorkForm.DeployScriptAssociatedCheckedList.Items.Clear()
-        If sDeployScriptWorkId = 0 Then
+        If iDeployScriptWorkId = 0 Then
             _scriptWorkForm.txtDeployScriptWorkID.Text = 0
             _scriptWorkForm.scriptWorkPercOfCompletion.Value = 0
             _scriptWorkForm.cbScriptWorkContributor.SelectedValue = CDec(_contributorId)
@@ -309,14 +308,14 @@ Partial Public Class Form1
             _scriptWorkForm.btScriptWorkRemoveSelected.Visible = False
             _scriptWorkForm.scriptWorkLink.Tag = DBNull.Value
             _scriptWorkForm.tbScriptWorkDescription.Text = ""
-            For Each dRow1 As DataRow In sDataProjectModules.Rows
+            For Each moduleRow As DataRow In sDataProjectModules.Rows
                 ' For a new item, the DB object defaults to the one set on the selected project
                 ' module.
-                If dRow1("PROJECT_MODULE_ID") = Integer.Parse(_scriptWorkForm.cbScriptWorkProjectModule.SelectedValue.ToString) Then
-                    If IsDBNull(dRow1("DB_OBJECT_NAME")) Then
+                If moduleRow("PROJECT_MODULE_ID") = Integer.Parse(_scriptWorkForm.cbScriptWorkProjectModule.SelectedValue.ToString) Then
+                    If IsDBNull(moduleRow("DB_OBJECT_NAME")) Then
                         _scriptWorkForm.txScriptWorkDBPackageProcedure.Text = Nothing
                     Else
-                        _scriptWorkForm.txScriptWorkDBPackageProcedure.Text = dRow1("DB_OBJECT_NAME")
+                        _scriptWorkForm.txScriptWorkDBPackageProcedure.Text = moduleRow("DB_OBJECT_NAME")
                     End If
                 End If
             Next
@@ -344,7 +343,7 @@ Partial Public Class Form1
                 ' the list stays empty.
                 oSvnFileList = Me.DataGridViewScripts("ASSOCIATED_SCRIPTS", iRowIndex).Value.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
                 For svnBrowseCount As Integer = 0 To oSvnFileList.Length - 1
-                    _scriptWorkForm.DeployScriptAssociatedCheckedList.Items.Add((oSvnFileList(svnBrowseCount).Replace(Environment.NewLine, "").ToString), False)
+                    _scriptWorkForm.DeployScriptAssociatedCheckedList.Items.Add(oSvnFileList(svnBrowseCount).Replace(Environment.NewLine, ""), False)
                 Next
             Catch ex As Exception
             End Try
