@@ -280,7 +280,7 @@ WHERE
                 con.Open()
 
                 'Load environment list
-                LoadEnvironments(con)
+                LoadSourceEnvironments(con)
 
                 Using cmd As New OracleCommand
                     'bind modules
@@ -352,7 +352,7 @@ WHERE
         End If
     End Sub
 
-    Private Sub LoadEnvironments(con As OracleConnection)
+    Private Sub LoadSourceEnvironments(con As OracleConnection)
         Using cmd As New OracleCommand
             With cmd
                 .Connection = con
