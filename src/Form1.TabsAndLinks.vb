@@ -100,7 +100,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub NoOpHandler(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filterModule.SelectedIndexChanged
+    Private Sub IgnoreModuleFilterChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filterModule.SelectedIndexChanged
 
     End Sub
 
@@ -111,9 +111,8 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub EditEnvironmentOnCellClick(ByVal sender As Object, e As DataGridViewCellMouseEventArgs) Handles sDataGridEnvironments.CellMouseDoubleClick
+    Private Sub EditEnvironmentOnDoubleClick(ByVal sender As Object, e As DataGridViewCellMouseEventArgs) Handles sDataGridEnvironments.CellMouseDoubleClick
         Dim infoForm As New MyMessageBox
-        Dim settingsOraConnection = New OracleConnection()
         If _isAdmin = 1 Then
 
             ' Header cells report an index of -1, so double-clicking them does nothing.
@@ -142,7 +141,6 @@ Partial Public Class Form1
                 ' fill the edit form.
                 environmentDetailsForm.txPassword.Text = _encryptor.decrypt(sDataGridEnvironments.Item("ENVIRONMENT_PASSWORD", e.RowIndex).Value)
 
-                Dim tmp = sDataGridEnvironments.Item("ENVIRONMENT_CONNECTION_STRING", e.RowIndex).Value
                 environmentDetailsForm.txtConnString.Text = sDataGridEnvironments.Item("ENVIRONMENT_CONNECTION_STRING", e.RowIndex).Value
                 environmentDetailsForm.txtConnString.Refresh()
                 environmentDetailsForm.ShowDialog()
@@ -234,7 +232,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub LoadEnvironments()
-        Dim tb As DataTable = New DataTable
+        Dim environmentsTable As DataTable = New DataTable
         Using conCentral = New OracleConnection(conConnectionString)
             Using cmd = New OracleCommand()
                 cmd.Connection = conCentral
@@ -247,15 +245,15 @@ Partial Public Class Form1
                 ' SelectedValue must hold an integer project id. With no project selected,
                 ' Integer.Parse throws.
                 cmd.Parameters("PROJECT_ID").Value = Integer.Parse(CStr(cbDeployManagerProject.SelectedValue))
-                Using apt = New OracleDataAdapter(cmd)
+                Using adapter = New OracleDataAdapter(cmd)
                     Using ds = New DataSet
                         ' Fill opens the connection itself if it is closed and closes it again
                         ' afterwards.
-                        apt.Fill(tb)
+                        adapter.Fill(environmentsTable)
                     End Using
                 End Using
             End Using
-            sDataGridEnvironments.DataSource = tb
+            sDataGridEnvironments.DataSource = environmentsTable
             sDataGridEnvironments.RowsDefaultCellStyle.BackColor = Color.WhiteSmoke
             sDataGridEnvironments.AlternatingRowsDefaultCellStyle.BackColor = Color.Beige
             ''''' column management'
@@ -296,7 +294,6 @@ Partial Public Class Form1
 
 
     Private Sub LoadProjectUsers()
-        Dim tb As DataTable = New DataTable
         Using conCentral = New OracleConnection(conConnectionString)
             Using cmd = New OracleCommand()
                 cmd.Connection = conCentral
@@ -538,16 +535,16 @@ Partial Public Class Form1
         Process.Start(aboutYoutubeLink.Tag)
     End Sub
 
-    Public Sub LinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles txContactUsForm.LinkClicked
-        Dim mymail As DeployManagerContactAuthor = New DeployManagerContactAuthor()
+    Public Sub OpenContactForm(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles txContactUsForm.LinkClicked
+        Dim contactForm As DeployManagerContactAuthor = New DeployManagerContactAuthor()
         Dim body As String = vbCrLf & vbCrLf & "********************* PLEASE INCLUDE THIS INFO ************************" & vbCrLf & _appName & "," & _appVersion & vbCrLf &
-            "Subject: " & mymail.cbSubject.SelectedIndex.ToString() & vbCrLf &
+            "Subject: " & contactForm.cbSubject.SelectedIndex.ToString() & vbCrLf &
             "Contact id: " & _encryptor.encrypt(TextBoxClientName.Text.Substring(4) & "||" & Global.Deployment.SettingsAccess.Settings.envRepoID.ToString & "||" & My.Computer.Info.OSFullName & "||" & IIf(_licenseData.Count() > 0, _licenseData(1), "-") & "||" & _contactReference & "||" & _targetSchemaName & "||" & _sourceSchemaName) &
             vbCrLf & "****************************************** "
-        mymail.tbMailBody.Text = body
+        contactForm.tbMailBody.Text = body
         ' The subject is chosen in the dialog; its index in the body follows the choice.
-        AddHandler mymail.cbSubject.SelectedIndexChanged, Sub() mymail.tbMailBody.Text = System.Text.RegularExpressions.Regex.Replace(mymail.tbMailBody.Text, "Subject: \d+(?=\r?\nContact id: )", "Subject: " & mymail.cbSubject.SelectedIndex.ToString())
-        mymail.ShowDialog()
+        AddHandler contactForm.cbSubject.SelectedIndexChanged, Sub() contactForm.tbMailBody.Text = System.Text.RegularExpressions.Regex.Replace(contactForm.tbMailBody.Text, "Subject: \d+(?=\r?\nContact id: )", "Subject: " & contactForm.cbSubject.SelectedIndex.ToString())
+        contactForm.ShowDialog()
     End Sub
 
     Private Sub StartStepsRecorder(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles txStepsRecorder.LinkClicked
@@ -561,21 +558,19 @@ Partial Public Class Form1
     Private Sub OnObjectsListItemChecked(ByVal sender As Object, ByVal e As ItemCheckedEventArgs) Handles lvList.ItemChecked
     End Sub
 
-    Private Shared Sub ExpandList(ByVal sender As ListView)
+    Private Shared Sub ExpandList(ByVal list As ListView)
         ' The height allows 20 px for the header and 15 px per row, plus one spare row. For
         ' example, 4 items give 20 + 15 × 5 = 95 px.
-        Dim interval = 20 + 15 * (sender.Items.Count + 1)
-        sender.Height = interval
-        sender.Columns(0).Text = "Click to Hide"
-        sender.Refresh()
+        list.Height = 20 + 15 * (list.Items.Count + 1)
+        list.Columns(0).Text = "Click to Hide"
+        list.Refresh()
     End Sub
 
-    Private Shared Sub CollapseList(ByVal sender As ListView)
+    Private Shared Sub CollapseList(ByVal list As ListView)
         ' At 20 px only the header shows.
-        Dim interval = 20 'minval
-        sender.Height = interval
-        sender.Columns(0).Text = "Click to Filter"
-        sender.Refresh()
+        list.Height = 20 'minval
+        list.Columns(0).Text = "Click to Filter"
+        list.Refresh()
     End Sub
 
     Private Sub ToggleListExpansion(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvList.ColumnClick
