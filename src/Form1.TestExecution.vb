@@ -19,7 +19,7 @@ Partial Public Class Form1
         ' otherwise; it is used in the chart title.
         Dim testName As String = IIf(IsDBNull(sDataGridTestConfig.Item("PACKAGE_NAME", sDataGridTestConfig.CurrentCell.RowIndex).Value), "", sDataGridTestConfig.Item("PACKAGE_NAME", sDataGridTestConfig.CurrentCell.RowIndex).Value & ".") & sDataGridTestConfig.Item("OBJECT_NAME", sDataGridTestConfig.CurrentCell.RowIndex).Value
         Dim queryText As String = ""
-        Dim queryRunStart As Long
+        Dim runNumber As Long
         Dim queryRunStartText As String, queryRunEndText As String
         ' -1 means the run count has not been read yet.
         Dim numOfRuns As Integer = -1
@@ -84,15 +84,15 @@ Partial Public Class Form1
                                                                                               Return Not IsDBNull(row.Cells("GROUP_ID").Value)
                                                                                           End Function).GroupBy(Function(row As DataGridViewRow)
                                                                                                                     Return row.Cells("QUERY_VALUE").Value
-                                                                                                                End Function, Function(g As Object, row As IEnumerable(Of DataGridViewRow)) New With {Key .QUERY = g, Key .Groups = row}).ToList
+                                                                                                                End Function, Function(g As Object, rows As IEnumerable(Of DataGridViewRow)) New With {Key .QUERY = g, Key .Rows = rows}).ToList
         Using connection As New OracleConnection()
             connection.ConnectionString = conSourceConnectionString
             For Each group In groupTableList
                 Dim groupQuery As String
                 ' This loop body runs exactly once.
                 For groupRun As Integer = 0 To 0
-                    Dim groupEnumerator As Integer = 0
-                    groupQuery = group.Groups.ElementAtOrDefault(0).Cells("QUERY_VALUE").Value
+                    Dim argumentRowNumber As Integer = 0
+                    groupQuery = group.Rows.ElementAtOrDefault(0).Cells("QUERY_VALUE").Value
 
                     ' The configured query is wrapped to shuffle its rows and keep at most
                     ' NUM_OF_EXECUTION_RUNS of them. It must be a query that still parses with "
@@ -126,25 +126,25 @@ Partial Public Class Form1
                             cmd.CommandText = groupQuery
 
                             Try
-StartPoint:
+RunGroupQuery:
                                 Dim dataReader As OracleDataReader = cmd.ExecuteReader
                                 If dataReader.HasRows Then
-                                    Dim dataTable As DataTable = dataReader.GetSchemaTable()
+                                    Dim schemaTable As DataTable = dataReader.GetSchemaTable()
                                     If testArgConnection.State = ConnectionState.Closed Then
                                         testArgConnection.Open()
                                     End If
                                     While dataReader.Read
-                                        groupEnumerator = groupEnumerator + 1
+                                        argumentRowNumber = argumentRowNumber + 1
                                         'write data to db 
                                         Dim tempvalueString As String = ""
-                                        For tt As Integer = 0 To dataReader.FieldCount - 1
-                                            If tt = 0 Then
+                                        For columnIndex As Integer = 0 To dataReader.FieldCount - 1
+                                            If columnIndex = 0 Then
                                                 ' Columns whose schema type name is DateTime are
                                                 ' written as eight digits: year, month, day.
                                                 ' Everything else uses its ToString text.
-                                                tempvalueString = If(dataTable.Rows(tt).Item(11).Name = "DateTime", dataReader.GetOracleDate(tt).Value.ToString("yyyyMMdd"), dataReader(tt).ToString)
+                                                tempvalueString = If(schemaTable.Rows(columnIndex).Item(11).Name = "DateTime", dataReader.GetOracleDate(columnIndex).Value.ToString("yyyyMMdd"), dataReader(columnIndex).ToString)
                                             Else
-                                                tempvalueString = tempvalueString & "|" & If(dataTable.Rows(tt).Item(11).Name = "DateTime", dataReader.GetOracleDate(tt).Value.ToString("yyyyMMdd"), dataReader(tt).ToString)
+                                                tempvalueString = tempvalueString & "|" & If(schemaTable.Rows(columnIndex).Item(11).Name = "DateTime", dataReader.GetOracleDate(columnIndex).Value.ToString("yyyyMMdd"), dataReader(columnIndex).ToString)
                                             End If
                                         Next
                                         Dim currentrowid As Integer = 0
@@ -158,14 +158,14 @@ StartPoint:
                                         ' gets the first column, and so on. A group with more rows
                                         ' than the query has columns fails at tempArray and lands
                                         ' in the outer Catch, which stops this group.
-                                        For Each ro As DataGridViewRow In group.Groups
+                                        For Each ro As DataGridViewRow In group.Rows
                                             'TEST_RUN_GROUP_ID, TEST_ID, TEST_ARG_GROUP_ID TEST_RUN_ID, ARGUMENT_NAME, VALUE
                                             testArgsCmd.Parameters("TEST_RUN_GROUP_ID").Value = testGroupNumber
                                             testArgsCmd.Parameters("TEST_ID").Value = TestID
                                             testArgsCmd.Parameters("TEST_ARG_GROUP_ID").Value = ro.Cells("GROUP_ID").Value
                                             ' This 1-based row number is what run N later sends as
                                             ' P_TEST_RUN_ID, so run N uses argument row N.
-                                            testArgsCmd.Parameters("TEST_ARG_GROUP_RUN").Value = groupEnumerator
+                                            testArgsCmd.Parameters("TEST_ARG_GROUP_RUN").Value = argumentRowNumber
                                             testArgsCmd.Parameters("ARGUMENT_NAME").Value = ro.Cells("ARGUMENT_NAME").Value.ToString
                                             testArgsCmd.Parameters("VALUE").Value = tempArray(currentrowid)
 
@@ -176,11 +176,11 @@ StartPoint:
                                                 MsgBox("Error while preparing test argument values with exception:" & ex.ToString, MsgBoxStyle.SystemModal)
                                                 isRunSuccess = 0
                                                 ' A failed insert for a row without GROUP_ID jumps
-                                                ' to EndOfForeach, which skips every test run and
+                                                ' to Finish, which skips every test run and
                                                 ' only resets the button and status text. Other
                                                 ' insert failures are shown and the loop carries on.
                                                 If IsDBNull(ro.Cells("GROUP_ID").Value) = True Then
-                                                    GoTo EndOfForeach
+                                                    GoTo Finish
                                                 End If
                                             End Try
                                             currentrowid = currentrowid + 1
@@ -197,9 +197,9 @@ StartPoint:
                                 ' are reused in a new random order. For example, 10 runs and 4
                                 ' returned rows give three passes numbered 1 to 12. A query with
                                 ' no rows leaves the count at 0 and is not repeated.
-                                If groupEnumerator > 0 Then
-                                    If groupEnumerator < Integer.Parse(CStr(sDataGridTestConfig.Item("NUM_OF_EXECUTION_RUNS", sDataGridTestConfig.CurrentCell.RowIndex).Value)) Then
-                                        GoTo StartPoint
+                                If argumentRowNumber > 0 Then
+                                    If argumentRowNumber < Integer.Parse(CStr(sDataGridTestConfig.Item("NUM_OF_EXECUTION_RUNS", sDataGridTestConfig.CurrentCell.RowIndex).Value)) Then
+                                        GoTo RunGroupQuery
                                     End If
 
                                 End If
@@ -221,11 +221,11 @@ StartPoint:
         ' slots 0 to N-1, any slot not filled stays 0, and all slots take part in the sort and
         ' median below.
         Dim testrunTimeArray(sDataGridTestConfig.Item("NUM_OF_EXECUTION_RUNS", sDataGridTestConfig.CurrentCell.RowIndex).Value) As Double
-        queryRunStart = 0
+        runNumber = 0
         ' numOfRuns stays -1 until the first pass reads the configuration, so the loop always runs
         ' at least once. 10000 is a hard upper limit on runs.
-        While (numOfRuns = -1 Or queryRunStart < numOfRuns) And (queryRunStart < 10000)
-            queryRunStart = queryRunStart + 1
+        While (numOfRuns = -1 Or runNumber < numOfRuns) And (runNumber < 10000)
+            runNumber = runNumber + 1
             Invoke(New MethodInvoker(Sub()
             _testProgressForm.txTestProgressText.Text = "Preparing query"
             _testProgressForm.txTestProgressText.Refresh()
@@ -235,8 +235,6 @@ StartPoint:
             If testArgConnection.State = ConnectionState.Closed Then
                 testArgConnection.Open()
             End If
-            _testRunCommand = New OracleCommand
-            _testRunCommand.Connection = testArgConnection
             _testRunCommand = testArgConnection.CreateCommand
             'Declare parameters: 
             _testRunCommand.Parameters.Add("P_TEST_RUN_GROUP_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
@@ -244,7 +242,7 @@ StartPoint:
             _testRunCommand.Parameters.Add("P_TEST_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
             _testRunCommand.Parameters("P_TEST_ID").Value = TestID
             _testRunCommand.Parameters.Add("P_TEST_RUN_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _testRunCommand.Parameters("P_TEST_RUN_ID").Value = queryRunStart
+            _testRunCommand.Parameters("P_TEST_RUN_ID").Value = runNumber
             _testRunCommand.Parameters.Add("P_QUERY", OracleDbType.Varchar2, 4000).Direction = System.Data.ParameterDirection.Output
             'Execute procedure command
             _testRunCommand.CommandText = "DBMAN_PROC_TEST_EXEC_PREP"
@@ -252,7 +250,7 @@ StartPoint:
             Try
                 _testRunCommand.ExecuteNonQuery()
                 queryText = _testRunCommand.Parameters("P_QUERY").Value.ToString
-            Catch errorl As Exception
+            Catch ex As Exception
                 ' If preparing fails, the run still goes ahead with this marker text, which is
                 ' also what gets stored in QUERY for the run.
                 queryText = "/*error in query prepare statement*/"
@@ -344,7 +342,7 @@ StartPoint:
                             connection.Close()
                             ' Jumps past row counting and the reader close, straight to saving
                             ' this failed run.
-                            GoTo endoftest
+                            GoTo SaveRun
                         End Try
 
                     ElseIf IsNothing(resultStatusParameter) And Not IsNothing(resultCursorParameter) Then
@@ -389,7 +387,7 @@ StartPoint:
                             queryRunStartText = Date.Now.ToString("yyyy-MM-dd HH:mm:ss:ffffff")
                             queryRunEndText = Date.Now.ToString("yyyy-MM-dd HH:mm:ss:ffffff")
                             connection.Close()
-                            GoTo endoftest
+                            GoTo SaveRun
                         End Try
 
                     ElseIf Not IsNothing(resultStatusParameter) And IsNothing(resultCursorParameter) Then
@@ -437,7 +435,7 @@ StartPoint:
                             queryRunStartText = Date.Now.ToString("yyyy-MM-dd HH:mm:ss:ffffff")
                             queryRunEndText = Date.Now.ToString("yyyy-MM-dd HH:mm:ss:ffffff")
                             connection.Close()
-                            GoTo endoftest
+                            GoTo SaveRun
                         End Try
 
                     Else
@@ -473,7 +471,7 @@ StartPoint:
                             queryRunStartText = Date.Now.ToString("yyyy-MM-dd HH:mm:ss:ffffff")
                             queryRunEndText = Date.Now.ToString("yyyy-MM-dd HH:mm:ss:ffffff")
                             connection.Close()
-                            GoTo endoftest
+                            GoTo SaveRun
                         End Try
                     End If
                 End Using
@@ -498,13 +496,13 @@ StartPoint:
             _testProgressForm.txTestProgressText.Refresh()
             End Sub))
 ' Reached both after a normal run and from a failed execution, so every run is stored.
-endoftest:
+SaveRun:
             'Save to db
-            Using connectionXip As New OracleConnection()
-                connectionXip.ConnectionString = conConnectionString
-                connectionXip.Open()
+            Using resultsConnection As New OracleConnection()
+                resultsConnection.ConnectionString = conConnectionString
+                resultsConnection.Open()
                 Using cmd As New OracleCommand
-                    cmd.Connection = connectionXip
+                    cmd.Connection = resultsConnection
                     ' TO_TIMESTAMP uses the same layout as the stamps from the block and from the
                     ' client clock on failure.
                     cmd.CommandText = "INSERT INTO DBMAN_PROC_TEST_RUNS (TEST_RUN_GROUP_ID, TEST_ID, TEST_RUN_ID, RUN_START, " &
@@ -517,7 +515,7 @@ endoftest:
                     cmd.Parameters.Add("TEST_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
                     cmd.Parameters("TEST_ID").Value = TestID
                     cmd.Parameters.Add("TEST_RUN_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-                    cmd.Parameters("TEST_RUN_ID").Value = queryRunStart
+                    cmd.Parameters("TEST_RUN_ID").Value = runNumber
                     cmd.Parameters.Add("RUN_START", OracleDbType.Varchar2, 50).Direction = System.Data.ParameterDirection.Input
                     cmd.Parameters("RUN_START").Value = queryRunStartText
                     cmd.Parameters.Add("RUN_END", OracleDbType.Varchar2, 50).Direction = System.Data.ParameterDirection.Input
@@ -533,7 +531,7 @@ endoftest:
                     cmd.Parameters.Add("ORA_ERROR_MESSAGE", OracleDbType.Varchar2, 4000).Direction = System.Data.ParameterDirection.Input
                     cmd.Parameters("ORA_ERROR_MESSAGE").Value = errorText
                     cmd.ExecuteNonQuery()
-                    connectionXip.Close()
+                    resultsConnection.Close()
                 End Using
             End Using
             testArgConnection.Close()
@@ -554,7 +552,7 @@ endoftest:
             ' 1234 ms becomes 1.234.
             Dim miliSeconds As Integer = CInt(timeSpent.TotalMilliseconds)
             Invoke(New MethodInvoker(Sub()
-            _testProgressForm.txNumOfTests.Text = queryRunStart
+            _testProgressForm.txNumOfTests.Text = runNumber
             If isRunSuccess = 0 Then
 
                 _testProgressForm.txNumOfErrors.Text = Integer.Parse(_testProgressForm.txNumOfErrors.Text) + 1
@@ -572,19 +570,19 @@ endoftest:
             End Sub))
             sumExecutionTime = sumExecutionTime + (miliSeconds / 1000)
             ' Run 1 goes to slot 0.
-            testrunTimeArray(queryRunStart - 1) = miliSeconds / 1000
+            testrunTimeArray(runNumber - 1) = miliSeconds / 1000
             ' Cancellation is checked after the run is saved, so runs already stored remain. The
             ' jump skips the final average, median and total.
             If testRunWorker.CancellationPending Then
                 e.Cancel = True
-                GoTo EndOfForeach
+                GoTo Finish
 
             End If
             Invoke(New MethodInvoker(Sub()
-            txTestResultProgressBar.Text = queryRunStart.ToString & " / " & numOfRuns.ToString
+            txTestResultProgressBar.Text = runNumber.ToString & " / " & numOfRuns.ToString
             End Sub))
             ' Percent done; for example, run 3 of 10 reports 30.
-            testRunWorker.ReportProgress((queryRunStart / numOfRuns) * 100, (CStr(queryRunStart) + "/" + CStr(miliSeconds / 1000)).ToString)
+            testRunWorker.ReportProgress((runNumber / numOfRuns) * 100, CStr(runNumber) + "/" + CStr(miliSeconds / 1000))
             timeSpent = DateTime.Now.Subtract(lastReport)
             miliSeconds = CInt(timeSpent.TotalMilliseconds)
 
@@ -593,15 +591,15 @@ endoftest:
             If miliSeconds / 1000 > 0.5 Then
                 lastReport = Date.Now
                 Invoke(New MethodInvoker(Sub()
-                _testProgressForm.txAvgDur.Text = Decimal.Round(sumExecutionTime / (queryRunStart), 3, MidpointRounding.AwayFromZero)
+                _testProgressForm.txAvgDur.Text = Decimal.Round(sumExecutionTime / (runNumber), 3, MidpointRounding.AwayFromZero)
                 _testProgressForm.txAvgDur.Refresh()
                 End Sub))
             End If
 
         End While
-        ' queryRunStart now equals the number of runs executed.
+        ' runNumber now equals the number of runs executed.
         Invoke(New MethodInvoker(Sub()
-        _testProgressForm.txAvgDur.Text = Decimal.Round(sumExecutionTime / (queryRunStart), 3, MidpointRounding.AwayFromZero)
+        _testProgressForm.txAvgDur.Text = Decimal.Round(sumExecutionTime / (runNumber), 3, MidpointRounding.AwayFromZero)
         _testProgressForm.txAvgDur.Refresh()
 
 
@@ -613,7 +611,7 @@ endoftest:
         _testProgressForm.txMedianDur.Text = MedianValue
         _testProgressForm.txTotalDur.Text = Math.Round(sumExecutionTime, 4, MidpointRounding.AwayFromZero)
         End Sub))
-EndOfForeach:
+Finish:
         Invoke(New MethodInvoker(Sub()
         btProcTesterExecuteTest.Enabled = True
         _testProgressForm.txTestProgressText.Text = "Finished!"
