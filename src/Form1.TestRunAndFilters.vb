@@ -36,14 +36,14 @@ Partial Public Class Form1
 
         _testProgressForm.Chart1.Series(0).XValueMember = "RUN_ID"
         _testProgressForm.Chart1.Series(0).YValueMembers = "DURATION"
-        CType(_testProgressForm.Chart1.ChartAreas(0).AxisY, Axis).IntervalAutoMode = CType(-1, IntervalAutoMode)
-        CType(_testProgressForm.Chart1.Series(0), DataVisualization.Charting.Series).ChartType = SeriesChartType.Line
-        CType(_testProgressForm.Chart1.Series(0), DataVisualization.Charting.Series).YValueType = ChartValueType.Double
+        _testProgressForm.Chart1.ChartAreas(0).AxisY.IntervalAutoMode = CType(-1, IntervalAutoMode)
+        _testProgressForm.Chart1.Series(0).ChartType = SeriesChartType.Line
+        _testProgressForm.Chart1.Series(0).YValueType = ChartValueType.Double
 
         ' UserState must be "runId/duration", with at least one "/". A decimal comma is turned
         ' into a dot, so "12/1,25" plots run 12 at 1.25.
         Dim dataLine As String() = Regex.Split(e.UserState, "/")
-        CType(_testProgressForm.Chart1.Series(0), DataVisualization.Charting.Series).Points.AddXY(dataLine(0), dataLine(1).Replace(",", "."))
+        _testProgressForm.Chart1.Series(0).Points.AddXY(dataLine(0), dataLine(1).Replace(",", "."))
         _testProgressForm.Chart1.DataBind()
 
     End Sub
@@ -317,8 +317,6 @@ Partial Public Class Form1
 
     Private Sub LoadTestParameters(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttestOverwriteParam.Click
 
-        Dim rowShiftCollection As New List(Of DataGridViewRow)
-
         Using OracleCon As New OracleConnection()
             OracleCon.ConnectionString = conSourceConnectionString
             OracleCon.Open()
@@ -386,29 +384,29 @@ ORDER BY
 
                         End If
 
-                        Using exeDeployManager As New OracleCommand
+                        Using deleteCmd As New OracleCommand
 
-                            exeDeployManager.Connection = _databaseConnection
-                            exeDeployManager.CommandType = CommandType.Text
+                            deleteCmd.Connection = _databaseConnection
+                            deleteCmd.CommandType = CommandType.Text
                             ' Stored argument rows for this test are deleted directly in the
                             ' database. The in-memory copies are then dropped with Rows.Remove,
                             ' not Delete, so the adapter does not issue a second delete for them.
                             ' The rows read below are added as new and are inserted by the adapter
                             ' update.
-                            exeDeployManager.CommandText = "DELETE FROM DBMAN_PROC_ARG_DEFINITION where TEST_ID = :TEST_ID"
-                            exeDeployManager.Parameters.Add("TEST_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                            exeDeployManager.Parameters("TEST_ID").Value = Integer.Parse(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value)
-                            exeDeployManager.ExecuteNonQuery()
+                            deleteCmd.CommandText = "DELETE FROM DBMAN_PROC_ARG_DEFINITION where TEST_ID = :TEST_ID"
+                            deleteCmd.Parameters.Add("TEST_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                            deleteCmd.Parameters("TEST_ID").Value = Integer.Parse(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value)
+                            deleteCmd.ExecuteNonQuery()
 
                         End Using
 
-                        Dim productRows = From row In _testDataSet.Tables("Table2")
+                        Dim testArgumentRows = From row In _testDataSet.Tables("Table2")
                              Where row("TEST_ID") = Integer.Parse(sDataGridTestConfig.Item(0, sDataGridTestConfig.CurrentCell.RowIndex).Value)
                              Select row
 
                         ' ToList takes a snapshot first, because removing rows while still
                         ' enumerating the query would change the collection under it.
-                        For Each rowToDelete In productRows.ToList
+                        For Each rowToDelete In testArgumentRows.ToList
                             _testDataSet.Tables("Table2").Rows.Remove(rowToDelete)
                         Next
 
@@ -472,7 +470,7 @@ ORDER BY
         End If
     End Sub
 
-    Private Sub IgnoreTestRunCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles loadRunWorker.RunWorkerCompleted
+    Private Sub IgnoreProjectLoadCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles loadRunWorker.RunWorkerCompleted
 
     End Sub
 
@@ -492,13 +490,13 @@ ORDER BY
 
     End Sub
 
-    Private Sub LoadEnvironmentComparison(dtb As DataTable)
+    Private Sub LoadEnvironmentComparison(environmentObjects As DataTable)
 
-        If Not IsNothing(dtb) Then
+        If Not IsNothing(environmentObjects) Then
 
             ' Rows are grouped by object type and name, giving one output row per object across
             ' all environments.
-            Dim queryGroupBy = (From obj In dtb.AsEnumerable
+            Dim queryGroupBy = (From obj In environmentObjects.AsEnumerable
                                Group By OBJECT_TYPE = obj("OBJECT_TYPE"), OBJECT_NAME = obj("OBJECT_NAME")
                                Into Groups = Group).ToList
 
@@ -507,28 +505,28 @@ ORDER BY
             sDataGridEnvironmentsComparison.ScrollBars = ScrollBars.Both
             sDataGridEnvironmentsComparison.Enabled = True
 
-            Dim dtTable As New DataTable
-            dtTable.Columns.Add("OBJECT_TYPE", GetType(String))
-            dtTable.Columns.Add("OBJECT_NAME", GetType(String))
-            dtTable.Columns.Add("DEV", GetType(DateTime))
-            dtTable.Columns.Add("TEST", GetType(DateTime))
-            dtTable.Columns.Add("PROD", GetType(DateTime))
+            Dim comparisonTable As New DataTable
+            comparisonTable.Columns.Add("OBJECT_TYPE", GetType(String))
+            comparisonTable.Columns.Add("OBJECT_NAME", GetType(String))
+            comparisonTable.Columns.Add("DEV", GetType(DateTime))
+            comparisonTable.Columns.Add("TEST", GetType(DateTime))
+            comparisonTable.Columns.Add("PROD", GetType(DateTime))
 
-            dtTable.Columns.Add("DEV_INVALID", GetType(String))
-            dtTable.Columns.Add("TEST_INVALID", GetType(String))
-            dtTable.Columns.Add("PROD_INVALID", GetType(String))
+            comparisonTable.Columns.Add("DEV_INVALID", GetType(String))
+            comparisonTable.Columns.Add("TEST_INVALID", GetType(String))
+            comparisonTable.Columns.Add("PROD_INVALID", GetType(String))
 
             ' This starts at -1 so the increment below makes it 0 for the first added row. It then
             ' always equals the index of the row just added.
-            Dim rowCount As Integer = -1
+            Dim rowIndex As Integer = -1
 
             For Each group In queryGroupBy
-                rowCount = rowCount + 1
+                rowIndex = rowIndex + 1
                 ' Only five values are given, so the three invalid flag columns start as DBNull.
                 ' An environment with no row for this object keeps a null date.
-                dtTable.Rows.Add(group.OBJECT_TYPE.ToString, group.OBJECT_NAME.ToString, Nothing, Nothing, Nothing)
-                dtTable.Columns(2).AllowDBNull = True
-                dtTable.Columns(2).ReadOnly = False
+                comparisonTable.Rows.Add(group.OBJECT_TYPE.ToString, group.OBJECT_NAME.ToString, Nothing, Nothing, Nothing)
+                comparisonTable.Columns(2).AllowDBNull = True
+                comparisonTable.Columns(2).ReadOnly = False
 
                 environmentCounter = 0
                 For Each dataRowObject In group.Groups
@@ -537,13 +535,13 @@ ORDER BY
                     ' date column: 1 goes to DEV (2), 2 to TEST (3), 3 to PROD (4). Any other
                     ' value falls outside those columns. If one object has two rows for the same
                     ' environment, the later row overwrites the earlier.
-                    dtTable.Rows(rowCount).Item(Short.Parse(group.Groups(environmentCounter)("ENVIRONMENT_TYPE")) + 1) = group.Groups(environmentCounter)("LAST_DDL_TIME")
+                    comparisonTable.Rows(rowIndex).Item(Short.Parse(group.Groups(environmentCounter)("ENVIRONMENT_TYPE")) + 1) = group.Groups(environmentCounter)("LAST_DDL_TIME")
                     If group.Groups(environmentCounter)("STATUS") <> "VALID" Then
                         ' Plus 4 picks the matching invalid flag: environment 1 goes to
                         ' DEV_INVALID (5) and 3 goes to PROD_INVALID (7). A flag is written only
                         ' for a status other than VALID, so a valid object leaves the cell DBNull
                         ' rather than 0.
-                        dtTable.Rows(rowCount).Item(Short.Parse(group.Groups(environmentCounter)("ENVIRONMENT_TYPE")) + 4) = 1
+                        comparisonTable.Rows(rowIndex).Item(Short.Parse(group.Groups(environmentCounter)("ENVIRONMENT_TYPE")) + 4) = 1
                     End If
                     environmentCounter = environmentCounter + 1
 
@@ -557,10 +555,10 @@ ORDER BY
                 ' whatever the user's culture. An object is kept when any one environment changed
                 ' on or after the chosen date. A null date in one environment does not match, but
                 ' it does not exclude the object either.
-                dv = New DataView(dtTable, String.Format(CultureInfo.InvariantCulture.DateTimeFormat, "DEV >= #{0}#", dtDDLDevChgDate.Value) + " OR " + String.Format(CultureInfo.InvariantCulture.DateTimeFormat, "TEST >= #{0}#", dtDDLDevChgDate.Value) + " OR " + String.Format(CultureInfo.InvariantCulture.DateTimeFormat, "PROD >= #{0}#", dtDDLDevChgDate.Value), "OBJECT_TYPE Asc, OBJECT_NAME Asc", DataViewRowState.CurrentRows)
+                dv = New DataView(comparisonTable, String.Format(CultureInfo.InvariantCulture.DateTimeFormat, "DEV >= #{0}#", dtDDLDevChgDate.Value) + " OR " + String.Format(CultureInfo.InvariantCulture.DateTimeFormat, "TEST >= #{0}#", dtDDLDevChgDate.Value) + " OR " + String.Format(CultureInfo.InvariantCulture.DateTimeFormat, "PROD >= #{0}#", dtDDLDevChgDate.Value), "OBJECT_TYPE Asc, OBJECT_NAME Asc", DataViewRowState.CurrentRows)
             Else
                 ' This filter keeps every row, so the view is created only to apply the same sort.
-                dv = New DataView(dtTable, "1 = 1 ", "OBJECT_TYPE Asc, OBJECT_NAME Asc", DataViewRowState.CurrentRows)
+                dv = New DataView(comparisonTable, "1 = 1 ", "OBJECT_TYPE Asc, OBJECT_NAME Asc", DataViewRowState.CurrentRows)
             End If
 
             sDataGridEnvironmentsComparison.DataSource = dv
