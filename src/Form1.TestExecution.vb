@@ -235,21 +235,21 @@ RunGroupQuery:
             If testArgConnection.State = ConnectionState.Closed Then
                 testArgConnection.Open()
             End If
-            _testRunCommand = testArgConnection.CreateCommand
+            _repositoryCommand = testArgConnection.CreateCommand
             'Declare parameters: 
-            _testRunCommand.Parameters.Add("P_TEST_RUN_GROUP_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _testRunCommand.Parameters("P_TEST_RUN_GROUP_ID").Value = testGroupNumber
-            _testRunCommand.Parameters.Add("P_TEST_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _testRunCommand.Parameters("P_TEST_ID").Value = TestID
-            _testRunCommand.Parameters.Add("P_TEST_RUN_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
-            _testRunCommand.Parameters("P_TEST_RUN_ID").Value = runNumber
-            _testRunCommand.Parameters.Add("P_QUERY", OracleDbType.Varchar2, 4000).Direction = System.Data.ParameterDirection.Output
+            _repositoryCommand.Parameters.Add("P_TEST_RUN_GROUP_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
+            _repositoryCommand.Parameters("P_TEST_RUN_GROUP_ID").Value = testGroupNumber
+            _repositoryCommand.Parameters.Add("P_TEST_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
+            _repositoryCommand.Parameters("P_TEST_ID").Value = TestID
+            _repositoryCommand.Parameters.Add("P_TEST_RUN_ID", OracleDbType.Int64).Direction = System.Data.ParameterDirection.Input
+            _repositoryCommand.Parameters("P_TEST_RUN_ID").Value = runNumber
+            _repositoryCommand.Parameters.Add("P_QUERY", OracleDbType.Varchar2, 4000).Direction = System.Data.ParameterDirection.Output
             'Execute procedure command
-            _testRunCommand.CommandText = "DBMAN_PROC_TEST_EXEC_PREP"
-            _testRunCommand.CommandType = CommandType.StoredProcedure
+            _repositoryCommand.CommandText = "DBMAN_PROC_TEST_EXEC_PREP"
+            _repositoryCommand.CommandType = CommandType.StoredProcedure
             Try
-                _testRunCommand.ExecuteNonQuery()
-                queryText = _testRunCommand.Parameters("P_QUERY").Value.ToString
+                _repositoryCommand.ExecuteNonQuery()
+                queryText = _repositoryCommand.Parameters("P_QUERY").Value.ToString
             Catch ex As Exception
                 ' If preparing fails, the run still goes ahead with this marker text, which is
                 ' also what gets stored in QUERY for the run.

@@ -267,19 +267,19 @@ Partial Public Class Form1
                     Using con As New OracleConnection
                         con.ConnectionString = conConnectionString
                         con.Open()
-                        _testRunCommand = con.CreateCommand
+                        _repositoryCommand = con.CreateCommand
                         ' BindByName is left at its default here, so these parameters bind by
                         ' position. Their order must match the parameter order of
                         ' DBMAN_UPDATE_REVISION_NUMBER, whatever the names are.
-                        _testRunCommand.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _testRunCommand.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                        _testRunCommand.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _testRunCommand.Parameters("P_WORK_ID").Value = DataGridViewScripts(0, e.RowIndex).Value
-                        _testRunCommand.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                        _testRunCommand.Parameters("P_ENVIRONMENT_TYPE_ID").Value = deployEnvironmentType
-                        _testRunCommand.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
-                        _testRunCommand.CommandType = CommandType.StoredProcedure
-                        _testRunCommand.ExecuteNonQuery()
+                        _repositoryCommand.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                        _repositoryCommand.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                        _repositoryCommand.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                        _repositoryCommand.Parameters("P_WORK_ID").Value = DataGridViewScripts(0, e.RowIndex).Value
+                        _repositoryCommand.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                        _repositoryCommand.Parameters("P_ENVIRONMENT_TYPE_ID").Value = deployEnvironmentType
+                        _repositoryCommand.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
+                        _repositoryCommand.CommandType = CommandType.StoredProcedure
+                        _repositoryCommand.ExecuteNonQuery()
                         con.Close()
                     End Using 'deploy status - revision number
                     ' Reloads the grid so the new deploy date and revision show.

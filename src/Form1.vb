@@ -76,7 +76,7 @@ Partial Public Class Form1
     Private _sourceSchemaName As String
     Private _targetSchemaName As String
     Private _targetEnvironmentUser As String
-    Private _testRunCommand As OracleCommand
+    Private _repositoryCommand As OracleCommand
     Private _testAdapter As OracleDataAdapter
     Private _deployEnvironmentDataSet As System.Data.DataSet
     Private _dataTable As System.Data.DataTable
