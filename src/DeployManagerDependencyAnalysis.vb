@@ -17,14 +17,14 @@ Public Class DeployManagerDependencyAnalysis
     Public conSourceConnectionString As String
     Public conTargetConnectionString As String
 
-    Private Sub MyForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DeployManagerDependencyAnalysis_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TextArea.Lexer = Lexer.Sql
         TextArea.StyleResetDefault()
 
         ' Style 32 is Scintilla's default style; its font must be set before StyleClearAll copies
         ' it to every other style.
-        TextArea.Styles(32).Font = "Consolas"
-        TextArea.Styles(32).Size = 10
+        TextArea.Styles(Style.Default).Font = "Consolas"
+        TextArea.Styles(Style.Default).Size = 10
 
 
         ' StyleClearAll overwrites all styles with the default, so the SQL colors below have to be
@@ -62,13 +62,12 @@ Public Class DeployManagerDependencyAnalysis
         Panel1.Controls.Add(TextArea)
         TextArea.Dock = DockStyle.Fill
     End Sub
-    Private Sub sDataGrid2_CellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles sDataGridDependencyComparison.CellMouseDoubleClick
+    Private Sub sDataGridDependencyComparison_CellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles sDataGridDependencyComparison.CellMouseDoubleClick
         Dim formCurrentProgress As New MyMessageBox()
         formCurrentProgress.fnShowMessageNoSleep("Fetching DLL..", 0)
         ' The form stays disabled during the fetch so no second double-click starts another one;
         ' it is re-enabled at the end.
         Me.Enabled = False
-        Dim SQLConn As New OracleConnection
         Dim dtDDL As DataTable
 
         If sDataProjectContributorIsWriter = 1 Then
@@ -99,7 +98,7 @@ Public Class DeployManagerDependencyAnalysis
         formCurrentProgress.Dispose()
     End Sub
 
-    Private Sub sDataGrid2_RowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs) Handles sDataGridDependencyComparison.RowPrePaint
+    Private Sub sDataGridDependencyComparison_RowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs) Handles sDataGridDependencyComparison.RowPrePaint
         Dim row As DataGridViewRow = sDataGridDependencyComparison.Rows(e.RowIndex)
         ' Only the exact text "INVALID" is highlighted in the source column.
         row.Cells("SOURCE_STATUS").Style.BackColor = IIf(sDataGridDependencyComparison.Rows(e.RowIndex).Cells("SOURCE_STATUS").Value.ToString = "INVALID", Color.MistyRose, Nothing)
