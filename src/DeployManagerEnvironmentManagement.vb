@@ -28,32 +28,28 @@ Public Class DeployManagerEnvironmentManagement
         regHomes = regMain.OpenSubKey("SOFTWARE\ORACLE\ALL_HOMES")
         Dim realHome As Microsoft.Win32.RegistryKey
         If Not IsNothing(regHomes) AndAlso Not regHomes.Equals("") Then
-            Dim lastHome As Object
             Dim strLastHome As String = ""
-            Dim value As Object
-            Dim str As String
+            Dim oracleHomePath As String
             DeployManagerService.Log("GetOracleHome get LAST_HOME", logWriter)
-            lastHome = regHomes.GetValue("LAST_HOME")
-            strLastHome = lastHome.ToString
+            strLastHome = regHomes.GetValue("LAST_HOME").ToString
             DeployManagerService.Log("GetOracleHome OpenSubKey home", logWriter)
             ' LAST_HOME is appended to the key name. For example, LAST_HOME "0" opens
             ' SOFTWARE\ORACLE\HOME0.
             realHome = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\ORACLE\HOME" + strLastHome)
-            value = realHome.GetValue("ORACLE_HOME")
-            str = value.ToString
-            strOracleHome = str
-            Return str
+            oracleHomePath = realHome.GetValue("ORACLE_HOME").ToString
+            strOracleHome = oracleHomePath
+            Return oracleHomePath
         Else
             DeployManagerService.Log("GetOracleHome get env var ORACLE_HOME", logWriter)
-            Dim str As String
+            Dim oracleHomePath As String
             Try
-                str = System.Environment.GetEnvironmentVariable("ORACLE_HOME")
+                oracleHomePath = System.Environment.GetEnvironmentVariable("ORACLE_HOME")
             Catch ex As Exception
-                str = ""
+                oracleHomePath = ""
             End Try
             DeployManagerService.Log("GetOracleHome get env var ORACLE_HOME done!", logWriter)
-            strOracleHome = str
-            Return str
+            strOracleHome = oracleHomePath
+            Return oracleHomePath
         End If
 
     End Function
@@ -114,9 +110,9 @@ Public Class DeployManagerEnvironmentManagement
                     If fiTNS.Length > 0 Then
                         Try
                             DeployManagerService.Log("LoadTNSNames Regex", logWriter)
-                            Dim mc_tns As Integer
-                            For mc_tns = 0 To System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns).Count - 1
-                                DBNamesCollection.Add(System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(mc_tns).Value.Trim.Substring(0, System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(mc_tns).Value.Trim.IndexOf("=")))
+                            Dim matchIndex As Integer
+                            For matchIndex = 0 To System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns).Count - 1
+                                DBNamesCollection.Add(System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(matchIndex).Value.Trim.Substring(0, System.Text.RegularExpressions.Regex.Matches(My.Computer.FileSystem.ReadAllText(fiTNS.FullName), reg_expression_tns)(matchIndex).Value.Trim.IndexOf("=")))
                             Next
                         Catch ex As Exception
                             Throw New Exception(ex.Message)
@@ -135,25 +131,23 @@ Public Class DeployManagerEnvironmentManagement
         ' connection string is built yet.
         cbTNSNames.DataSource = DBNamesCollection
         encrypter = New Encrypt()
-        Using OracleConnection_sel As OracleConnection = New OracleConnection()
-            Dim strRepoConnectionString As String = "x"
+        Using repoConnection As OracleConnection = New OracleConnection()
             Try
-                strRepoConnectionString = encrypter.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString)
-                OracleConnection_sel.ConnectionString = strRepoConnectionString
+                repoConnection.ConnectionString = encrypter.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
 
-            Using OracleCommand_sel As OracleCommand = New OracleCommand()
-                OracleCommand_sel.Connection = OracleConnection_sel
-                OracleCommand_sel.CommandType = CommandType.Text
-                OracleCommand_sel.CommandText = "SELECT * FROM DBMAN_PROJECTS where IS_ACTIVE = 1 ORDER BY PROJECT_ID"
-                Using OracleDataAdapter1 As OracleDataAdapter = New OracleDataAdapter(OracleCommand_sel)
+            Using projectsCommand As OracleCommand = New OracleCommand()
+                projectsCommand.Connection = repoConnection
+                projectsCommand.CommandType = CommandType.Text
+                projectsCommand.CommandText = "SELECT * FROM DBMAN_PROJECTS where IS_ACTIVE = 1 ORDER BY PROJECT_ID"
+                Using projectsAdapter As OracleDataAdapter = New OracleDataAdapter(projectsCommand)
                     'create the DataSet
-                    Using DataSet1 As DataSet = New DataSet()
+                    Using projectsDataSet As DataSet = New DataSet()
                         Try
-                            OracleDataAdapter1.Fill(DataSet1)
-                            g_projectsMasterList = DataSet1.Tables(0)
+                            projectsAdapter.Fill(projectsDataSet)
+                            g_projectsMasterList = projectsDataSet.Tables(0)
                             With cbEnvironmentProject
                                 .DataSource = g_projectsMasterList
                                 .ValueMember = "PROJECT_ID"
@@ -177,7 +171,7 @@ Public Class DeployManagerEnvironmentManagement
         loadConnectionString()
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
+    Private Sub CloseButton_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Me.Close()
     End Sub
 
@@ -246,50 +240,50 @@ Public Class DeployManagerEnvironmentManagement
             encrypter = New Encrypt()
         End If
         Dim currMessage As New MyMessageBox()
-        Dim castType As Short
+        Dim environmentType As Short
         ' The environment type comes from the radio button Tag: DEV is 1, TEST is 2 and PROD is 3.
         ' PROD is the fallback when neither DEV nor TEST is checked.
         If rbDEV.Checked Then
-            castType = CShort(Integer.Parse(CStr(rbDEV.Tag)))
+            environmentType = CShort(Integer.Parse(CStr(rbDEV.Tag)))
         ElseIf rbTEST.Checked Then
-            castType = CShort(Integer.Parse(CStr(rbTEST.Tag)))
+            environmentType = CShort(Integer.Parse(CStr(rbTEST.Tag)))
         Else
-            castType = CShort(Integer.Parse(CStr(rbPROD.Tag)))
+            environmentType = CShort(Integer.Parse(CStr(rbPROD.Tag)))
         End If
-        Using OracleConnection_ins As OracleConnection = New OracleConnection()
+        Using connection As OracleConnection = New OracleConnection()
             ' txtConnString holds only the Data Source part, and the credentials are appended
             ' here. Example: "Data Source=MYDB;User ID=APP;Password=<password>".
-            OracleConnection_ins.ConnectionString = txtConnString.Text & ";User ID=" & txUserName.Text & ";Password=" & txPassword.Text
+            connection.ConnectionString = txtConnString.Text & ";User ID=" & txUserName.Text & ";Password=" & txPassword.Text
             Try
                 currMessage.fnShowMessage("Trying to connect to environment...", 0)
-                OracleConnection_ins.Open()
-                If OracleConnection_ins.State = ConnectionState.Open Then
+                connection.Open()
+                If connection.State = ConnectionState.Open Then
                     'SAVE ENV
                     currMessage.fnShowMessageNoSleep("OK! Trying to connect to repository...", 0)
                     currMessage.label.Refresh()
                     ' The connection is closed before its connection string is replaced, so the
                     ' same object can be reused for the repository.
-                    OracleConnection_ins.Close()
-                    OracleConnection_ins.ConnectionString = encrypter.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString)
+                    connection.Close()
+                    connection.ConnectionString = encrypter.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString)
                     Try
-                        OracleConnection_ins.Open()
+                        connection.Open()
                     Catch ex As Exception
                         ' The repository open failure is handled here, so the State check below
                         ' skips the save and leaves the dialog open for another try.
                         MsgBox("Failed connecting to repository connection string, with error:" & ex.Message, MsgBoxStyle.SystemModal)
 
                     End Try
-                    If OracleConnection_ins.State = ConnectionState.Open Then
-                        Using OracleCommand_ins As OracleCommand = New OracleCommand()
-                            OracleCommand_ins.Connection = OracleConnection_ins
+                    If connection.State = ConnectionState.Open Then
+                        Using mergeCommand As OracleCommand = New OracleCommand()
+                            mergeCommand.Connection = connection
                             ' Binding is by name, so the Add calls below need not follow the order
                             ' of the placeholders in the SQL.
-                            OracleCommand_ins.BindByName = True
-                            OracleCommand_ins.CommandType = CommandType.Text
+                            mergeCommand.BindByName = True
+                            mergeCommand.CommandType = CommandType.Text
                             ' On update, connection string, password, project and type go through
                             ' NVL, so a NULL bind keeps the stored value. Name, user, active flag
                             ' and schema are always overwritten.
-                            OracleCommand_ins.CommandText = _
+                            mergeCommand.CommandText = _
     "
 MERGE INTO DBMAN_ENVIRONMENTS e
 USING ( SELECT :ENVIRONMENT_ID AS ENVIRONMENT_ID, :ENVIRONMENT_NAME AS ENVIRONMENT_NAME, :ENVIRONMENT_CONNECTION_STRING AS ENVIRONMENT_CONNECTION_STRING, :ENVIRONMENT_USER AS ENVIRONMENT_USER, :ENVIRONMENT_PASSWORD AS ENVIRONMENT_PASSWORD, :IS_ACTIVE AS IS_ACTIVE, :PROJECT_ID as PROJECT_ID, :ENVIRONMENT_TYPE as ENVIRONMENT_TYPE, :SCHEMA_NAME AS SCHEMA_NAME FROM DUAL )rs 
@@ -306,35 +300,35 @@ e.IS_ACTIVE = rs.IS_ACTIVE,
 e.PROJECT_ID=NVL(rs.PROJECT_ID,e.PROJECT_ID),
 e.ENVIRONMENT_TYPE=NVL(rs.ENVIRONMENT_TYPE,e.ENVIRONMENT_TYPE),
 e.SCHEMA_NAME=rs.SCHEMA_NAME"
-                            With OracleCommand_ins.Parameters
+                            With mergeCommand.Parameters
                                 .Add("ENVIRONMENT_ID", Oracle.ManagedDataAccess.Client.OracleDbType.Int32).Direction = ParameterDirection.Input
                                 ' The designer default ID of -1 means a new record. It is bound as
                                 ' NULL, and NULL = x is never true in the MERGE ON clause, so the
                                 ' row is inserted with the next SEQ_DBMAN_ENVIRONMENTS value. Any
                                 ' other ID updates the existing row.
-                                OracleCommand_ins.Parameters("ENVIRONMENT_ID").Value = IIf(Integer.Parse(txEnvironmentID.Text) = -1, System.DBNull.Value, Integer.Parse(txEnvironmentID.Text))
+                                mergeCommand.Parameters("ENVIRONMENT_ID").Value = IIf(Integer.Parse(txEnvironmentID.Text) = -1, System.DBNull.Value, Integer.Parse(txEnvironmentID.Text))
                                 .Add("ENVIRONMENT_NAME", Oracle.ManagedDataAccess.Client.OracleDbType.Varchar2, 100).Direction = ParameterDirection.Input
 
-                                OracleCommand_ins.Parameters("ENVIRONMENT_NAME").Value = txEnvironmentName.Text
+                                mergeCommand.Parameters("ENVIRONMENT_NAME").Value = txEnvironmentName.Text
                                 .Add("ENVIRONMENT_CONNECTION_STRING", Oracle.ManagedDataAccess.Client.OracleDbType.Varchar2, 1000).Direction = ParameterDirection.Input
-                                OracleCommand_ins.Parameters("ENVIRONMENT_CONNECTION_STRING").Value = txtConnString.Text
+                                mergeCommand.Parameters("ENVIRONMENT_CONNECTION_STRING").Value = txtConnString.Text
                                 .Add("ENVIRONMENT_USER", Oracle.ManagedDataAccess.Client.OracleDbType.Varchar2, 100).Direction = ParameterDirection.Input
 
-                                OracleCommand_ins.Parameters("ENVIRONMENT_USER").Value = txUserName.Text
+                                mergeCommand.Parameters("ENVIRONMENT_USER").Value = txUserName.Text
                                 .Add("ENVIRONMENT_PASSWORD", Oracle.ManagedDataAccess.Client.OracleDbType.Varchar2, 250).Direction = ParameterDirection.Input
                                 ' Only the encrypted password is stored. The repository connection
                                 ' string is read back through the same Encrypt class.
-                                OracleCommand_ins.Parameters("ENVIRONMENT_PASSWORD").Value = encrypter.encrypt(txPassword.Text)
+                                mergeCommand.Parameters("ENVIRONMENT_PASSWORD").Value = encrypter.encrypt(txPassword.Text)
                                 .Add("IS_ACTIVE", Oracle.ManagedDataAccess.Client.OracleDbType.Int32).Direction = ParameterDirection.Input
-                                OracleCommand_ins.Parameters("IS_ACTIVE").Value = IIf(chkEnvironmentActive.Checked, 1, 0)
+                                mergeCommand.Parameters("IS_ACTIVE").Value = IIf(chkEnvironmentActive.Checked, 1, 0)
                                 .Add("PROJECT_ID", Oracle.ManagedDataAccess.Client.OracleDbType.Int32).Direction = ParameterDirection.Input
-                                OracleCommand_ins.Parameters("PROJECT_ID").Value = Integer.Parse(CStr(cbEnvironmentProject.SelectedValue))
+                                mergeCommand.Parameters("PROJECT_ID").Value = Integer.Parse(CStr(cbEnvironmentProject.SelectedValue))
                                 .Add("ENVIRONMENT_TYPE", Oracle.ManagedDataAccess.Client.OracleDbType.Int32).Direction = ParameterDirection.Input
-                                OracleCommand_ins.Parameters("ENVIRONMENT_TYPE").Value = castType
+                                mergeCommand.Parameters("ENVIRONMENT_TYPE").Value = environmentType
                                 .Add("SCHEMA_NAME", Oracle.ManagedDataAccess.Client.OracleDbType.Varchar2, 50).Direction = ParameterDirection.Input
-                                OracleCommand_ins.Parameters("SCHEMA_NAME").Value = txEnvironmentSchema.Text
+                                mergeCommand.Parameters("SCHEMA_NAME").Value = txEnvironmentSchema.Text
                                 Try
-                                    OracleCommand_ins.ExecuteNonQuery()
+                                    mergeCommand.ExecuteNonQuery()
                                     currMessage.fnShowMessage("Saved!", 1)
                                     ' The dialog closes only after the MERGE succeeds.
                                     Me.Close()
