@@ -12,7 +12,7 @@ Public Class DeployManagerNewTestProcedureList
     Private sObjectType As String
     Private sObjectName As String
     Private sOwnerName As String
-    Private sTestPackages As DataSet
+    Private sProcedureArguments As DataSet
     Private rsEnvironmentid As Long
     Private rsPercOfTestArgs As Int16
     Private rsNumOfExecutionRuns As Int16
@@ -52,7 +52,7 @@ Public Class DeployManagerNewTestProcedureList
 
             sConnectionSource.Open()
 
-            sTestPackages = New DataSet
+            sProcedureArguments = New DataSet
 
             Using sSelCmd As New OracleCommand
 
@@ -121,7 +121,7 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
                 Using sSelAdapter As New OracleDataAdapter(sSelCmd)
 
-                    sSelAdapter.Fill(sTestPackages)
+                    sSelAdapter.Fill(sProcedureArguments)
 
                 End Using
 
@@ -131,7 +131,7 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
         ' object_rown restarts for each OBJECT_ID and OBJECT_NAME, ordered by OVERLOAD and then
         ' POSITION. This keeps one grid row per procedure name, the one from the lowest overload.
-        Dim sFirstRows As EnumerableRowCollection(Of DataRow) = sTestPackages.Tables(0).AsEnumerable.
+        Dim sFirstRows As EnumerableRowCollection(Of DataRow) = sProcedureArguments.Tables(0).AsEnumerable.
             Where(Function(row) row.Item("object_rown") = 1).
             Select(Function(row) row)
 
@@ -139,7 +139,7 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
         ' CopyToDataTable throws on an empty sequence, so it must stay inside this check. A
         ' non-empty result always has at least one row with object_rown = 1.
-        If sTestPackages.Tables(0).Rows.Count > 0 Then 'Checking if data has been returned
+        If sProcedureArguments.Tables(0).Rows.Count > 0 Then 'Checking if data has been returned
 
             sDataTable = sFirstRows.CopyToDataTable
 
@@ -192,14 +192,14 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
                 sConnect.Open()
 
-                Dim sUpdateCmd As OracleCommand = sConnect.CreateCommand
+                Dim sCommand As OracleCommand = sConnect.CreateCommand
 
-                sUpdateCmd.Connection = sConnect
+                sCommand.Connection = sConnect
 
-                sUpdateCmd.CommandText = "select SEQ_DBMAN_PROC_TEST_CONFIG.NEXTVAL as VTESTID from dual "
+                sCommand.CommandText = "select SEQ_DBMAN_PROC_TEST_CONFIG.NEXTVAL as VTESTID from dual "
 
                 Try
-                    sTEST_ID = Convert.ToInt64(sUpdateCmd.ExecuteScalar.ToString)
+                    sTEST_ID = Convert.ToInt64(sCommand.ExecuteScalar.ToString)
 
                 Catch ex As Exception
 
@@ -211,19 +211,19 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
 
                 ' The INSERT below binds only the parameters it adds itself.
-                sUpdateCmd.Parameters.Clear()
+                sCommand.Parameters.Clear()
 
                 ' The configuration row and all its argument rows are committed together, or none
                 ' of them are.
                 Dim sTransaction As OracleTransaction = sConnect.BeginTransaction(IsolationLevel.ReadCommitted)
 
-                sUpdateCmd.Transaction = sTransaction
+                sCommand.Transaction = sTransaction
 
                 Try
 
                     ' BindByName is still false here, so values bind by position. They must be
                     ' added in the same order as the VALUES list of the INSERT.
-                    With sUpdateCmd.Parameters
+                    With sCommand.Parameters
                         .Add("TEST_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
                         .Item("TEST_ID").Value = sTEST_ID
 
@@ -262,50 +262,50 @@ ORDER BY OBJECT_ID, OBJECT_NAME, OVERLOAD, POSITION
 
                     End With
 
-                    sUpdateCmd.CommandText =
+                    sCommand.CommandText =
                     "
                 INSERT INTO DBMAN_PROC_TEST_CONFIG (TEST_ID, ENVIRONMENT_ID, TEST_DESCRIPTION, OWNER, OBJECT_NAME, PACKAGE_NAME, PERC_OF_TEST_ARGS, NUM_OF_EXECUTION_RUNS, ABORT_TEST_AFTER_SEC, OVERLOAD, OUT_STATUS_ARGUMENT, OUT_CURSOR_ARGUMENT)
                 VALUES(:TEST_ID, :ENVIRONMENT_ID, :TEST_DESCRIPTION, :OWNER, :OBJECT_NAME, :PACKAGE_NAME, :PERC_OF_TEST_ARGS, :NUM_OF_EXECUTION_RUNS, :ABORT_TEST_AFTER_SEC, :OVERLOAD, :OUT_STATUS_ARGUMENT, :OUT_CURSOR_ARGUMENT)"
 
-                    sUpdateCmd.ExecuteNonQuery()
+                    sCommand.ExecuteNonQuery()
 
                     sMyMessageBox.fnShowMessageNoSleep("Getting procedure arguments...", 0)
 
                     ' Named binding is needed from here on. The parameters for the MERGE are added
                     ' in an order that differs from its placeholders, for example DATA_TYPE before
                     ' POSITION.
-                    sUpdateCmd.BindByName = True
+                    sCommand.BindByName = True
 
                     'Need to obtain rank to pick correct overloaded proc
-                    Dim sDataTablePack As DataTable = sTestPackages.Tables(0).AsEnumerable.
+                    Dim sOverloadArguments As DataTable = sProcedureArguments.Tables(0).AsEnumerable.
                             Where(Function(row) row.Item("rank") = sDataGridCreateTestProcedures("RANK", e.RowIndex).Value).
                             Select(Function(row) row).CopyToDataTable
 
                     'Execute for each argument
-                    For Each row As DataRow In sDataTablePack.Rows
+                    For Each row As DataRow In sOverloadArguments.Rows
 
-                        sUpdateCmd.Parameters.Clear()
+                        sCommand.Parameters.Clear()
 
                         ' Rows match on test and position only when the argument has a name and
                         ' position. Unnamed rows always take the INSERT branch.
-                        sUpdateCmd.CommandText =
+                        sCommand.CommandText =
                         "MERGE INTO DBMAN_PROC_ARG_DEFINITION e USING (SELECT :TEST_ID AS TEST_ID, :ARGUMENT_NAME AS ARGUMENT_NAME, :POSITION AS POSITION, :DATA_TYPE AS DATA_TYPE, :IN_OUT AS IN_OUT, :IS_REQUIRED AS IS_REQUIRED, :DEFAULT_VALUE AS DEFAULT_VALUE, :GROUP_ID AS GROUP_ID, :QUERY_VALUE as QUERY_VALUE FROM dual )rs 
 ON (rs.TEST_ID = e.TEST_ID AND e.POSITION = rs.POSITION and rs.ARGUMENT_NAME is not null and rs.POSITION is not null)
 WHEN MATCHED THEN UPDATE SET e.ARGUMENT_NAME = rs.ARGUMENT_NAME,e.DATA_TYPE = rs.DATA_TYPE,e.IN_OUT=rs.IN_OUT,e.IS_REQUIRED=rs.IS_REQUIRED,e.DEFAULT_VALUE=rs.DEFAULT_VALUE,e.GROUP_ID=rs.GROUP_ID,e.QUERY_VALUE=rs.QUERY_VALUE
 WHEN NOT MATCHED THEN INSERT (TEST_ID, ARGUMENT_NAME, POSITION, DATA_TYPE, IN_OUT, IS_REQUIRED, DEFAULT_VALUE, GROUP_ID, QUERY_VALUE) 
 VALUES (rs.TEST_ID, rs.ARGUMENT_NAME, rs.POSITION, rs.DATA_TYPE, rs.IN_OUT, rs.IS_REQUIRED, rs.DEFAULT_VALUE, rs.GROUP_ID, rs.QUERY_VALUE)"
 
-                        sUpdateCmd.Parameters.Add("TEST_ID", OracleDbType.Int64).Value = sTEST_ID
-                        sUpdateCmd.Parameters.Add("ARGUMENT_NAME", OracleDbType.Varchar2, 128).Value = row("ARGUMENT_NAME")
-                        sUpdateCmd.Parameters.Add("DATA_TYPE", OracleDbType.Varchar2, 30).Value = row("DATA_TYPE")
-                        sUpdateCmd.Parameters.Add("POSITION", OracleDbType.Int16).Value = row("POSITION")
-                        sUpdateCmd.Parameters.Add("IN_OUT", OracleDbType.Varchar2, 9).Value = row("IN_OUT")
-                        sUpdateCmd.Parameters.Add("IS_REQUIRED", OracleDbType.Int16).Value = DBNull.Value
-                        sUpdateCmd.Parameters.Add("DEFAULT_VALUE", OracleDbType.Varchar2, 500).Value = DBNull.Value
-                        sUpdateCmd.Parameters.Add("GROUP_ID", OracleDbType.Int16).Value = DBNull.Value
-                        sUpdateCmd.Parameters.Add("QUERY_VALUE", OracleDbType.Varchar2, 500).Value = DBNull.Value
+                        sCommand.Parameters.Add("TEST_ID", OracleDbType.Int64).Value = sTEST_ID
+                        sCommand.Parameters.Add("ARGUMENT_NAME", OracleDbType.Varchar2, 128).Value = row("ARGUMENT_NAME")
+                        sCommand.Parameters.Add("DATA_TYPE", OracleDbType.Varchar2, 30).Value = row("DATA_TYPE")
+                        sCommand.Parameters.Add("POSITION", OracleDbType.Int16).Value = row("POSITION")
+                        sCommand.Parameters.Add("IN_OUT", OracleDbType.Varchar2, 9).Value = row("IN_OUT")
+                        sCommand.Parameters.Add("IS_REQUIRED", OracleDbType.Int16).Value = DBNull.Value
+                        sCommand.Parameters.Add("DEFAULT_VALUE", OracleDbType.Varchar2, 500).Value = DBNull.Value
+                        sCommand.Parameters.Add("GROUP_ID", OracleDbType.Int16).Value = DBNull.Value
+                        sCommand.Parameters.Add("QUERY_VALUE", OracleDbType.Varchar2, 500).Value = DBNull.Value
 
-                        sUpdateCmd.ExecuteNonQuery()
+                        sCommand.ExecuteNonQuery()
 
                     Next
 
