@@ -4,8 +4,8 @@ Imports Oracle.ManagedDataAccess.Types
 Imports System.IO
 
 Public Class DeployManagerScriptWorkNew
-    Dim xc As OracleCommand ' Set command object for Oracle database
-    Dim DBConnDeployScriptEnvironmentNew As OracleConnection = New OracleConnection()
+    Dim DBCmdWorklist As OracleCommand ' Set command object for Oracle database
+    Dim DBConnRepository As OracleConnection = New OracleConnection()
     Public conConnectionString As String
 
     ''' <summary>
@@ -13,18 +13,18 @@ Public Class DeployManagerScriptWorkNew
     ''' </summary>
     Dim FrmDeployScriptEditLink As DeployManagerScriptEditLink = New DeployManagerScriptEditLink
 
-    Private Sub cmdCloseForm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeployScriptClose.Click
+    Private Sub btnDeployScriptClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeployScriptClose.Click
         ' Hiding keeps the instance and the entered values. Nothing is written to the database.
         Me.DialogResult = DialogResult.Cancel
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub BrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         OpenFileDialog1.ShowDialog()
     End Sub
 
     Private Sub OpenFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         ' The chosen path is added unchecked. The same file can be added more than once.
-        DeployScriptAssociatedCheckedList.Items.Add(OpenFileDialog1.FileName.ToString, False)
+        DeployScriptAssociatedCheckedList.Items.Add(OpenFileDialog1.FileName, False)
         DeployScriptAssociatedCheckedList.Refresh()
     End Sub
 
@@ -71,69 +71,69 @@ Public Class DeployManagerScriptWorkNew
             If (Integer.Parse(txtDeployScriptWorkID.Text) > 0) Then
                 '--- If the work_id is > 0, we update the given worklist entry in table DBMAN_WORKLIST
                 ' The table DBMAN_WORKLIST does not change the PROJECT_ID. The work is associated only to one project !
-                xc = New OracleCommand("UPDATE DBMAN_WORKLIST SET CONTRIBUTOR_ID = :CONTRIBUTOR_ID, WORK_TYPE_ID = :WORK_TYPE_ID, PROJECT_MODULE_ID = :PROJECT_MODULE_ID, PRIORITY = :PRIORITY, PERCENT_COMPLETE = :PERCENT_COMPLETE, DESCRIPTION = :DESCRIPTION, UPDATED_DATE = SYSDATE, ASSOCIATED_SCRIPTS = :ASSOCIATED_SCRIPTS, LINK = :LINK, RELATED_DB_OBJECT = :RELATED_DB_OBJECT WHERE WORK_ID = :WORK_ID", DBConnDeployScriptEnvironmentNew)
+                DBCmdWorklist = New OracleCommand("UPDATE DBMAN_WORKLIST SET CONTRIBUTOR_ID = :CONTRIBUTOR_ID, WORK_TYPE_ID = :WORK_TYPE_ID, PROJECT_MODULE_ID = :PROJECT_MODULE_ID, PRIORITY = :PRIORITY, PERCENT_COMPLETE = :PERCENT_COMPLETE, DESCRIPTION = :DESCRIPTION, UPDATED_DATE = SYSDATE, ASSOCIATED_SCRIPTS = :ASSOCIATED_SCRIPTS, LINK = :LINK, RELATED_DB_OBJECT = :RELATED_DB_OBJECT WHERE WORK_ID = :WORK_ID", DBConnRepository)
                 ' OracleCommand binds by position unless BindByName is set, so these
                 ' Parameters.Add calls must follow the order of the placeholders in the SQL text.
                 ' UPDATED_DATE uses SYSDATE and takes no bind.
-                xc.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64)
-                xc.Parameters("CONTRIBUTOR_ID").Value = cbScriptWorkContributor.SelectedValue
-                xc.Parameters.Add("WORK_TYPE_ID", OracleDbType.Int64)
-                xc.Parameters("WORK_TYPE_ID").Value = cbScriptWorkWorkType.SelectedValue
-                xc.Parameters.Add("PROJECT_MODULE_ID", OracleDbType.Int64)
-                xc.Parameters("PROJECT_MODULE_ID").Value = cbScriptWorkProjectModule.SelectedValue
-                xc.Parameters.Add("PRIORITY", OracleDbType.Int16)
-                xc.Parameters("PRIORITY").Value = scriptWorkPriority.Value
-                xc.Parameters.Add("PERCENT_COMPLETE", OracleDbType.Int16)
-                xc.Parameters("PERCENT_COMPLETE").Value = scriptWorkPercOfCompletion.Value
+                DBCmdWorklist.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("CONTRIBUTOR_ID").Value = cbScriptWorkContributor.SelectedValue
+                DBCmdWorklist.Parameters.Add("WORK_TYPE_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("WORK_TYPE_ID").Value = cbScriptWorkWorkType.SelectedValue
+                DBCmdWorklist.Parameters.Add("PROJECT_MODULE_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("PROJECT_MODULE_ID").Value = cbScriptWorkProjectModule.SelectedValue
+                DBCmdWorklist.Parameters.Add("PRIORITY", OracleDbType.Int16)
+                DBCmdWorklist.Parameters("PRIORITY").Value = scriptWorkPriority.Value
+                DBCmdWorklist.Parameters.Add("PERCENT_COMPLETE", OracleDbType.Int16)
+                DBCmdWorklist.Parameters("PERCENT_COMPLETE").Value = scriptWorkPercOfCompletion.Value
                 ' 4000 matches the MaxLength of the description box.
-                xc.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 4000)
-                xc.Parameters("DESCRIPTION").Value = tbScriptWorkDescription.Text
-                xc.Parameters.Add("ASSOCIATED_SCRIPTS", OracleDbType.Varchar2, 4000)
-                xc.Parameters("ASSOCIATED_SCRIPTS").Value = (StrNewScriptAssociatedList)
-                xc.Parameters.Add("LINK", OracleDbType.Varchar2, 4000)
-                xc.Parameters("LINK").Value = (scriptWorkLink.Tag)
-                xc.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2, 150)
-                xc.Parameters("RELATED_DB_OBJECT").Value = (txScriptWorkDBPackageProcedure.Text)
-                xc.Parameters.Add("WORK_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 4000)
+                DBCmdWorklist.Parameters("DESCRIPTION").Value = tbScriptWorkDescription.Text
+                DBCmdWorklist.Parameters.Add("ASSOCIATED_SCRIPTS", OracleDbType.Varchar2, 4000)
+                DBCmdWorklist.Parameters("ASSOCIATED_SCRIPTS").Value = (StrNewScriptAssociatedList)
+                DBCmdWorklist.Parameters.Add("LINK", OracleDbType.Varchar2, 4000)
+                DBCmdWorklist.Parameters("LINK").Value = (scriptWorkLink.Tag)
+                DBCmdWorklist.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2, 150)
+                DBCmdWorklist.Parameters("RELATED_DB_OBJECT").Value = (txScriptWorkDBPackageProcedure.Text)
+                DBCmdWorklist.Parameters.Add("WORK_ID", OracleDbType.Int64)
                 ' Integer.Parse throws on non-numeric text, and the Catch below reports that
                 ' error.
-                xc.Parameters("WORK_ID").Value = Integer.Parse(txtDeployScriptWorkID.Text)
+                DBCmdWorklist.Parameters("WORK_ID").Value = Integer.Parse(txtDeployScriptWorkID.Text)
             Else
                 ' for a new task, we do not provide the WORK_ID; it will be provided by the Oracle sequence when new line is added in table DBMAN_WORKLIST
                 ' we also need to know the project Id as the DBMAN_WORKLIST Oracle table is realtionshiped with DBMAN_PROJECTS
-                xc = New OracleCommand("INSERT INTO DBMAN_WORKLIST (WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, ASSOCIATED_SCRIPTS,LINK,RELATED_DB_OBJECT)" + _
+                DBCmdWorklist = New OracleCommand("INSERT INTO DBMAN_WORKLIST (WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, ASSOCIATED_SCRIPTS,LINK,RELATED_DB_OBJECT)" + _
                     "select SEQ_DBMAN_WORKLIST.NEXTVAL, :PROJECT_ID, :CONTRIBUTOR_ID, :WORK_TYPE_ID, :PROJECT_MODULE_ID, :PRIORITY, :PERCENT_COMPLETE, :DESCRIPTION, :ASSOCIATED_SCRIPTS, :LINK, :RELATED_DB_OBJECT" + _
-                    " from dual", DBConnDeployScriptEnvironmentNew)
+                    " from dual", DBConnRepository)
                 ' Binding is positional here too, so PROJECT_ID must be added first to match the
                 ' INSERT column list.
-                xc.Parameters.Add("PROJECT_ID", OracleDbType.Int64)
-                xc.Parameters("PROJECT_ID").Value = Integer.Parse(txtDeployScriptProjectID.Text)
-                xc.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64)
-                xc.Parameters("CONTRIBUTOR_ID").Value = Integer.Parse(cbScriptWorkContributor.SelectedValue)
-                xc.Parameters.Add("WORK_TYPE_ID", OracleDbType.Int64)
-                xc.Parameters("WORK_TYPE_ID").Value = Integer.Parse(cbScriptWorkWorkType.SelectedValue)
-                xc.Parameters.Add("PROJECT_MODULE_ID", OracleDbType.Int64)
-                xc.Parameters("PROJECT_MODULE_ID").Value = cbScriptWorkProjectModule.SelectedValue
-                xc.Parameters.Add("PRIORITY", OracleDbType.Int16)
-                xc.Parameters("PRIORITY").Value = scriptWorkPriority.Value
-                xc.Parameters.Add("PERCENT_COMPLETE", OracleDbType.Int16)
-                xc.Parameters("PERCENT_COMPLETE").Value = scriptWorkPercOfCompletion.Value
-                xc.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 4000)
-                xc.Parameters("DESCRIPTION").Value = tbScriptWorkDescription.Text
-                xc.Parameters.Add("ASSOCIATED_SCRIPTS", OracleDbType.Varchar2, 4000)
-                xc.Parameters("ASSOCIATED_SCRIPTS").Value = StrNewScriptAssociatedList
-                xc.Parameters.Add("LINK", OracleDbType.Varchar2, 4000)
-                xc.Parameters("LINK").Value = (scriptWorkLink.Tag)
-                xc.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2, 150)
-                xc.Parameters("RELATED_DB_OBJECT").Value = (txScriptWorkDBPackageProcedure.Text)
+                DBCmdWorklist.Parameters.Add("PROJECT_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("PROJECT_ID").Value = Integer.Parse(txtDeployScriptProjectID.Text)
+                DBCmdWorklist.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("CONTRIBUTOR_ID").Value = Integer.Parse(cbScriptWorkContributor.SelectedValue)
+                DBCmdWorklist.Parameters.Add("WORK_TYPE_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("WORK_TYPE_ID").Value = Integer.Parse(cbScriptWorkWorkType.SelectedValue)
+                DBCmdWorklist.Parameters.Add("PROJECT_MODULE_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("PROJECT_MODULE_ID").Value = cbScriptWorkProjectModule.SelectedValue
+                DBCmdWorklist.Parameters.Add("PRIORITY", OracleDbType.Int16)
+                DBCmdWorklist.Parameters("PRIORITY").Value = scriptWorkPriority.Value
+                DBCmdWorklist.Parameters.Add("PERCENT_COMPLETE", OracleDbType.Int16)
+                DBCmdWorklist.Parameters("PERCENT_COMPLETE").Value = scriptWorkPercOfCompletion.Value
+                DBCmdWorklist.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 4000)
+                DBCmdWorklist.Parameters("DESCRIPTION").Value = tbScriptWorkDescription.Text
+                DBCmdWorklist.Parameters.Add("ASSOCIATED_SCRIPTS", OracleDbType.Varchar2, 4000)
+                DBCmdWorklist.Parameters("ASSOCIATED_SCRIPTS").Value = StrNewScriptAssociatedList
+                DBCmdWorklist.Parameters.Add("LINK", OracleDbType.Varchar2, 4000)
+                DBCmdWorklist.Parameters("LINK").Value = (scriptWorkLink.Tag)
+                DBCmdWorklist.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2, 150)
+                DBCmdWorklist.Parameters("RELATED_DB_OBJECT").Value = (txScriptWorkDBPackageProcedure.Text)
             End If
             ' The connection string is assigned just before each Open, so a value set on
             ' conConnectionString after construction is used. Save and discontinue share this one
             ' connection object.
-            DBConnDeployScriptEnvironmentNew.ConnectionString = conConnectionString
-            DBConnDeployScriptEnvironmentNew.Open()
-            xc.ExecuteNonQuery()
-            DBConnDeployScriptEnvironmentNew.Close()
+            DBConnRepository.ConnectionString = conConnectionString
+            DBConnRepository.Open()
+            DBCmdWorklist.ExecuteNonQuery()
+            DBConnRepository.Close()
             ' The main grid is refreshed before hiding so the saved row shows at once.
             Form1.fnDataGridWorklist_Refresh()
             ' The form is hidden, not disposed, so the same instance serves the next task. Only
@@ -145,7 +145,7 @@ Public Class DeployManagerScriptWorkNew
             DeployScriptAssociatedCheckedList.Items.Clear()
             scriptWorkPercOfCompletion.Value = 0
         Catch ex As Exception
-            DBConnDeployScriptEnvironmentNew.Close()
+            DBConnRepository.Close()
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         End Try
     End Sub
@@ -163,22 +163,22 @@ Public Class DeployManagerScriptWorkNew
     End Sub
 
     Private Sub btnDeployScriptDiscontinue_Click(sender As Object, e As EventArgs) Handles btnDeployScriptDiscontinue.Click
-        Dim message As Integer
-        message = MsgBox("Are you sure you want to discountinue working on this script ? It will no longer be available for deployment.", MsgBoxStyle.YesNo)
-        If message = MsgBoxResult.Yes Then
+        Dim answer As Integer
+        answer = MsgBox("Are you sure you want to discountinue working on this script ? It will no longer be available for deployment.", MsgBoxStyle.YesNo)
+        If answer = MsgBoxResult.Yes Then
             Try
                 ' Normally , this must be a task that exists in the table, since the discontinue button is used only for existing tasks
                 ' Only tasks already recorded in table can be discontinued---
-                xc = New OracleCommand("UPDATE DBMAN_WORKLIST SET DISCONTINUED = 1, UPDATED_DATE = SYSDATE WHERE WORK_ID = :WORK_ID", DBConnDeployScriptEnvironmentNew)
-                xc.Parameters.Add("WORK_ID", OracleDbType.Int64)
-                xc.Parameters("WORK_ID").Value = Integer.Parse(txtDeployScriptWorkID.Text)
-                DBConnDeployScriptEnvironmentNew.ConnectionString = conConnectionString
-                DBConnDeployScriptEnvironmentNew.Open()
-                xc.ExecuteNonQuery()
-                DBConnDeployScriptEnvironmentNew.Close()
+                DBCmdWorklist = New OracleCommand("UPDATE DBMAN_WORKLIST SET DISCONTINUED = 1, UPDATED_DATE = SYSDATE WHERE WORK_ID = :WORK_ID", DBConnRepository)
+                DBCmdWorklist.Parameters.Add("WORK_ID", OracleDbType.Int64)
+                DBCmdWorklist.Parameters("WORK_ID").Value = Integer.Parse(txtDeployScriptWorkID.Text)
+                DBConnRepository.ConnectionString = conConnectionString
+                DBConnRepository.Open()
+                DBCmdWorklist.ExecuteNonQuery()
+                DBConnRepository.Close()
                 Form1.fnDataGridWorklist_Refresh()
             Catch ex As Exception
-                DBConnDeployScriptEnvironmentNew.Close()
+                DBConnRepository.Close()
                 MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
             End Try
         End If
@@ -197,7 +197,7 @@ Public Class DeployManagerScriptWorkNew
 
     End Sub
 
-    Private Sub btnEditLinkScriptWork_Click(sender As Object, e As EventArgs) Handles btNewScriptWorkEditLink.Click
+    Private Sub btNewScriptWorkEditLink_Click(sender As Object, e As EventArgs) Handles btNewScriptWorkEditLink.Click
         If IsDBNull(scriptWorkLink.Tag) = True Then
             FrmDeployScriptEditLink.txNewScriptWorkEditLink.Text = "http://"
         Else
