@@ -18,8 +18,8 @@ Public Class DeployManagerService
 
     Public Shared Function fnGetObjectSourceTextFromDB(ByVal pConnectionString As String, ByVal pObjectType As String, ByVal pObjectName As String, ByVal pOwner As String)
 
-        Dim odaCurSync As Oracle.ManagedDataAccess.Client.OracleDataAdapter
-        Dim dstCur As DataSet
+        Dim adapter As Oracle.ManagedDataAccess.Client.OracleDataAdapter
+        Dim resultDataSet As DataSet
 
         Dim dtReturnedSourceObjects As New DataTable("ObjectSourceResults")
 
@@ -28,17 +28,17 @@ Public Class DeployManagerService
 
             If connection.State = ConnectionState.Closed Then connection.Open()
 
-            Using odaCommand As New Oracle.ManagedDataAccess.Client.OracleCommand()
-                odaCommand.Connection = connection
-                odaCommand.CommandType = CommandType.Text
+            Using command As New Oracle.ManagedDataAccess.Client.OracleCommand()
+                command.Connection = connection
+                command.CommandType = CommandType.Text
 
-                odaCommand.BindByName = True
+                command.BindByName = True
 
                 ' A null type takes this branch. There NVL and the IS NULL test make the type
                 ' filters match any type.
                 If IsNothing(pObjectType) Or pObjectType = "PACKAGE" Or pObjectType = "PROCEDURE" Or pObjectType = "FUNCTION" Then
 
-                    odaCommand.CommandText = "select src.TYPE," & _
+                    command.CommandText = "select src.TYPE," & _
                                       " src.NAME," & _
                                       " case when src.LINE = 1 then 'CREATE OR REPLACE ' else '' end" & _
                                       " || case when REGEXP_INSTR(src.TEXT, '[[:alnum:]]' ) > 0	OR REGEXP_INSTR(src.TEXT, '[[:graph:]]' ) > 0 THEN replace( trim( src.TEXT ),' ' || chr( 10 ), chr( 10 ) ) ELSE chr( 10 ) END as TEXT," & _
@@ -60,15 +60,15 @@ Public Class DeployManagerService
 
                     ' With BindByName, each name is bound once for all its uses in the text, and
                     ' the order of Add calls does not matter.
-                    odaCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = pObjectType
-                    odaCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = pObjectName
-                    odaCommand.Parameters.Add("OWNER_NAME", OracleDbType.Varchar2).Value = pOwner
+                    command.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = pObjectType
+                    command.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = pObjectName
+                    command.Parameters.Add("OWNER_NAME", OracleDbType.Varchar2).Value = pOwner
 
-                    odaCurSync = New Oracle.ManagedDataAccess.Client.OracleDataAdapter(odaCommand)
-                    dstCur = New DataSet()
-                    odaCurSync.Fill(dstCur)
+                    adapter = New Oracle.ManagedDataAccess.Client.OracleDataAdapter(command)
+                    resultDataSet = New DataSet()
+                    adapter.Fill(resultDataSet)
 
-                    dtReturnedSourceObjects = dstCur.Tables(0)
+                    dtReturnedSourceObjects = resultDataSet.Tables(0)
 
                 ElseIf IsNothing(pObjectType) Or pObjectType = "VIEW" Then
 
@@ -76,7 +76,7 @@ Public Class DeployManagerService
                     ' first 3900 characters go into VAR2, which the SQL cursor can select. If no
                     ' view matches, the handler leaves VAR1 null, the "VAR2 is not null" filter
                     ' drops the view row, and only grant rows return.
-                    odaCommand.CommandText = vbCrLf & _
+                    command.CommandText = vbCrLf & _
                   "DECLARE" & vbCrLf & _
                   "  VAR1 LONG;" & vbCrLf & _
                   "  VAR2 VARCHAR2(4000);" & vbCrLf & _
@@ -120,11 +120,11 @@ Public Class DeployManagerService
                   "" & vbCrLf & _
                   "END;" & vbCrLf
 
-                    odaCommand.Parameters.Add("P_OWNER", OracleDbType.Varchar2, pOwner, ParameterDirection.Input)
-                    odaCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2, pObjectName, ParameterDirection.Input)
-                    odaCommand.Parameters.Add("P_REZULTAT", OracleDbType.RefCursor, DBNull.Value, ParameterDirection.Output)
+                    command.Parameters.Add("P_OWNER", OracleDbType.Varchar2, pOwner, ParameterDirection.Input)
+                    command.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2, pObjectName, ParameterDirection.Input)
+                    command.Parameters.Add("P_REZULTAT", OracleDbType.RefCursor, DBNull.Value, ParameterDirection.Output)
 
-                    odaCommand.ExecuteNonQuery()
+                    command.ExecuteNonQuery()
 
                     Try
 
@@ -133,7 +133,7 @@ Public Class DeployManagerService
                         ' The output parameter holds a ref cursor that is only readable after
                         ' ExecuteNonQuery. On any failure a message box is shown and the table
                         ' stays empty.
-                        rdr = CType(odaCommand.Parameters("P_REZULTAT").Value.GetDataReader(), Oracle.ManagedDataAccess.Client.OracleDataReader)
+                        rdr = CType(command.Parameters("P_REZULTAT").Value.GetDataReader(), Oracle.ManagedDataAccess.Client.OracleDataReader)
 
                         dtReturnedSourceObjects.Load(rdr)
 
@@ -149,7 +149,7 @@ Public Class DeployManagerService
                     ' ON COMMIT PRESERVE ROWS and anything else to DELETE ROWS. DATA_LENGTH is
                     ' appended to types containing CHAR and to RAW, precision and scale to NUMBER.
                     ' rtrim removes the comma after the last column.
-                    odaCommand.CommandText = vbCrLf & _
+                    command.CommandText = vbCrLf & _
                    "DECLARE TYPE curtype IS REF CURSOR; " & vbCrLf & _
                    "P_REZULTAT  curtype; " & vbCrLf & _
                    "	vquery VARCHAR2(32000);" & vbCrLf & _
@@ -247,11 +247,11 @@ Public Class DeployManagerService
 
                     ' The cursor is opened inside the table loop. If no table matches owner and
                     ' name, the loop body never runs and the cursor stays unopened.
-                    odaCommand.Parameters.Add("P_OWNER", OracleDbType.Varchar2, pOwner, ParameterDirection.Input)
-                    odaCommand.Parameters.Add("P_TABLE_NAME", OracleDbType.Varchar2, pObjectName, ParameterDirection.Input)
-                    odaCommand.Parameters.Add("P_REZULTAT", OracleDbType.RefCursor, DBNull.Value, ParameterDirection.Output)
+                    command.Parameters.Add("P_OWNER", OracleDbType.Varchar2, pOwner, ParameterDirection.Input)
+                    command.Parameters.Add("P_TABLE_NAME", OracleDbType.Varchar2, pObjectName, ParameterDirection.Input)
+                    command.Parameters.Add("P_REZULTAT", OracleDbType.RefCursor, DBNull.Value, ParameterDirection.Output)
 
-                    odaCommand.ExecuteNonQuery()
+                    command.ExecuteNonQuery()
 
                     Try
 
@@ -260,7 +260,7 @@ Public Class DeployManagerService
                         ' Rows arrive ordered by ROWN: 1 is the CREATE TABLE, 2 is the primary
                         ' key, and 4 and up are grants. Each has ROWNDESC 1, so each gets a
                         ' trailing "/".
-                        rdr = CType(odaCommand.Parameters("P_REZULTAT").Value.GetDataReader(), Oracle.ManagedDataAccess.Client.OracleDataReader)
+                        rdr = CType(command.Parameters("P_REZULTAT").Value.GetDataReader(), Oracle.ManagedDataAccess.Client.OracleDataReader)
 
                         dtReturnedSourceObjects.Load(rdr)
 
@@ -288,7 +288,7 @@ Public Class DeployManagerService
         ' returns Nothing. Without one, they are returned as a new ID/TEXT table.
         If Not IsNothing(sFilename) Then
 
-            Using sr As System.IO.StreamWriter = New System.IO.StreamWriter(sFilename, False, encoding)
+            Using writer As System.IO.StreamWriter = New System.IO.StreamWriter(sFilename, False, encoding)
 
                 For Each row As DataRow In sTable.Rows
 
@@ -296,13 +296,13 @@ Public Class DeployManagerService
                         ' The first line of every unit after the first is preceded by a blank
                         ' line. Replacing LF with NewLine and then removing every CR leaves bare
                         ' LF line ends, matching the LF around the appended "/".
-                        sr.Write((Environment.NewLine + Environment.NewLine + row("TEXT").Replace(vbLf, Environment.NewLine)).Replace(vbCr, "") + If(row("ROWNDESC") = 1, vbLf & "/" & vbLf, ""))
+                        writer.Write((Environment.NewLine + Environment.NewLine + row("TEXT").Replace(vbLf, Environment.NewLine)).Replace(vbCr, "") + If(row("ROWNDESC") = 1, vbLf & "/" & vbLf, ""))
                     Else
-                        sr.Write((row("TEXT").Replace(vbLf, Environment.NewLine)).Replace(vbCr, "") + If(row("ROWNDESC") = 1, vbLf & "/" & vbLf, ""))
+                        writer.Write((row("TEXT").Replace(vbLf, Environment.NewLine)).Replace(vbCr, "") + If(row("ROWNDESC") = 1, vbLf & "/" & vbLf, ""))
                     End If
 
                 Next
-                sr.Close()
+                writer.Close()
             End Using
         Else
 
