@@ -7,10 +7,10 @@ Partial Public Class Form1
 
     Private Sub SwitchEnvironment(sender As System.Object, e As System.EventArgs) Handles cbDeployManagerSourceDatabaseEnvironment.SelectedIndexChanged
 
-        Dim strObjectType, strObjectSourceName, strObjectOrder As String
-        Dim nodeSubKey As System.Windows.Forms.TreeNode
-        Dim nodeKey As System.Windows.Forms.TreeNode
-        Dim iCount As Integer = 0
+        Dim strObjectType, strObjectSourceName, strPreviousObjectType As String
+        Dim objectNode As System.Windows.Forms.TreeNode
+        Dim typeNode As System.Windows.Forms.TreeNode
+        Dim iSourceMatched As Integer = 0
         Dim imlList As New ImageList
         Me.TreeViewDatabase.Nodes.Clear()
         imlList.Images.Add("DEFAULT", New Bitmap(1, 1))
@@ -33,57 +33,56 @@ Partial Public Class Form1
                 'Get source environment
                 For Each row In _environmentTable.Rows
                     ' The loop does not stop on a match, so with duplicate ENVIRONMENT_IDs the
-                    ' last matching row sets the connection string and schema. iCount only records
+                    ' last matching row sets the connection string and schema. iSourceMatched only records
                     ' that some row matched.
                     If cbDeployManagerSourceDatabaseEnvironment.SelectedValue = row("ENVIRONMENT_ID") Then
                         sDataSourceEnvironmentConnString = row("ENVIRONMENT_CONNECTION_STRING") + ";User ID=" + row("ENVIRONMENT_USER") + ";Password=" + _encryptor.decrypt(row("ENVIRONMENT_PASSWORD")) + ";"
                         _sourceSchemaName = row("SCHEMA_NAME")
-                        iCount = 1
+                        iSourceMatched = 1
                     End If
                 Next
 
-                If iCount = 1 Then
+                If iSourceMatched = 1 Then
                     conOracle.ConnectionString = sDataSourceEnvironmentConnString
                     conSourceConnectionString = sDataSourceEnvironmentConnString
                     conOracle.Open()
                     'Get all porgrams
-                    Using ocmd1 As New OracleCommand
-                        ocmd1.Connection = conOracle
-                        ocmd1.CommandType = CommandType.Text
+                    Using ocmdObjects As New OracleCommand
+                        ocmdObjects.Connection = conOracle
+                        ocmdObjects.CommandType = CommandType.Text
                         'All these types
-                        ocmd1.CommandText = "select OWNER, OBJECT_TYPE, OBJECT_ID, OBJECT_NAME from all_objects o WHERE o.OWNER = :x AND OBJECT_TYPE IN ('PACKAGE','PROCEDURE','FUNCTION', 'VIEW') " & IIf(Len(TextBlockStatus.Text) > 3, " AND ROWNUM < 30 ", "") & " order by 1, 2,4"
+                        ocmdObjects.CommandText = "select OWNER, OBJECT_TYPE, OBJECT_ID, OBJECT_NAME from all_objects o WHERE o.OWNER = :x AND OBJECT_TYPE IN ('PACKAGE','PROCEDURE','FUNCTION', 'VIEW') " & IIf(Len(TextBlockStatus.Text) > 3, " AND ROWNUM < 30 ", "") & " order by 1, 2,4"
 
                         ' ODP.NET binds by position unless BindByName is set, so "@OWNER" fills :x
                         ' regardless of its name.
-                        ocmd1.Parameters.Add("@OWNER", OracleDbType.Char).Value = _sourceSchemaName
-                        Dim dadapterProj1 = New OracleDataAdapter(ocmd1)
-                        Using (dadapterProj1)
-                            Using dset1 As New DataSet
-                                dadapterProj1.Fill(dset1)
+                        ocmdObjects.Parameters.Add("@OWNER", OracleDbType.Char).Value = _sourceSchemaName
+                        Using dadapterObjects As New OracleDataAdapter(ocmdObjects)
+                            Using dsetObjects As New DataSet
+                                dadapterObjects.Fill(dsetObjects)
 
-                                For Each objectRow As DataRow In dset1.Tables(0).Rows
+                                For Each objectRow As DataRow In dsetObjects.Tables(0).Rows
                                     strObjectType = objectRow("OBJECT_TYPE")
                                     strObjectSourceName = objectRow("OBJECT_NAME")
 
                                     ' Type nodes are built by watching OBJECT_TYPE change from one
                                     ' row to the next. This relies on the query's "order by 1,
                                     ' 2,4"; without it the same type would get several parent
-                                    ' nodes. strObjectOrder starts as Nothing, which compares
+                                    ' nodes. strPreviousObjectType starts as Nothing, which compares
                                     ' equal to "", so the first row always opens a node.
-                                    If Not strObjectOrder = strObjectType Then
+                                    If Not strPreviousObjectType = strObjectType Then
                                         'check if object_type already exists
-                                        nodeKey = Me.TreeViewDatabase.Nodes.Add(strObjectType)
-                                        nodeKey.ImageKey = objectRow("OBJECT_TYPE")
-                                        nodeKey.SelectedImageKey = objectRow("OBJECT_TYPE")
+                                        typeNode = Me.TreeViewDatabase.Nodes.Add(strObjectType)
+                                        typeNode.ImageKey = objectRow("OBJECT_TYPE")
+                                        typeNode.SelectedImageKey = objectRow("OBJECT_TYPE")
                                     End If
-                                    strObjectOrder = strObjectType
+                                    strPreviousObjectType = strObjectType
                                     'add to subnode
-                                    nodeSubKey = nodeKey.Nodes.Add(strObjectSourceName)
-                                    nodeSubKey.Tag = New Dictionary(Of String, String) From {{"NAME", strObjectSourceName}, {"TYPE", strObjectType}}
+                                    objectNode = typeNode.Nodes.Add(strObjectSourceName)
+                                    objectNode.Tag = New Dictionary(Of String, String) From {{"NAME", strObjectSourceName}, {"TYPE", strObjectType}}
                                     ' Image index 0 is the blank 1x1 "DEFAULT" bitmap, so object
                                     ' nodes show no icon.
-                                    nodeSubKey.ImageIndex = 0
-                                    nodeSubKey.SelectedImageIndex = 0
+                                    objectNode.ImageIndex = 0
+                                    objectNode.SelectedImageIndex = 0
                                 Next
                             End Using
                         End Using
@@ -138,7 +137,7 @@ Partial Public Class Form1
         End Using
     End Sub
 
-    Private Sub OnTreeViewAction(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewDatabase.AfterCheck
+    Private Sub OnTreeViewDatabaseAfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeViewDatabase.AfterCheck
         ' Programmatic Checked changes raise AfterCheck with Action Unknown. The cascade below
         ' therefore does not re-enter itself for each child it sets.
         If e.Action <> TreeViewAction.Unknown Then
@@ -194,7 +193,7 @@ Partial Public Class Form1
         If _isAdmin = 1 Or _isWriter = 1 Then
             If Not (IsNothing(_targetSchemaName) Or IsNothing(_sourceSchemaName)) Then
 
-                ' These buttons are re-enabled at Continue_Sea_1. Every exit path, the GoTo jumps
+                ' These buttons are re-enabled at Restore_Buttons. Every exit path, the GoTo jumps
                 ' included, ends there.
                 btDeployManagerScriptCompare.Enabled = False
                 btDeployManagerDatabase.Enabled = False
@@ -234,34 +233,34 @@ Partial Public Class Form1
                             ' Blocks the UI thread for 2 seconds after launching the compare tool
                             ' and before the prompt.
                             System.Threading.Thread.Sleep(2000)
-                            Dim promptVal As MsgBoxResult = MessageBox.Show("Try to deploy target object automatically ? ", "Check", MessageBoxButtons.YesNoCancel)
-                            ' Continue_Loop lies after the For loop. Cancel here abandons every
+                            Dim deployChoice As DialogResult = MessageBox.Show("Try to deploy target object automatically ? ", "Check", MessageBoxButtons.YesNoCancel)
+                            ' Abort_Deploy lies after the For loop. Cancel here abandons every
                             ' remaining selected object and skips "Finished deploying".
-                            If promptVal = DialogResult.Cancel Then
+                            If deployChoice = DialogResult.Cancel Then
                                 MessageBox.Show("Execution aborted!")
-                                GoTo Continue_Loop
-                            ElseIf promptVal = DialogResult.No Then
-                                Dim promptVal2 As MsgBoxResult = MessageBox.Show("Deploy target script manually, return to this window and then press OK", "Information", MessageBoxButtons.OKCancel)
-                                If promptVal2 = DialogResult.Cancel Then
+                                GoTo Abort_Deploy
+                            ElseIf deployChoice = DialogResult.No Then
+                                Dim manualChoice As DialogResult = MessageBox.Show("Deploy target script manually, return to this window and then press OK", "Information", MessageBoxButtons.OKCancel)
+                                If manualChoice = DialogResult.Cancel Then
                                     MessageBox.Show("Execution aborted!")
-                                    GoTo Continue_Loop
+                                    GoTo Abort_Deploy
                                 End If
-                            ElseIf promptVal = DialogResult.Yes Then
+                            ElseIf deployChoice = DialogResult.Yes Then
                                 ' Executes the file written from the target connection, as it
                                 ' exists when Yes is pressed.
                                 sScriptCurrent = System.IO.File.ReadAllText(_targetScriptFile, System.Text.Encoding.UTF8)
                                 ' Splits on a "/" alone on its line, in either LF or CRLF form.
                                 ' Example: "...END;\n/\nCREATE ...END;" gives two statements.
-                                Dim lineBreakDelim As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)
+                                Dim scriptStatements As String() = Regex.Split(sScriptCurrent, vbLf & "/" & vbLf & "|" & Environment.NewLine & "/" & Environment.NewLine)
 
-                                Using ocmd12 As New OracleCommand
-                                    Using oconnOra As New OracleConnection
-                                        oconnOra.ConnectionString = conTargetConnectionString
-                                        oconnOra.Open()
+                                Using ocmdDeploy As New OracleCommand
+                                    Using oconnTarget As New OracleConnection
+                                        oconnTarget.ConnectionString = conTargetConnectionString
+                                        oconnTarget.Open()
 
                                         pForm.fnShowMessageNoSleep("Deploying to target environment", 0)
-                                        ocmd12.Connection = oconnOra
-                                        ocmd12.CommandType = CommandType.Text
+                                        ocmdDeploy.Connection = oconnTarget
+                                        ocmdDeploy.CommandType = CommandType.Text
 
                                         ' Switches schema only when _targetEnvironmentUser differs from the
                                         ' target schema. dbms_assert.simple_sql_name rejects
@@ -269,49 +268,49 @@ Partial Public Class Form1
                                         ' concatenated into the DDL. A failure is only shown, and
                                         ' deployment continues in the login schema.
                                         If String.Compare(_targetEnvironmentUser, _targetSchemaName) <> 0 Then
-                                            ocmd12.CommandText = "begin execute immediate 'ALTER SESSION SET CURRENT_SCHEMA = ' || sys.dbms_assert.simple_sql_name(:schemaName); end;"
-                                            ocmd12.Parameters.Add("schemaName", OracleDbType.Varchar2).Value = _targetSchemaName
+                                            ocmdDeploy.CommandText = "begin execute immediate 'ALTER SESSION SET CURRENT_SCHEMA = ' || sys.dbms_assert.simple_sql_name(:schemaName); end;"
+                                            ocmdDeploy.Parameters.Add("schemaName", OracleDbType.Varchar2).Value = _targetSchemaName
                                             Try
-                                                ocmd12.ExecuteNonQuery()
+                                                ocmdDeploy.ExecuteNonQuery()
                                             Catch ex As Exception
                                                 MsgBox(ex.Message, MsgBoxStyle.SystemModal)
                                             End Try
                                             ' Cleared so that "x" is the only bind on the reused
                                             ' command.
-                                            ocmd12.Parameters.Clear()
+                                            ocmdDeploy.Parameters.Clear()
                                         End If
 
                                         ' One CLOB parameter is created and its value replaced for
                                         ' each statement.
-                                        ocmd12.Parameters.Add("x", OracleDbType.Clob).Value = " "
+                                        ocmdDeploy.Parameters.Add("x", OracleDbType.Clob).Value = " "
 
-                                        For i As Integer = 0 To lineBreakDelim.Length - 1
+                                        For i As Integer = 0 To scriptStatements.Length - 1
                                             ' Chunks of 3 characters or fewer, such as a trailing
                                             ' newline left by the split, are skipped.
-                                            If (lineBreakDelim(i).Length > 3) Then
+                                            If (scriptStatements(i).Length > 3) Then
                                                 Try
                                                     ' Strips any leftover terminator lines and all CR
                                                     ' characters, so execute immediate receives LF-only
                                                     ' text.
-                                                    ocmd12.Parameters("x").Value = lineBreakDelim(i).Replace(vbLf + "/" + vbLf, "").Replace(Environment.NewLine & "/" & Environment.NewLine, "").Replace(vbCr, "")
-                                                    ocmd12.CommandText = "begin execute immediate :x; END;"
-                                                    ocmd12.ExecuteNonQuery()
+                                                    ocmdDeploy.Parameters("x").Value = scriptStatements(i).Replace(vbLf + "/" + vbLf, "").Replace(Environment.NewLine & "/" & Environment.NewLine, "").Replace(vbCr, "")
+                                                    ocmdDeploy.CommandText = "begin execute immediate :x; END;"
+                                                    ocmdDeploy.ExecuteNonQuery()
                                                 Catch ex As Exception
                                                     ' The first failing statement ends this object's
-                                                    ' deployment. After the recompile, Continue_Sea_1
+                                                    ' deployment. After the recompile, Restore_Buttons
                                                     ' also skips the remaining objects, the backup copy,
                                                     ' the task history and the date updates.
                                                     MsgBox("Error while deploying: " & ex.Message & vbCrLf & "Trying to recompile object...", MsgBoxStyle.SystemModal)
-                                                    RecompileInvalidObjects(oconnOra, _targetSchemaName, words(1))
-                                                    GoTo Continue_Sea_1
+                                                    RecompileInvalidObjects(oconnTarget, _targetSchemaName, words(1))
+                                                    GoTo Restore_Buttons
                                                 End Try
                                             End If
                                         Next
 
                                         ' Recompiles once after all statements succeed, for the
                                         ' deployed object in the target schema.
-                                        RecompileInvalidObjects(oconnOra, _targetSchemaName, words(1))
-                                        oconnOra.Close()
+                                        RecompileInvalidObjects(oconnTarget, _targetSchemaName, words(1))
+                                        oconnTarget.Close()
 
                                         pForm.fnShowMessageNoSleep("Copying to project file repo", 0)
                                         Try
@@ -330,16 +329,16 @@ Partial Public Class Form1
                         selectedNode.Checked = False
 
                         'Get Selected value of Target Rows
-                        Dim rowRow As DataRow
+                        Dim envRow As DataRow
                         Dim strTargetType, strSourceType As String
                         Dim iDataTargetEnvironmentType As Short
 
                         ' The target type is read from _targetEnvironmentsTable and the source type from
                         ' _environmentTable. Only types 1, 2 and 3 map to DEV, TEST and PROD.
-                        For Each rowRow In _targetEnvironmentsTable.Rows
-                            If rowRow("ENVIRONMENT_ID") = cbDeployManagerTargetDatabaseEnvironment.SelectedValue Then
-                                iDataTargetEnvironmentType = rowRow("ENVIRONMENT_TYPE")
-                                Select Case rowRow("ENVIRONMENT_TYPE")
+                        For Each envRow In _targetEnvironmentsTable.Rows
+                            If envRow("ENVIRONMENT_ID") = cbDeployManagerTargetDatabaseEnvironment.SelectedValue Then
+                                iDataTargetEnvironmentType = envRow("ENVIRONMENT_TYPE")
+                                Select Case envRow("ENVIRONMENT_TYPE")
                                     Case 1
                                         strTargetType = "DEV"
                                     Case 2
@@ -351,9 +350,9 @@ Partial Public Class Form1
                             End If
                         Next
 
-                        For Each rowRow In _environmentTable.Rows
-                            If rowRow("ENVIRONMENT_ID") = cbDeployManagerSourceDatabaseEnvironment.SelectedValue Then
-                                Select Case rowRow("ENVIRONMENT_TYPE")
+                        For Each envRow In _environmentTable.Rows
+                            If envRow("ENVIRONMENT_ID") = cbDeployManagerSourceDatabaseEnvironment.SelectedValue Then
+                                Select Case envRow("ENVIRONMENT_TYPE")
                                     Case 1
                                         strSourceType = "DEV"
                                     Case 2
@@ -374,30 +373,30 @@ Partial Public Class Form1
                             oconn.ConnectionString = conConnectionString
                             oconn.Open()
 
-                            Using ocmd9 As New OracleCommand
-                                ocmd9.Connection = oconn
-                                ocmd9.CommandType = CommandType.Text
-                                ocmd9.CommandText = "select SEQ_DBMAN_WORKLIST.NEXTVAL as VWORKID from dual "
+                            Using ocmdNextWorkId As New OracleCommand
+                                ocmdNextWorkId.Connection = oconn
+                                ocmdNextWorkId.CommandType = CommandType.Text
+                                ocmdNextWorkId.CommandText = "select SEQ_DBMAN_WORKLIST.NEXTVAL as VWORKID from dual "
                                 Try
-                                    lngNextWorkId = Convert.ToInt64((ocmd9.ExecuteScalar.ToString))
+                                    lngNextWorkId = Convert.ToInt64((ocmdNextWorkId.ExecuteScalar.ToString))
                                 Catch ex As Exception
                                     MessageBox.Show("Error while getting the next work id with exception:" & ex.ToString)
-                                    GoTo Continue_Loop
+                                    GoTo Abort_Deploy
                                 End Try
                             End Using
 
                             'Insert Description and Work ID into DBMAN_WORKLIST
-                            Using ocmd4A As New OracleCommand
-                                ocmd4A.Connection = oconn
-                                ocmd4A.CommandType = CommandType.Text
+                            Using ocmdInsertTask As New OracleCommand
+                                ocmdInsertTask.Connection = oconn
+                                ocmdInsertTask.CommandType = CommandType.Text
                                 ' Required because :PROJECT_ID and :DB_OBJECT_NAME each appear
                                 ' twice in the statement.
-                                ocmd4A.BindByName = True
+                                ocmdInsertTask.BindByName = True
                                 ' Selecting from DUAL with a left join always yields a row. With
                                 ' no active module for the object, PROJECT_MODULE_ID is null, and
                                 ' with several, row_number keeps the one with the lowest
                                 ' SUBMODULE. Exactly one task is inserted per object.
-                                ocmd4A.CommandText =
+                                ocmdInsertTask.CommandText =
                                 "INSERT INTO DBMAN_WORKLIST(WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, DISCONTINUED, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, CREATED_DATE, UPDATED_DATE, RELATED_DB_OBJECT)
 select WORK_ID, PROJECT_ID, CONTRIBUTOR_ID, DISCONTINUED, WORK_TYPE_ID, PROJECT_MODULE_ID, PRIORITY, PERCENT_COMPLETE, DESCRIPTION, CREATED_DATE, UPDATED_DATE, RELATED_DB_OBJECT
 from ( 
@@ -405,18 +404,18 @@ Select :WORK_ID as WORK_ID, :PROJECT_ID AS PROJECT_ID, :CONTRIBUTOR_ID AS CONTRI
 SYSDATE CREATED_DATE, SYSDATE UPDATED_DATE, :DB_OBJECT_NAME AS RELATED_DB_OBJECT, row_number() over (order by pm.SUBMODULE ASC) as rown
 from DUAL d Left Join DBMAN_PROJECT_MODULES pm ON pm.PROJECT_ID = :PROJECT_ID And pm.DB_OBJECT_NAME = :DB_OBJECT_NAME AND pm.IS_ACTIVE = 1) where rown = 1"
 
-                                ocmd4A.Parameters.Add("WORK_ID", OracleDbType.Int64).Value = lngNextWorkId
-                                ocmd4A.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                                ocmd4A.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64).Value = _contributorId
-                                ocmd4A.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 1000).Value = "Manual deployment from " & cbDeployManagerSourceDatabaseEnvironment.Text & " to " & cbDeployManagerTargetDatabaseEnvironment.Text
-                                ocmd4A.Parameters.Add("DB_OBJECT_NAME", OracleDbType.Varchar2, 150).Value = words(1)
+                                ocmdInsertTask.Parameters.Add("WORK_ID", OracleDbType.Int64).Value = lngNextWorkId
+                                ocmdInsertTask.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                                ocmdInsertTask.Parameters.Add("CONTRIBUTOR_ID", OracleDbType.Int64).Value = _contributorId
+                                ocmdInsertTask.Parameters.Add("DESCRIPTION", OracleDbType.Varchar2, 1000).Value = "Manual deployment from " & cbDeployManagerSourceDatabaseEnvironment.Text & " to " & cbDeployManagerTargetDatabaseEnvironment.Text
+                                ocmdInsertTask.Parameters.Add("DB_OBJECT_NAME", OracleDbType.Varchar2, 150).Value = words(1)
                                 Try
-                                    ocmd4A.ExecuteNonQuery()
+                                    ocmdInsertTask.ExecuteNonQuery()
                                 Catch ex As Exception
                                     MessageBox.Show("Error while inserting deplyoment task with exception:" & ex.ToString)
                                     ' An insert failure skips the remaining objects and the date
                                     ' updates, the same as Cancel.
-                                    GoTo Continue_Loop
+                                    GoTo Abort_Deploy
                                 End Try
                             End Using
 
@@ -425,37 +424,37 @@ from DUAL d Left Join DBMAN_PROJECT_MODULES pm ON pm.PROJECT_ID = :PROJECT_ID An
 
 
                             'Update Revision Number
-                            Using ocmd8 As New OracleCommand
-                                ocmd8.Connection = oconn
-                                ocmd8.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                                ocmd8.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                                ocmd8.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                                ocmd8.Parameters("P_WORK_ID").Value = lngNextWorkId
-                                ocmd8.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
-                                ocmd8.Parameters("P_ENVIRONMENT_TYPE_ID").Value = iDataTargetEnvironmentType
+                            Using ocmdRevision As New OracleCommand
+                                ocmdRevision.Connection = oconn
+                                ocmdRevision.Parameters.Add("P_PROJECT_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                                ocmdRevision.Parameters("P_PROJECT_ID").Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                                ocmdRevision.Parameters.Add("P_WORK_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                                ocmdRevision.Parameters("P_WORK_ID").Value = lngNextWorkId
+                                ocmdRevision.Parameters.Add("P_ENVIRONMENT_TYPE_ID", OracleDbType.Int64).Direction = ParameterDirection.Input
+                                ocmdRevision.Parameters("P_ENVIRONMENT_TYPE_ID").Value = iDataTargetEnvironmentType
                                 ' Receives the project, the new work id and the numeric target
                                 ' environment type (1 to 3).
-                                ocmd8.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
-                                ocmd8.CommandType = CommandType.StoredProcedure
-                                ocmd8.ExecuteNonQuery()
+                                ocmdRevision.CommandText = "DBMAN_UPDATE_REVISION_NUMBER"
+                                ocmdRevision.CommandType = CommandType.StoredProcedure
+                                ocmdRevision.ExecuteNonQuery()
                             End Using
 
                             pForm.fnShowMessageNoSleep("Updating tasks that relate to the same object", 0)
 
-                            Using ocmd12 As New OracleCommand
-                                ocmd12.Connection = oconn
-                                ocmd12.CommandType = CommandType.Text
-                                ocmd12.BindByName = True
+                            Using ocmdUpdateDates As New OracleCommand
+                                ocmdUpdateDates.Connection = oconn
+                                ocmdUpdateDates.CommandType = CommandType.Text
+                                ocmdUpdateDates.BindByName = True
                                 ' The column names are built only from the literals DEV, TEST and
                                 ' PROD. Only completed tasks for this object that were already
                                 ' deployed to the source stage and not yet to the target stage are
                                 ' stamped. Example: TEST to PROD sets DATE_DEPLOY_PROD where
                                 ' DATE_DEPLOY_TEST is set and DATE_DEPLOY_PROD is null.
-                                ocmd12.CommandText = "update DBMAN_WORKLIST Set DATE_DEPLOY_" & strTargetType & "= SYSDATE where PROJECT_ID = :PROJECT_ID and PERCENT_COMPLETE = 100 AND RELATED_DB_OBJECT = :RELATED_DB_OBJECT and DATE_DEPLOY_" & strTargetType & " is null and DATE_DEPLOY_" & strSourceType & " is NOT null"
-                                ocmd12.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
-                                ocmd12.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2).Value = words(1)
+                                ocmdUpdateDates.CommandText = "update DBMAN_WORKLIST Set DATE_DEPLOY_" & strTargetType & "= SYSDATE where PROJECT_ID = :PROJECT_ID and PERCENT_COMPLETE = 100 AND RELATED_DB_OBJECT = :RELATED_DB_OBJECT and DATE_DEPLOY_" & strTargetType & " is null and DATE_DEPLOY_" & strSourceType & " is NOT null"
+                                ocmdUpdateDates.Parameters.Add("PROJECT_ID", OracleDbType.Int64).Value = Integer.Parse(cbDeployManagerProject.SelectedValue)
+                                ocmdUpdateDates.Parameters.Add("RELATED_DB_OBJECT", OracleDbType.Varchar2).Value = words(1)
 
-                                ocmd12.ExecuteNonQuery()
+                                ocmdUpdateDates.ExecuteNonQuery()
 
                                 oconn.Close()
 
@@ -466,7 +465,7 @@ from DUAL d Left Join DBMAN_PROJECT_MODULES pm ON pm.PROJECT_ID = :PROJECT_ID An
                     Next
                     ' Reached only when every selected object went through without a jump.
                     pForm.fnShowMessage("Finished deploying", 1)
-Continue_Loop:
+Abort_Deploy:
 
                 End Using
                 Catch ex As Exception
@@ -480,7 +479,7 @@ Continue_Loop:
         End If
 
 
-Continue_Sea_1:
+Restore_Buttons:
         btDeployManagerScriptCompare.Enabled = True
         btDeployManagerDatabase.Enabled = True
         btDeployManagerCreateTest.Enabled = True
