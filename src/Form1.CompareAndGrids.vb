@@ -112,34 +112,34 @@ End;"
             Me.Enabled = False
 
             'Single Object Script Text Comparison
-            Dim objectSet As List(Of TreeNode) = Me.GetCheckedNodes(TreeViewDatabase)
+            Dim checkedNodes As List(Of TreeNode) = Me.GetCheckedNodes(TreeViewDatabase)
 
             Try
-            For Each element In objectSet
+            For Each checkedNode In checkedNodes
                 ' FullPath joins levels with the tree's separator. Type nodes (one level) are
                 ' skipped; their checked objects come as their own nodes.
-                If IsNothing(element.Parent) Then Continue For
-                Dim objectName() = element.FullPath.Split("\")
+                If IsNothing(checkedNode.Parent) Then Continue For
+                Dim pathParts() = checkedNode.FullPath.Split("\")
 
 
-                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, objectName(0), objectName(1), _sourceSchemaName)
+                _dataTable = fnGetObjectSourceTextFromDB(conSourceConnectionString, pathParts(0), pathParts(1), _sourceSchemaName)
                 If _dataTable.Rows.Count > 0 Then
 
 
                     ' Each checked object gets its own two files, so the compare tool started for
                     ' one object is not shown the next one's text.
-                    _sourceScriptFile = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_SOURCE.sql"
+                    _sourceScriptFile = sDataProjectContributorFileRepo & "\" & pathParts(1) & "_COMPARE_CODE_SOURCE.sql"
                     fnFormatSQLOrWriteToFile(_dataTable, _sourceScriptFile)
 
 
-                    _dataTable = fnGetObjectSourceTextFromDB(conTargetConnectionString, objectName(0), objectName(1), _targetSchemaName)
+                    _dataTable = fnGetObjectSourceTextFromDB(conTargetConnectionString, pathParts(0), pathParts(1), _targetSchemaName)
 
-                    _targetScriptFile = sDataProjectContributorFileRepo & "\" & objectName(1) & "_COMPARE_CODE_TARGET.sql"
+                    _targetScriptFile = sDataProjectContributorFileRepo & "\" & pathParts(1) & "_COMPARE_CODE_TARGET.sql"
                     fnFormatSQLOrWriteToFile(_dataTable, _targetScriptFile)
 
                 ' The file paths and the /dl and /dr labels are wrapped in quotes so that spaces
                 ' survive as single arguments.
-                Process.Start(_compareToolPath, """" & _sourceScriptFile & """ """ & _targetScriptFile & """ /s /e /x /wl /maximize /dl """ & _sourceSchemaName & "." & objectName(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & objectName(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
+                Process.Start(_compareToolPath, """" & _sourceScriptFile & """ """ & _targetScriptFile & """ /s /e /x /wl /maximize /dl """ & _sourceSchemaName & "." & pathParts(1) & " on " & cbDeployManagerSourceDatabaseEnvironment.Text & """ /dr """ & _targetSchemaName & "." & pathParts(1) & " on " & cbDeployManagerTargetDatabaseEnvironment.Text & """")
                 End If
 
             Next
@@ -170,7 +170,7 @@ End;"
         Next
     End Sub
 
-    Private Sub OnTestConfigChildCellClick(sender As Object, e As DataGridViewCellEventArgs) Handles sDataGridTestConfigChild.CellValueChanged
+    Private Sub OnTestConfigChildCellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles sDataGridTestConfigChild.CellValueChanged
 
         'automat. logic: when user enters a condition then automatically assign new group condition number:
         If e.RowIndex < 0 Then Exit Sub
