@@ -60,41 +60,41 @@ Partial Public Class Form1
 
         Next
 
-        For Each objNode As TreeNode In Me.TreeViewDatabase.Nodes
-            For Each pkgNode As Object In objNode.Nodes
+        For Each typeNode As TreeNode In Me.TreeViewDatabase.Nodes
+            For Each objectNode As Object In typeNode.Nodes
 
                 Dim lastDdlTime As Object
 
-                Dim lastDeployTimeD
+                Dim lastDeployTime
 
 
                 ' Prefixing "" turns a null cell into an empty string before comparing. Only the
                 ' first row that matches both name and type is used.
-                Dim lst = (
+                Dim matchingRows = (
                     From row As DataGridViewRow In Me.sDataGridEnvironmentsComparison.Rows.Cast(Of Object)()
-                    Where ("" & row.Cells("ObjectName").Value = pkgNode.Tag("NAME")) And ("" & row.Cells("ObjectType").Value = pkgNode.Tag("TYPE"))).ToList()
+                    Where ("" & row.Cells("ObjectName").Value = objectNode.Tag("NAME")) And ("" & row.Cells("ObjectType").Value = objectNode.Tag("TYPE"))).ToList()
 
-                If lst.Count > 0 Then
+                If matchingRows.Count > 0 Then
 
                     ' Columns are picked by offset: 1 plus the environment type gives that
                     ' environment's time column, and 4 plus the type gives its invalid flag.
                     ' Reordering the grid columns breaks both lookups.
-                    lastDdlTime = lst(0).Cells(1 + src_type).Value
-                    lastDeployTimeD = lst(0).Cells(1 + dst_type).Value
+                    lastDdlTime = matchingRows(0).Cells(1 + src_type).Value
+                    lastDeployTime = matchingRows(0).Cells(1 + dst_type).Value
 
                     ' An invalid status in the source takes priority, so an invalid object is
                     ' never also checked for the yellow marking.
-                    If Not IsDBNull(lst(0).Cells(4 + src_type).Value) Then
+                    If Not IsDBNull(matchingRows(0).Cells(4 + src_type).Value) Then
 
                         'here is the catch: th object status value must first be checked to "show" the issue.
-                        pkgNode.BackColor = Color.MistyRose
+                        objectNode.BackColor = Color.MistyRose
                     Else
 
                         ' A negative difference means the target's time is earlier than the
                         ' source's DDL time, so the object changed after its last deployment and
                         ' is marked yellow.
-                        If Not IsDBNull(lastDeployTimeD) AndAlso Not IsDBNull(lastDdlTime) AndAlso DateDiff(DateInterval.Second, lastDdlTime, lastDeployTimeD) < 0 Then
-                            pkgNode.BackColor = Color.Yellow
+                        If Not IsDBNull(lastDeployTime) AndAlso Not IsDBNull(lastDdlTime) AndAlso DateDiff(DateInterval.Second, lastDdlTime, lastDeployTime) < 0 Then
+                            objectNode.BackColor = Color.Yellow
                         End If
                     End If
 
