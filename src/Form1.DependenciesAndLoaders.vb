@@ -21,14 +21,11 @@ Partial Public Class Form1
         dependencyForm.TextArea.ClearAll()
         dependencyForm.TextArea.AppendText("--Fetching dependencies for " & objectTypeToSearch & " " & ownerToSearch & "." & objectNameToSearch & vbNewLine & "--Please wait")
 
-        'dt will hold the harmonized dataset obtained from both the source and target environments.
-        Dim dt As New DataSet()
-
-        'We will store here the results of last query.
-        Dim objectRows As Short = 0
+        'combinedResults will hold the harmonized dataset obtained from both the source and target environments.
+        Dim combinedResults As New DataSet()
 
         'Will hold temporary results from an active commend.
-        Using dtCommandResults As New DataSet
+        Using sourceResults As New DataSet
 
             'Query the database to get all dependant objects in the Source environment.
             For Each row In _environmentTable.Rows
@@ -39,17 +36,17 @@ Partial Public Class Form1
                         connection.ConnectionString = row("ENVIRONMENT_CONNECTION_STRING") + ";User ID=" + row("ENVIRONMENT_USER") + ";Password=" + _encryptor.decrypt(row("ENVIRONMENT_PASSWORD")) + ";"
 
 
-                        Using OracleCommand = New OracleCommand
-                            OracleCommand.Connection = connection
+                        Using dbCommand = New OracleCommand
+                            dbCommand.Connection = connection
                             ' Binding by name is required because the parameters are added in a
                             ' different order than they appear in the SQL; positional binding
                             ' would mix up OWNER, OBJECT_NAME and OBJECT_TYPE.
-                            OracleCommand.BindByName = True
-                            OracleCommand.CommandType = CommandType.Text
+                            dbCommand.BindByName = True
+                            dbCommand.CommandType = CommandType.Text
                             ' SOURCE 1 marks source rows and 2 marks target rows; the comparison
                             ' grid uses this value to pick the status column. ALL_DEPENDENCIES has
                             ' no status, so source rows get the constant 'OK'.
-                            OracleCommand.CommandText = ("select 1 as SOURCE," & vbNewLine &
+                            dbCommand.CommandText = ("select 1 as SOURCE," & vbNewLine &
                                                         ":ENVIRONMENT_TYPE as ENVIRONMENT_TYPE, d.REFERENCED_OWNER as OWNER, d.REFERENCED_NAME || case when d.REFERENCED_LINK_NAME is not null then '@'||d.REFERENCED_LINK_NAME else '' end as NAME, d.REFERENCED_TYPE as TYPE ,'OK' as STATUS" & vbNewLine &
                                                         "from" & vbNewLine &
                                                         "ALL_DEPENDENCIES d" & vbNewLine &
@@ -60,19 +57,19 @@ Partial Public Class Form1
                                                         vbTab & "AND d.TYPE like :OBJECT_TYPE" & vbNewLine)
 
 
-                            OracleCommand.Parameters.Add("ENVIRONMENT_TYPE", OracleDbType.Int16).Value = row("ENVIRONMENT_TYPE")
+                            dbCommand.Parameters.Add("ENVIRONMENT_TYPE", OracleDbType.Int16).Value = row("ENVIRONMENT_TYPE")
                             ' A LIKE prefix match. For example, "PACKAGE%" matches both PACKAGE
                             ' and PACKAGE BODY, and an empty type matches every type.
-                            OracleCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = objectTypeToSearch & "%"
-                            OracleCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = objectNameToSearch
-                            OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = ownerToSearch
+                            dbCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = objectTypeToSearch & "%"
+                            dbCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = objectNameToSearch
+                            dbCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = ownerToSearch
                             ' The connection is never opened explicitly; Fill opens a closed
                             ' connection and closes it again afterwards.
-                            Using dbAdapter = New OracleDataAdapter(OracleCommand)
+                            Using dbAdapter = New OracleDataAdapter(dbCommand)
                                 Try
-                                    dbAdapter.Fill(dtCommandResults) ' getting all results .NET 4.5 and above.
+                                    dbAdapter.Fill(sourceResults) ' getting all results .NET 4.5 and above.
                                     'And put it in main data set
-                                    dt = dtCommandResults.Copy
+                                    combinedResults = sourceResults.Copy
 
                                     dependencyForm.TextArea.AppendText(".......")
                                 Catch ex As Exception
@@ -103,30 +100,30 @@ Partial Public Class Form1
 
                         ' This iterates only the source result, so each source dependency causes
                         ' one separate query on the target.
-                        For Each rowToCheckOnTarget As DataRow In dtCommandResults.Tables(0).Rows
+                        For Each rowToCheckOnTarget As DataRow In sourceResults.Tables(0).Rows
 
-                            Using OracleCommand = New OracleCommand
-                                OracleCommand.Connection = connection
-                                OracleCommand.BindByName = True
-                                OracleCommand.CommandType = CommandType.Text
-                                OracleCommand.CommandText = ("Select 2 as SOURCE, " & vbNewLine &
+                            Using dbCommand = New OracleCommand
+                                dbCommand.Connection = connection
+                                dbCommand.BindByName = True
+                                dbCommand.CommandType = CommandType.Text
+                                dbCommand.CommandText = ("Select 2 as SOURCE, " & vbNewLine &
                                                             ":ENVIRONMENT_TYPE as ENVIRONMENT_TYPE, OWNER as OWNER, OBJECT_NAME as NAME, OBJECT_TYPE as TYPE,STATUS from all_objects o WHERE o.OWNER = :OWNER AND OBJECT_TYPE = :OBJECT_TYPE and OBJECT_NAME = :OBJECT_NAME")
-                                OracleCommand.Parameters.Add("ENVIRONMENT_TYPE", OracleDbType.Int16).Value = row("ENVIRONMENT_TYPE")
-                                OracleCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = rowToCheckOnTarget("TYPE")
-                                OracleCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = rowToCheckOnTarget("NAME")
+                                dbCommand.Parameters.Add("ENVIRONMENT_TYPE", OracleDbType.Int16).Value = row("ENVIRONMENT_TYPE")
+                                dbCommand.Parameters.Add("OBJECT_TYPE", OracleDbType.Varchar2).Value = rowToCheckOnTarget("TYPE")
+                                dbCommand.Parameters.Add("OBJECT_NAME", OracleDbType.Varchar2).Value = rowToCheckOnTarget("NAME")
                                 ' When the dependency's owner equals _sourceSchemaName and differs from
                                 ' _targetSchemaName, the object is looked up under
                                 ' _targetSchemaName on the target.
-                                OracleCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _sourceSchemaName) AndAlso _sourceSchemaName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
-                                Using dbAdapter = New OracleDataAdapter(OracleCommand)
+                                dbCommand.Parameters.Add("OWNER", OracleDbType.Varchar2, 30).Value = IIf(CBool(rowToCheckOnTarget("OWNER") = _sourceSchemaName) AndAlso _sourceSchemaName <> _targetSchemaName, _targetSchemaName, rowToCheckOnTarget("OWNER"))
+                                Using dbAdapter = New OracleDataAdapter(dbCommand)
                                     Try
-                                        Dim firstTargetRow As Integer = dt.Tables(0).Rows.Count
+                                        Dim firstTargetRow As Integer = combinedResults.Tables(0).Rows.Count
                                         ' Fill(DataSet) writes to the default table, the same one
                                         ' the copied source rows sit in, so target rows are
                                         ' appended to Tables(0) rather than creating a new table.
-                                        dbAdapter.Fill(dt) ' getting all results .NET 4.5 and above.
+                                        dbAdapter.Fill(combinedResults) ' getting all results .NET 4.5 and above.
                                         ' Target rows take the source owner, so a remapped schema still groups with its source row.
-                                        For Each targetRow As DataRow In dt.Tables(0).Rows.Cast(Of DataRow).Skip(firstTargetRow)
+                                        For Each targetRow As DataRow In combinedResults.Tables(0).Rows.Cast(Of DataRow).Skip(firstTargetRow)
                                             targetRow("OWNER") = rowToCheckOnTarget("OWNER")
                                         Next
                                         dependencyForm.TextArea.AppendText(".......")
@@ -156,12 +153,12 @@ Partial Public Class Form1
 
         'At this point we have a dataset with the rows from the source environment and the target environment.
         'Now we create a new data table and make a selection of the rows we need to populate the data grid that holds the comparison results.
-        If dt.Tables.Count > 0 Then
+        If combinedResults.Tables.Count > 0 Then
 
             ' Source rows and target rows land in one group only when TYPE, NAME and OWNER are all
             ' equal (target rows carry the source owner). A group with only a source row leaves
             ' TARGET_STATUS empty.
-            Dim ResultSet = (From r In dt.Tables(0)
+            Dim dependencyGroups = (From r In combinedResults.Tables(0)
                              Group r By REFERENCED_TYPE = r("TYPE"), REFERENCED_NAME = r("NAME"),
                                         REFERENCED_OWNER = r("OWNER") Into Groups = Group).ToList
 
@@ -183,9 +180,9 @@ Partial Public Class Form1
             ' Starting at -1 and incrementing before the Add keeps iRows equal to the index of the
             ' row just added.
             Dim iRows As Integer = -1
-            For Each objectRow In ResultSet
+            For Each dependencyGroup In dependencyGroups
                 iRows = iRows + 1
-                dtComparisonResult.Rows.Add(objectRow.REFERENCED_TYPE.ToString, objectRow.REFERENCED_OWNER.ToString, objectRow.REFERENCED_NAME.ToString, "", "")
+                dtComparisonResult.Rows.Add(dependencyGroup.REFERENCED_TYPE.ToString, dependencyGroup.REFERENCED_OWNER.ToString, dependencyGroup.REFERENCED_NAME.ToString, "", "")
                 ' Reset for each group, so Groups(rowCounter) is the same row as the loop
                 ' variable.
                 rowCounter = 0
@@ -193,19 +190,19 @@ Partial Public Class Form1
                 ' The column index comes from the SOURCE marker: 1 + 2 = 3 writes SOURCE_STATUS, 2
                 ' + 2 = 4 writes TARGET_STATUS. This depends on the column order set above, so
                 ' adding or reordering columns shifts which status lands where.
-                For Each row As DataRow In objectRow.Groups
+                For Each row As DataRow In dependencyGroup.Groups
 
                     'Setting value of the column as long as result set for current object group recordset has rows.
-                    dtComparisonResult.Rows(iRows)(Short.Parse(objectRow.Groups(rowCounter)("SOURCE")) + 2) = objectRow.Groups(rowCounter)("STATUS")
+                    dtComparisonResult.Rows(iRows)(Short.Parse(dependencyGroup.Groups(rowCounter)("SOURCE")) + 2) = dependencyGroup.Groups(rowCounter)("STATUS")
                     rowCounter = rowCounter + 1
                 Next row
-            Next objectRow
+            Next dependencyGroup
 
             ' The "1 = 1" filter keeps every row; the view only adds the TYPE, NAME sort.
-            Dim bindingTable As New DataView(dtComparisonResult, "1 = 1 ", "TYPE Asc, NAME Asc", DataViewRowState.CurrentRows)
+            Dim sortedView As New DataView(dtComparisonResult, "1 = 1 ", "TYPE Asc, NAME Asc", DataViewRowState.CurrentRows)
 
             'Asign data source to the datagrid view.
-            dependencyForm.sDataGridDependencyComparison.DataSource = bindingTable
+            dependencyForm.sDataGridDependencyComparison.DataSource = sortedView
 
             ' Columns exist only after DataSource is assigned, so the headers must be renamed
             ' after binding.
@@ -366,13 +363,13 @@ WHERE
 
                             If filterContributor.Items.Count > 0 Then
                                 'search for a contributor that is logged in and apply filter
-                                For Loop1 As Integer = 0 To filterContributor.Items.Count - 1
-                                    Dim oRowView As DataRowView = CType(filterContributor.Items(Loop1), DataRowView)
+                                For itemIndex As Integer = 0 To filterContributor.Items.Count - 1
+                                    Dim oRowView As DataRowView = CType(filterContributor.Items(itemIndex), DataRowView)
 
                                     ' There is no exit after a match, so the last matching item is
                                     ' selected. If nothing matches, the default selection stays.
                                     If oRowView("CONTRIBUTOR_ID") = _contributorId Then
-                                        filterContributor.SelectedIndex = Loop1
+                                        filterContributor.SelectedIndex = itemIndex
                                     End If
                                 Next
                             End If
@@ -393,8 +390,7 @@ WHERE
 ' Each failed check shows the repository dialog and jumps back here, so the method returns only
 ' after the checks pass or the process is killed.
 Retry:
-        Dim rCheckContributor As Short = 0
-        Dim rCheckProject As Short = 0
+        Dim rRepoCheckFailed As Short = 0
 
         Using connection = New OracleConnection()
             ' The one-character placeholder fails the length check below, which routes a failed
@@ -405,7 +401,7 @@ Retry:
                 vRepoConnString = _encryptor.decrypt(Global.Deployment.SettingsAccess.Settings.envRepoConnString)
                 connection.ConnectionString = vRepoConnString
             Catch
-                rCheckContributor = 1
+                rRepoCheckFailed = 1
 
                 vRepoConnString = "x"
 
@@ -463,13 +459,13 @@ WHERE e.REPO_ID is null")
                                     ' leads to the repository dialog. Errors from the count are
                                     ' swallowed, which leaves the check passed.
                                     If Convert.ToInt64((dbCommand.ExecuteScalar).ToString) = 0 Then
-                                        rCheckContributor = 1
+                                        rRepoCheckFailed = 1
                                     End If
                                 Catch ex As Exception
 
                                 End Try
                             Catch ex As Exception
-                                ' A failed MERGE only shows a message; rCheckContributor stays 0,
+                                ' A failed MERGE only shows a message; rRepoCheckFailed stays 0,
                                 ' so there is no retry.
                                 MsgBox("Failed loading contributor with error " & ex.Message, MsgBoxStyle.SystemModal)
                             End Try
@@ -479,16 +475,16 @@ WHERE e.REPO_ID is null")
                     End If
                 Catch ex As Exception
                     MsgBox("Cannot establish connection to repository, please check it's connection string. " & ex.Message, MsgBoxStyle.SystemModal, Text)
-                    rCheckContributor = 1
+                    rRepoCheckFailed = 1
                     'Close user connection to be reinitiated.
                     connection.Close()
                 End Try
 
             Else
-                rCheckContributor = 1
+                rRepoCheckFailed = 1
             End If
 
-            If rCheckContributor = 1 Then
+            If rRepoCheckFailed = 1 Then
                 Using dmNewRepo As New DeployManagerNewRepo
                     'Disposing the ProgressBar as this is done by thread when load is finished.
                     loadRunSplash.CancelAsync()
