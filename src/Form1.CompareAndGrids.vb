@@ -241,7 +241,7 @@ End;"
 
     Function fnScriptWorkDBObject2Script() As Tuple(Of String, String, String, String)
 
-        ' Tuple order: source environment, file repository, source connection string, object name.
+        ' Tuple order: source environment, file repository, source connection string, source schema name.
         Return (New Tuple(Of String, String, String, String)(cbDeployManagerSourceDatabaseEnvironment.Text, sDataProjectContributorFileRepo, conSourceConnectionString, _sourceSchemaName))
 
     End Function
