@@ -184,7 +184,7 @@ Namespace Oracle.ManagedDataAccess.Client
             If Direction = ParameterDirection.Output OrElse Direction = ParameterDirection.ReturnValue OrElse v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
             Select Case OracleDbType
                 Case OracleDbType.Varchar2, OracleDbType.Char, OracleDbType.Clob
-                    Dim s = If(TypeOf v Is IFormattable AndAlso Not TypeOf v Is DateTime, DirectCast(v, IFormattable).ToString(Nothing, CultureInfo.InvariantCulture), F.Str(v))
+                    Dim s = If(TypeOf v Is IFormattable AndAlso Not TypeOf v Is DateTime, DirectCast(v, IFormattable).ToString(Nothing, CultureInfo.InvariantCulture), OracleFunctions.Str(v))
                     Return If(s = "", DBNull.Value, CObj(s))
                 Case OracleDbType.Int16, OracleDbType.Int32, OracleDbType.Int64
                     If TypeOf v Is String AndAlso CStr(v).Trim() = "" Then Return DBNull.Value
@@ -196,7 +196,7 @@ Namespace Oracle.ManagedDataAccess.Client
                     End Try
                 Case OracleDbType.Date
                     ' An Oracle DATE has no fraction of a second.
-                    Dim d = If(TypeOf v Is Types.OracleDate, DirectCast(v, Types.OracleDate).Value, F.Dt_(v))
+                    Dim d = If(TypeOf v Is Types.OracleDate, DirectCast(v, Types.OracleDate).Value, OracleFunctions.Dt_(v))
                     Return d.AddTicks(-(d.Ticks Mod TimeSpan.TicksPerSecond))
             End Select
             Return v
@@ -205,8 +205,8 @@ Namespace Oracle.ManagedDataAccess.Client
         ' Stores a value the engine produced into an output parameter.
         Friend Sub SetOut(v As Object)
             Dim t = OracleDbType
-            Value = If(v Is Nothing OrElse TypeOf v Is DBNull, DBNull.Value, If(t = OracleDbType.RefCursor, v, If(t = OracleDbType.Date, CObj(F.Dt_(v)),
-                       If(t >= OracleDbType.Int16 AndAlso t <= OracleDbType.Int64, CObj(F.Num(v)), F.Str(v)))))
+            Value = If(v Is Nothing OrElse TypeOf v Is DBNull, DBNull.Value, If(t = OracleDbType.RefCursor, v, If(t = OracleDbType.Date, CObj(OracleFunctions.Dt_(v)),
+                       If(t >= OracleDbType.Int16 AndAlso t <= OracleDbType.Int64, CObj(OracleFunctions.Num(v)), OracleFunctions.Str(v)))))
         End Sub
     End Class
 
@@ -369,7 +369,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return New OracleParameter()
         End Function
 
-        Private Function Run() As Rs
+        Private Function Run() As ResultRows
             If Connection Is Nothing OrElse Connection.Session Is Nothing Then Throw New InvalidOperationException("Connection must be open for this operation")
             Return Connection.Session.Run(Me)
         End Function
@@ -391,12 +391,12 @@ Namespace Oracle.ManagedDataAccess.Client
     ' Reads a result that was read in full when the command ran.
     Public NotInheritable Class OracleDataReader
         Inherits DbDataReader
-        Private ReadOnly R As Rs
+        Private ReadOnly R As ResultRows
         Private _i As Integer = -1, _closed As Boolean
         Friend CloseConn As OracleConnection
         Public Overrides ReadOnly Property Depth As Integer = 0
 
-        Friend Sub New(rs As Rs)
+        Friend Sub New(rs As ResultRows)
             R = rs
         End Sub
 
@@ -489,31 +489,31 @@ Namespace Oracle.ManagedDataAccess.Client
             Throw New NotSupportedException()
         End Function
         Public Overrides Function GetDateTime(ordinal As Integer) As DateTime
-            Return F.Dt_(Row(ordinal))
+            Return OracleFunctions.Dt_(Row(ordinal))
         End Function
         Public Overrides Function GetDecimal(ordinal As Integer) As Decimal
-            Return F.Num(Row(ordinal))
+            Return OracleFunctions.Num(Row(ordinal))
         End Function
         Public Overrides Function GetDouble(ordinal As Integer) As Double
-            Return F.Dbl(Row(ordinal))
+            Return OracleFunctions.Dbl(Row(ordinal))
         End Function
         Public Overrides Function GetFloat(ordinal As Integer) As Single
-            Return CSng(F.Dbl(Row(ordinal)))
+            Return CSng(OracleFunctions.Dbl(Row(ordinal)))
         End Function
         Public Overrides Function GetGuid(ordinal As Integer) As Guid
             Return New Guid(GetString(ordinal))
         End Function
         Public Overrides Function GetInt16(ordinal As Integer) As Short
-            Return CShort(F.Num(Row(ordinal)))
+            Return CShort(OracleFunctions.Num(Row(ordinal)))
         End Function
         Public Overrides Function GetInt32(ordinal As Integer) As Integer
-            Return CInt(F.Num(Row(ordinal)))
+            Return CInt(OracleFunctions.Num(Row(ordinal)))
         End Function
         Public Overrides Function GetInt64(ordinal As Integer) As Long
-            Return CLng(F.Num(Row(ordinal)))
+            Return CLng(OracleFunctions.Num(Row(ordinal)))
         End Function
         Public Overrides Function GetString(ordinal As Integer) As String
-            Return F.Str(Row(ordinal))
+            Return OracleFunctions.Str(Row(ordinal))
         End Function
         Public Function GetOracleDate(ordinal As Integer) As Types.OracleDate
             Return If(IsDBNull(ordinal), Types.OracleDate.Null, New Types.OracleDate(GetDateTime(ordinal)))
@@ -609,8 +609,8 @@ Namespace Oracle.ManagedDataAccess.Types
     ' A cursor opened by PL/SQL; its rows were fixed when it was opened.
     Public NotInheritable Class OracleRefCursor
         Implements IDisposable
-        Friend ReadOnly R As Client.Rs
-        Friend Sub New(rs As Client.Rs)
+        Friend ReadOnly R As Client.ResultRows
+        Friend Sub New(rs As Client.ResultRows)
             R = rs
         End Sub
         Public Function GetDataReader() As Client.OracleDataReader

@@ -4,53 +4,53 @@ Imports System.Collections.Concurrent
 Namespace Oracle.ManagedDataAccess.Client
 
     ' A PL/SQL statement (K: null assign sql block if fori forq loop while exit return open exec raise commit rollback call).
-    Friend Class PS
-        Public K, Name As String, E, E2, Tg As Nd, St As St, Q As Sel, Blk As Blk, Rev As Boolean
-        Public Body, Else_ As List(Of PS), Conds As List(Of Nd), Bodies As List(Of List(Of PS)), Into, Usings As List(Of Nd), Modes As List(Of String)
+    Friend Class PlStatement
+        Public K, Name As String, E, E2, Tg As Node, St As SqlStatement, Q As SqlQuery, Blk As PlBlock, Rev As Boolean
+        Public Body, Else_ As List(Of PlStatement), Conds As List(Of Node), Bodies As List(Of List(Of PlStatement)), Into, Usings As List(Of Node), Modes As List(Of String)
     End Class
 
-    Friend Class Blk
-        Public Decls As New List(Of Decl), Body As New List(Of PS), Subs As New List(Of Unit), Handlers As New List(Of KeyValuePair(Of List(Of String), List(Of PS)))
+    Friend Class PlBlock
+        Public Decls As New List(Of Decl), Body As New List(Of PlStatement), Subs As New List(Of Unit), Handlers As New List(Of KeyValuePair(Of List(Of String), List(Of PlStatement)))
     End Class
 
     ' Kind: V variable, T type, X exception; for parameters I in, O out, B in out.
     Friend Class Decl
-        Public Name, Type As String, Init As Nd, Kind As Char
+        Public Name, Type As String, Init As Node, Kind As Char
     End Class
 
     Friend Class Unit
-        Public Name As String, IsFunc As Boolean, Params As New List(Of Decl), Blk As Blk
+        Public Name As String, IsFunc As Boolean, Params As New List(Of Decl), Blk As PlBlock
     End Class
 
-    Friend Class PVar
+    Friend Class PlVariable
         Public V As Object = DBNull.Value, T As String = ""
     End Class
 
     ' An actual argument: how to read it and where an OUT value goes.
-    Friend Class Arg
+    Friend Class PlArgument
         Public Name As String, GetV As Func(Of Object), SetV As Action(Of Object)
     End Class
 
     Friend Class PlParser
         Inherits SqlParser
-        Sub New(t As List(Of Tk))
+        Sub New(t As List(Of Token))
             MyBase.New(t)
         End Sub
 
-        Function Block() As Blk
-            Dim b As New Blk
+        Function Block() As PlBlock
+            Dim b As New PlBlock
             If Eat("DECLARE") Then Decls(b)
             Need("BEGIN") : Body(b) : Return b
         End Function
 
         ' Statements, EXCEPTION handlers, END [name];
-        Sub Body(b As Blk)
+        Sub Body(b As PlBlock)
             b.Body = Stmts("EXCEPTION", "END")
             If Eat("EXCEPTION") Then
                 While Eat("WHEN")
                     Dim names As New List(Of String) From {Name().Last}
                     While Eat("OR") : names.Add(Name().Last) : End While
-                    Need("THEN") : b.Handlers.Add(New KeyValuePair(Of List(Of String), List(Of PS))(names, Stmts("WHEN", "END")))
+                    Need("THEN") : b.Handlers.Add(New KeyValuePair(Of List(Of String), List(Of PlStatement))(names, Stmts("WHEN", "END")))
                 End While
             End If
             Need("END")
@@ -67,7 +67,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return String.Join(" ", l)
         End Function
 
-        Sub Decls(b As Blk)
+        Sub Decls(b As PlBlock)
             While Not Iz("BEGIN") AndAlso Not Iz("END") AndAlso Pk().K <> "E"c
                 If Iz("PROCEDURE") OrElse Iz("FUNCTION") Then
                     Dim u = UnitDef() : If u IsNot Nothing Then b.Subs.Add(u)
@@ -109,24 +109,24 @@ Namespace Oracle.ManagedDataAccess.Client
             End If
             While Not (Iz("IS") OrElse Iz("AS") OrElse Iz(";") OrElse Pk().K = "E"c) : P += 1 : End While
             If Eat(";") Then Return Nothing
-            P += 1 : u.Blk = New Blk : Decls(u.Blk) : Need("BEGIN") : Body(u.Blk)
+            P += 1 : u.Blk = New PlBlock : Decls(u.Blk) : Need("BEGIN") : Body(u.Blk)
             Return u
         End Function
 
         ' A stored unit's source: [CREATE [OR REPLACE]] PROCEDURE|FUNCTION ..., or PACKAGE BODY name IS|AS ... END; (its members in Subs).
-        Function Source() As Blk
+        Function Source() As PlBlock
             If Eat("CREATE") AndAlso Eat("OR") Then Need("REPLACE")
             Eat("EDITIONABLE") : Eat("NONEDITIONABLE")
-            If Not Eat("PACKAGE") Then Return New Blk With {.Subs = New List(Of Unit) From {UnitDef()}}
+            If Not Eat("PACKAGE") Then Return New PlBlock With {.Subs = New List(Of Unit) From {UnitDef()}}
             Need("BODY") : Name()
             While Not (Iz("IS") OrElse Iz("AS")) : P += 1 : End While
-            Dim b As New Blk : P += 1 : Decls(b)
+            Dim b As New PlBlock : P += 1 : Decls(b)
             If Eat("BEGIN") Then Body(b) Else Need("END")
             Return b
         End Function
 
-        Function Stmts(ParamArray stops() As String) As List(Of PS)
-            Dim l As New List(Of PS)
+        Function Stmts(ParamArray stops() As String) As List(Of PlStatement)
+            Dim l As New List(Of PlStatement)
             While Not stops.Any(Function(w) Iz(w)) AndAlso Pk().K <> "E"c
                 While Iz("<") AndAlso Iz("<", 1) : P += 2 : Ident() : Need(">") : Need(">") : End While
                 l.Add(Stmt())
@@ -134,8 +134,8 @@ Namespace Oracle.ManagedDataAccess.Client
             Return l
         End Function
 
-        Function Stmt() As PS
-            Dim s As New PS, t = Pk()
+        Function Stmt() As PlStatement
+            Dim s As New PlStatement, t = Pk()
             s.K = If(t.K = "I"c, t.T.ToLowerInvariant(), "")
             Select Case s.K
                 Case "null"
@@ -144,7 +144,7 @@ Namespace Oracle.ManagedDataAccess.Client
                 Case "begin", "declare"
                     s.K = "block" : s.Blk = Block() : Return s
                 Case "if"
-                    P += 1 : s.Conds = New List(Of Nd) : s.Bodies = New List(Of List(Of PS))
+                    P += 1 : s.Conds = New List(Of Node) : s.Bodies = New List(Of List(Of PlStatement))
                     Do : s.Conds.Add(Expr()) : Need("THEN") : s.Bodies.Add(Stmts("ELSIF", "ELSE", "END")) : Loop While Eat("ELSIF")
                     If Eat("ELSE") Then s.Else_ = Stmts("END")
                     Need("END") : Need("IF")
@@ -195,9 +195,9 @@ Namespace Oracle.ManagedDataAccess.Client
             Need(";") : Return s
         End Function
 
-        Sub Usings(s As PS)
+        Sub Usings(s As PlStatement)
             If Not Eat("USING") Then Return
-            s.Usings = New List(Of Nd) : s.Modes = New List(Of String)
+            s.Usings = New List(Of Node) : s.Modes = New List(Of String)
             Do
                 Dim m = If(Eat("IN"), "IN", "IN")
                 If Eat("OUT") Then m = If(Pk(-2).T = "IN", "INOUT", "OUT")
@@ -205,7 +205,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Loop While Eat(",")
         End Sub
 
-        Sub LoopBody(s As PS)
+        Sub LoopBody(s As PlStatement)
             Need("LOOP") : s.Body = Stmts("END") : Need("END") : Need("LOOP")
             If Pk().K = "I"c Then P += 1
             Need(";")
@@ -216,7 +216,7 @@ Namespace Oracle.ManagedDataAccess.Client
     Friend Class DynResolver
         Inherits Resolver
         Public Vals As List(Of Object), Names As List(Of String)
-        Overrides Function BindVal(b As Nd) As Object
+        Overrides Function BindVal(b As Node) As Object
             Dim i = If(Names Is Nothing, b.Ix, Names.IndexOf(b.S))
             If i < 0 OrElse i >= Vals.Count Then Throw Ora(1008, "not all variables bound")
             Return Vals(i)
@@ -224,10 +224,10 @@ Namespace Oracle.ManagedDataAccess.Client
     End Class
 
     ' The running state of one PL/SQL block or unit: variables, binds assigned so far, SQL%ROWCOUNT.
-    Friend Class Env
+    Friend Class PlEnvironment
         Inherits Resolver
-        Public Ss As OracleSession, Outer As Resolver, Scopes As New List(Of Dictionary(Of String, PVar)), BindCache As New Dictionary(Of String, Object)
-        Public PkgBlk As Blk, Owner, Pkg As String, RowCount As Integer = -1, Ret As Object = DBNull.Value, Err As OracleException
+        Public Ss As OracleSession, Outer As Resolver, Scopes As New List(Of Dictionary(Of String, PlVariable)), BindCache As New Dictionary(Of String, Object)
+        Public PkgBlk As PlBlock, Owner, Pkg As String, RowCount As Integer = -1, Ret As Object = DBNull.Value, Err As OracleException
         Shared ReadOnly Excs As New Dictionary(Of String, Integer) From {{"NO_DATA_FOUND", 1403}, {"TOO_MANY_ROWS", 1422}, {"DUP_VAL_ON_INDEX", 1},
             {"ZERO_DIVIDE", 1476}, {"VALUE_ERROR", 6502}, {"INVALID_NUMBER", 1722}, {"INVALID_CURSOR", 1001}}
 
@@ -235,7 +235,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Ss = s : Me.Outer = outer : Me.Owner = owner
         End Sub
 
-        Function Find(n As String) As PVar
+        Function Find(n As String) As PlVariable
             For i = Scopes.Count - 1 To 0 Step -1
                 If Scopes(i).ContainsKey(n) Then Return Scopes(i)(n)
             Next
@@ -252,19 +252,19 @@ Namespace Oracle.ManagedDataAccess.Client
             v = rec(nm(1)) : Return True
         End Function
 
-        Overrides Function BindVal(b As Nd) As Object
+        Overrides Function BindVal(b As Node) As Object
             If BindCache.ContainsKey(b.S) Then Return BindCache(b.S)
             If Outer Is Nothing Then Throw Ora(1008, "not all variables bound")
             Return Outer.BindVal(b)
         End Function
 
-        Overrides Function Attr(e As Nd) As Object
+        Overrides Function Attr(e As Node) As Object
             If e.Nm.Count <> 1 OrElse e.Nm(0) <> "SQL" Then Return MyBase.Attr(e)
             If RowCount < 0 Then Return DBNull.Value
             Return If(e.S = "ROWCOUNT", CObj(RowCount), If(e.S = "FOUND", RowCount > 0, RowCount = 0))
         End Function
 
-        Overrides Function LocalFn(f As Nd) As String
+        Overrides Function LocalFn(f As Node) As String
             If PkgBlk Is Nothing OrElse f.Nm.Count <> 1 OrElse Not PkgBlk.Subs.Any(Function(u) u.IsFunc AndAlso u.Name = f.Nm(0)) Then Return Nothing
             Return Owner & "." & Pkg & "." & f.Nm(0)
         End Function
@@ -274,36 +274,36 @@ Namespace Oracle.ManagedDataAccess.Client
             If v Is Nothing OrElse TypeOf v Is DBNull OrElse (TypeOf v Is String AndAlso CStr(v) = "") Then Return DBNull.Value
             Dim u = If(t, "").ToUpperInvariant()
             If u = "" OrElse u.Contains("%") OrElse TypeOf v Is Boolean Then Return v
-            If u.Contains("CHAR") OrElse u.StartsWith("CLOB") OrElse u.StartsWith("LONG") Then Return F.Str(v)
-            If u.StartsWith("DATE") OrElse u.StartsWith("TIMESTAMP") Then Return F.Dt_(v)
-            If u.StartsWith("BOOLEAN") Then Return F.Dbl(v) <> 0
+            If u.Contains("CHAR") OrElse u.StartsWith("CLOB") OrElse u.StartsWith("LONG") Then Return OracleFunctions.Str(v)
+            If u.StartsWith("DATE") OrElse u.StartsWith("TIMESTAMP") Then Return OracleFunctions.Dt_(v)
+            If u.StartsWith("BOOLEAN") Then Return OracleFunctions.Dbl(v) <> 0
             If Not (u.StartsWith("NUMBER") OrElse u.Contains("INT") OrElse u.StartsWith("FLOAT") OrElse u.StartsWith("DEC")) Then Return v
             Try
-                Return F.Num(v)
+                Return OracleFunctions.Num(v)
             Catch ex As OracleException
                 Throw Ora(6502, "PL/SQL: numeric or value error: character to number conversion error")
             End Try
         End Function
 
         ' Expressions are evaluated by SQLite as SELECT <expr>, with variables as binds.
-        Function Eval(e As Nd) As Object
+        Function Eval(e As Node) As Object
             Dim v As Object = Nothing
             If e.K = "s" OrElse e.K = "null" Then Return If(String.IsNullOrEmpty(e.S), CObj(DBNull.Value), e.S)
             If e.K = "b" Then Return BindVal(e)
-            If e.K = "n" Then Return F.Num(e.S)
+            If e.K = "n" Then Return OracleFunctions.Num(e.S)
             If e.K = "id" AndAlso TryVar(e.Nm, v) Then Return v
-            Dim em As New Em(Ss, Me, Owner), sql = "SELECT " & em.E(e)
+            Dim em As New SqliteWriter(Ss, Me, Owner), sql = "SELECT " & em.E(e)
             Return Ss.Query(sql, em.Prm, em.Ty(e)).Rows(0)(0)
         End Function
 
-        Function Cond(e As Nd) As Boolean
+        Function Cond(e As Node) As Boolean
             Dim v As Object = Nothing
             If e.K = "id" AndAlso TryVar(e.Nm, v) AndAlso TypeOf v Is Boolean Then Return CBool(v)
-            Dim em As New Em(Ss, Me, Owner), sql = "SELECT CASE WHEN " & em.E(e) & " THEN 1 ELSE 0 END"
+            Dim em As New SqliteWriter(Ss, Me, Owner), sql = "SELECT CASE WHEN " & em.E(e) & " THEN 1 ELSE 0 END"
             Return CInt(Ss.Query(sql, em.Prm, "N").Rows(0)(0)) = 1
         End Function
 
-        Sub Assign(t As Nd, v As Object)
+        Sub Assign(t As Node, v As Object)
             If t.K = "b" Then BindCache(t.S) = If(v, DBNull.Value) : Return
             Dim pv = If(t.K = "id", Find(t.Nm(0)), Nothing)
             If pv IsNot Nothing AndAlso t.Nm.Count = 1 Then pv.V = Coerce(v, pv.T) : Return
@@ -312,7 +312,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Sub
 
         Sub Declare_(d As Decl)
-            Dim pv As New PVar With {.T = If(d.Type, "")}, sc = Scopes.Last()
+            Dim pv As New PlVariable With {.T = If(d.Type, "")}, sc = Scopes.Last()
             If d.Kind = "T"c Then Return
             If d.Init IsNot Nothing Then pv.V = Coerce(Eval(d.Init), pv.T)
             If d.Kind = "X"c Then pv.V = d
@@ -320,8 +320,8 @@ Namespace Oracle.ManagedDataAccess.Client
         End Sub
 
         ' Runs a block in a new scope; an error goes to the first handler that names it (or OTHERS).
-        Function RunBlk(b As Blk) As Integer
-            Scopes.Add(New Dictionary(Of String, PVar))
+        Function RunBlk(b As PlBlock) As Integer
+            Scopes.Add(New Dictionary(Of String, PlVariable))
             Try
                 For Each d In b.Decls : Declare_(d) : Next
                 Try
@@ -347,7 +347,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' Runs statements; returns 0, 1 after EXIT, 2 after RETURN.
-        Function Run(l As List(Of PS)) As Integer
+        Function Run(l As List(Of PlStatement)) As Integer
             For Each s In l
                 Dim r = One(s)
                 If r <> 0 Then Return r
@@ -356,13 +356,13 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' Runs a loop body with the loop variable in its own scope; False to leave the loop.
-        Function Iter(s As PS, name As String, v As Object, ByRef r As Integer) As Boolean
-            If name IsNot Nothing Then Scopes.Last()(name) = New PVar With {.V = v}
+        Function Iter(s As PlStatement, name As String, v As Object, ByRef r As Integer) As Boolean
+            If name IsNot Nothing Then Scopes.Last()(name) = New PlVariable With {.V = v}
             r = Run(s.Body)
             Return r = 0
         End Function
 
-        Function One(s As PS) As Integer
+        Function One(s As PlStatement) As Integer
             Select Case s.K
                 Case "assign" : Assign(s.Tg, Eval(s.E))
                 Case "sql" : Sql(s.St)
@@ -381,15 +381,15 @@ Namespace Oracle.ManagedDataAccess.Client
                     If s.Else_ IsNot Nothing Then Return Run(s.Else_)
                 Case "fori", "forq", "loop", "while"
                     Dim r = 0
-                    Scopes.Add(New Dictionary(Of String, PVar))
+                    Scopes.Add(New Dictionary(Of String, PlVariable))
                     Try
                         If s.K = "fori" Then
-                            Dim lo = F.Int_(Eval(s.E)), hi = F.Int_(Eval(s.E2))
+                            Dim lo = OracleFunctions.Int_(Eval(s.E)), hi = OracleFunctions.Int_(Eval(s.E2))
                             For i = If(s.Rev, hi, lo) To If(s.Rev, lo, hi) Step If(s.Rev, -1, 1)
                                 If Not Iter(s, s.Name, CDec(i), r) Then Exit For
                             Next
                         ElseIf s.K = "forq" Then
-                            Dim rs = Ss.RunSt(New St With {.K = "SELECT", .Q = s.Q}, Me, Owner)
+                            Dim rs = Ss.RunSt(New SqlStatement With {.K = "SELECT", .Q = s.Q}, Me, Owner)
                             For Each row In rs.Rows
                                 If Not Iter(s, s.Name, Rec(rs, row), r) Then Exit For
                             Next
@@ -401,8 +401,8 @@ Namespace Oracle.ManagedDataAccess.Client
                     End Try
                     Return If(r = 2, 2, 0)
                 Case "open"
-                    Dim rs = If(s.Q IsNot Nothing, Ss.RunSt(New St With {.K = "SELECT", .Q = s.Q}, Me, Owner),
-                                Ss.RunSql(F.Str(Eval(s.E)), New DynResolver With {.Vals = If(s.Usings, New List(Of Nd)).Select(AddressOf Eval).ToList()}))
+                    Dim rs = If(s.Q IsNot Nothing, Ss.RunSt(New SqlStatement With {.K = "SELECT", .Q = s.Q}, Me, Owner),
+                                Ss.RunSql(OracleFunctions.Str(Eval(s.E)), New DynResolver With {.Vals = If(s.Usings, New List(Of Node)).Select(AddressOf Eval).ToList()}))
                     Assign(s.Tg, New Types.OracleRefCursor(rs))
                 Case "raise"
                     If s.Name Is Nothing Then Throw If(Err, Ora(6550, "PLS-00367: a RAISE statement with no exception name must be inside an exception handler"))
@@ -413,21 +413,21 @@ Namespace Oracle.ManagedDataAccess.Client
             Return 0
         End Function
 
-        Shared Function Rec(rs As Rs, row As Object()) As Dictionary(Of String, Object)
+        Shared Function Rec(rs As ResultRows, row As Object()) As Dictionary(Of String, Object)
             Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
             For i = 0 To rs.Names.Count - 1 : d(rs.Names(i)) = row(i) : Next
             Return d
         End Function
 
         ' SELECT ... INTO / EXECUTE IMMEDIATE ... INTO: exactly one row.
-        Sub Into(targets As List(Of Nd), rs As Rs)
+        Sub Into(targets As List(Of Node), rs As ResultRows)
             If rs.Rows.Count <> 1 Then Throw If(rs.Rows.Count = 0, Ora(1403, "no data found"), Ora(1422, "exact fetch returns more than requested number of rows"))
             If targets.Count <> rs.Names.Count Then Throw Ora(947, If(targets.Count > rs.Names.Count, "not enough values", "too many values"))
             For i = 0 To targets.Count - 1 : Assign(targets(i), rs.Rows(0)(i)) : Next
             RowCount = 1
         End Sub
 
-        Sub Sql(st As St)
+        Sub Sql(st As SqlStatement)
             Dim rs = Ss.RunSt(st, Me, Owner)
             If st.K <> "SELECT" Then RowCount = rs.Affected : Return
             If st.Q.Into Is Nothing Then Throw Ora(6550, "PLS-00428: an INTO clause is expected in this SELECT statement")
@@ -435,9 +435,9 @@ Namespace Oracle.ManagedDataAccess.Client
         End Sub
 
         ' EXECUTE IMMEDIATE: DDL (Catalog), ALTER SESSION, SQL with positional binds, or a PL/SQL block whose OUT binds come back.
-        Sub ExecImmediate(s As PS)
-            Dim text = If(F.Str(Eval(s.E)), "").Trim(), toks = Lexer.Lex(text)
-            Dim us = If(s.Usings, New List(Of Nd)), modes = If(s.Modes, New List(Of String))
+        Sub ExecImmediate(s As PlStatement)
+            Dim text = If(OracleFunctions.Str(Eval(s.E)), "").Trim(), toks = Lexer.Lex(text)
+            Dim us = If(s.Usings, New List(Of Node)), modes = If(s.Modes, New List(Of String))
             Dim vals = us.Select(Function(u, i) If(modes(i) = "OUT", DBNull.Value, Eval(u))).ToList()
             If toks(0).T <> "BEGIN" AndAlso toks(0).T <> "DECLARE" Then
                 Dim rs = Ss.RunSql(text, New DynResolver With {.Vals = vals}, toks)
@@ -446,7 +446,7 @@ Namespace Oracle.ManagedDataAccess.Client
             End If
             Dim names = toks.Where(Function(t) t.K = "B"c).Select(Function(t) t.T).Distinct().ToList()
             If names.Count <> us.Count Then Throw If(names.Count > us.Count, Ora(1008, "not all variables bound"), Ora(1006, "bind variable does not exist"))
-            Dim inner As New Env(Ss, New DynResolver With {.Vals = vals, .Names = names}, Ss.CurrentSchema), p As New PlParser(toks), b = p.Block()
+            Dim inner As New PlEnvironment(Ss, New DynResolver With {.Vals = vals, .Names = names}, Ss.CurrentSchema), p As New PlParser(toks), b = p.Block()
             If p.Pk().K <> "E"c Then Throw p.Bad()
             inner.RunBlk(b)
             For i = 0 To us.Count - 1
@@ -454,16 +454,16 @@ Namespace Oracle.ManagedDataAccess.Client
             Next
         End Sub
 
-        Sub CallStmt(e As Nd)
+        Sub CallStmt(e As Node)
             Dim nm = e.Nm, name = String.Join(".", nm).Replace("SYS.", "")
             Select Case name
-                Case "RAISE_APPLICATION_ERROR" : Throw New OracleException(Math.Abs(F.Int_(Eval(e.A(0)))), F.Str(Eval(e.A(1))))
-                Case "DBMS_LOCK.SLEEP", "DBMS_SESSION.SLEEP" : Threading.Thread.Sleep(CInt(F.Dbl(Eval(e.A(0))) * 1000)) : Return
+                Case "RAISE_APPLICATION_ERROR" : Throw New OracleException(Math.Abs(OracleFunctions.Int_(Eval(e.A(0)))), OracleFunctions.Str(Eval(e.A(1))))
+                Case "DBMS_LOCK.SLEEP", "DBMS_SESSION.SLEEP" : Threading.Thread.Sleep(CInt(OracleFunctions.Dbl(Eval(e.A(0))) * 1000)) : Return
             End Select
             If name.StartsWith("DBMS_OUTPUT.") Then Return
             Dim args = e.A.Select(Function(a)
                                       Dim x = If(a.K = "named", a.A(0), a)
-                                      Return New Arg With {.Name = If(a.K = "named", a.S, Nothing), .GetV = Function() Eval(x), .SetV = Sub(v) Assign(x, v)}
+                                      Return New PlArgument With {.Name = If(a.K = "named", a.S, Nothing), .GetV = Function() Eval(x), .SetV = Sub(v) Assign(x, v)}
                                   End Function).ToList()
             If PkgBlk IsNot Nothing AndAlso nm.Count = 1 AndAlso PkgBlk.Subs.Any(Function(u) u.Name = nm(0)) Then Plsql.Invoke(Ss, Owner, Pkg, PkgBlk, nm(0), args, True) : Return
             Dim key = Plsql.FindUnit(Ss, nm, Owner)
@@ -473,14 +473,14 @@ Namespace Oracle.ManagedDataAccess.Client
     End Class
 
     Friend Module Plsql
-        ReadOnly Cache As New ConcurrentDictionary(Of String, Blk)
+        ReadOnly Cache As New ConcurrentDictionary(Of String, PlBlock)
 
         ' An anonymous block sent by a command; binds assigned in it go to the output parameters.
-        Function RunBlock(ss As OracleSession, toks As List(Of Tk), r As CmdResolver, ps As OracleParameterCollection) As Rs
+        Function RunBlock(ss As OracleSession, toks As List(Of Token), r As CmdResolver, ps As OracleParameterCollection) As ResultRows
             Dim p As New PlParser(toks), b = p.Block()
             If p.Pk().K <> "E"c Then Throw p.Bad()
             For Each t In toks.Where(Function(x) x.K = "B"c) : r.Param(t.T) : Next
-            Dim en As New Env(ss, r, ss.CurrentSchema)
+            Dim en As New PlEnvironment(ss, r, ss.CurrentSchema)
             en.RunBlk(b)
             For Each kv In en.BindCache
                 Dim prm = r.Param(kv.Key)
@@ -490,23 +490,23 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' ODP.NET's ExecuteReader on a block or procedure reads its first ref cursor output.
-        Function Result(ps As OracleParameterCollection) As Rs
+        Function Result(ps As OracleParameterCollection) As ResultRows
             For Each p As OracleParameter In ps
                 Dim rc = TryCast(p.Value, Types.OracleRefCursor)
-                If p.Direction <> ParameterDirection.Input AndAlso rc IsNot Nothing Then Return New Rs With {.Names = rc.R.Names, .Types = rc.R.Types, .Rows = rc.R.Rows}
+                If p.Direction <> ParameterDirection.Input AndAlso rc IsNot Nothing Then Return New ResultRows With {.Names = rc.R.Names, .Types = rc.R.Types, .Rows = rc.R.Rows}
             Next
-            Return New Rs
+            Return New ResultRows
         End Function
 
         ' CommandType.StoredProcedure: parameters bind by position, or by name with BindByName; a ReturnValue parameter gets a function's result.
-        Function CallProc(ss As OracleSession, cmd As OracleCommand) As Rs
+        Function CallProc(ss As OracleSession, cmd As OracleCommand) As ResultRows
             Dim nm = cmd.CommandText.Trim().Split("."c).Select(Function(x) If(x.StartsWith(""""), x.Trim(""""c), x.Trim().ToUpperInvariant())).ToList()
-            Dim key = FindUnit(ss, nm, ss.CurrentSchema), args As New List(Of Arg), retP As OracleParameter = Nothing
+            Dim key = FindUnit(ss, nm, ss.CurrentSchema), args As New List(Of PlArgument), retP As OracleParameter = Nothing
             If key Is Nothing Then Throw Ora(6550, "line 1, column 7: PLS-00201: identifier '" & cmd.CommandText & "' must be declared")
             For Each p As OracleParameter In cmd.Parameters
                 If p.Direction = ParameterDirection.ReturnValue Then retP = p : Continue For
                 Dim pp = p
-                args.Add(New Arg With {.Name = If(cmd.BindByName, p.ParameterName.TrimStart(":"c).ToUpperInvariant(), Nothing), .GetV = Function() pp.InValue(), .SetV = Sub(v) pp.SetOut(v)})
+                args.Add(New PlArgument With {.Name = If(cmd.BindByName, p.ParameterName.TrimStart(":"c).ToUpperInvariant(), Nothing), .GetV = Function() pp.InValue(), .SetV = Sub(v) pp.SetOut(v)})
             Next
             Dim ret = Invoke(ss, key.Item1, key.Item2, Load(ss, key.Item1, key.Item2, nm.Last), nm.Last, args, retP Is Nothing)
             If retP IsNot Nothing Then retP.SetOut(ret)
@@ -515,12 +515,12 @@ Namespace Oracle.ManagedDataAccess.Client
 
         ' A stored function called from SQL through ora('CALL', 'OWNER.PKG.NAME', args...); '=>NAME' marks a named argument.
         Function CallFunction(ss As OracleSession, key As String, a() As Object) As Object
-            Dim k = key.Split("."c), args As New List(Of Arg), i = 0
+            Dim k = key.Split("."c), args As New List(Of PlArgument), i = 0
             While i < a.Length
                 Dim nmd = If(TypeOf a(i) Is String AndAlso CStr(a(i)).StartsWith("=>"), CStr(a(i)).Substring(2), Nothing)
                 If nmd IsNot Nothing Then i += 1
                 Dim v = a(i) : i += 1
-                args.Add(New Arg With {.Name = nmd, .GetV = Function() v})
+                args.Add(New PlArgument With {.Name = nmd, .GetV = Function() v})
             End While
             Return Invoke(ss, k(0), k(1), Load(ss, k(0), k(1), k(2)), k(2), args, False)
         End Function
@@ -538,7 +538,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' Reads a unit's source from ALL_SOURCE (an INVALID unit is recompiled first, as Oracle does) and returns what it defines.
-        Function Load(ss As OracleSession, owner As String, pkg As String, name As String) As Blk
+        Function Load(ss As OracleSession, owner As String, pkg As String, name As String) As PlBlock
             Dim obj = If(pkg = "", name, pkg), what = If(pkg = "", "", "package body ")
             Dim stat = Function(t As String)
                            Dim r = CStr(ss.Scalar("SELECT STATUS FROM ALL_OBJECTS WHERE OWNER = @p0 AND OBJECT_NAME = @p1 AND OBJECT_TYPE = @p2", owner, obj, t))
@@ -554,37 +554,37 @@ Namespace Oracle.ManagedDataAccess.Client
                 c.CommandText = "SELECT TEXT FROM ALL_SOURCE WHERE OWNER = @p0 AND NAME = @p1 AND TYPE = @p2 ORDER BY LINE"
                 c.Parameters.AddWithValue("@p0", owner) : c.Parameters.AddWithValue("@p1", obj) : c.Parameters.AddWithValue("@p2", type)
                 Using r = c.ExecuteReader()
-                    While r.Read() : lines.Add(If(F.Str(r.GetValue(0)), "")) : End While
+                    While r.Read() : lines.Add(If(OracleFunctions.Str(r.GetValue(0)), "")) : End While
                 End Using
             End Using
             Dim text = String.Concat(lines.Select(Function(l) If(l.EndsWith(vbLf), l, l & vbLf)))
             Return Cache.GetOrAdd(type & ":" & text, Function(k) New PlParser(Lexer.Lex(text)).Source())
         End Function
 
-        ' Runs a unit with actual arguments (by position or name); OUT values go back through each Arg.
-        Function Invoke(ss As OracleSession, owner As String, pkg As String, blk As Blk, name As String, args As List(Of Arg), proc As Boolean) As Object
+        ' Runs a unit with actual arguments (by position or name); OUT values go back through each PlArgument.
+        Function Invoke(ss As OracleSession, owner As String, pkg As String, blk As PlBlock, name As String, args As List(Of PlArgument), proc As Boolean) As Object
             Dim fits = Function(u As Unit) u.Name = name AndAlso u.IsFunc <> proc AndAlso u.Params.Count >= args.Count AndAlso args.All(Function(a) a.Name Is Nothing OrElse u.Params.Any(Function(p) p.Name = a.Name)) AndAlso
                                                u.Params.Where(Function(p, i) p.Init Is Nothing AndAlso i >= args.Count AndAlso Not args.Any(Function(a) a.Name = p.Name)).Count() = 0
             Dim unit = blk.Subs.Where(fits).OrderBy(Function(u) u.Params.Count).FirstOrDefault()
             If unit Is Nothing Then Throw Ora(6550, "PLS-00306: wrong number or types of arguments in call to '" & name & "'")
-            Dim en As New Env(ss, Nothing, owner) With {.Pkg = pkg, .PkgBlk = If(pkg = "", Nothing, blk)}
-            en.Scopes.Add(New Dictionary(Of String, PVar))
-            Dim prevSchema = ss.CurrentSchema, bound As New List(Of KeyValuePair(Of Decl, Arg))
+            Dim en As New PlEnvironment(ss, Nothing, owner) With {.Pkg = pkg, .PkgBlk = If(pkg = "", Nothing, blk)}
+            en.Scopes.Add(New Dictionary(Of String, PlVariable))
+            Dim prevSchema = ss.CurrentSchema, bound As New List(Of KeyValuePair(Of Decl, PlArgument))
             ss.CurrentSchema = owner
             Try
                 If pkg <> "" Then
                     For Each d In blk.Decls : en.Declare_(d) : Next
                 End If
-                Dim frame As New Dictionary(Of String, PVar)
+                Dim frame As New Dictionary(Of String, PlVariable)
                 en.Scopes.Add(frame)
                 For i = 0 To unit.Params.Count - 1
                     Dim p = unit.Params(i), a = args.FirstOrDefault(Function(x) x.Name = p.Name)
                     If a Is Nothing AndAlso i < args.Count AndAlso args(i).Name Is Nothing Then a = args(i)
-                    Dim pv As New PVar With {.T = p.Type}
-                    If a IsNot Nothing AndAlso p.Kind <> "O"c Then pv.V = Env.Coerce(a.GetV(), p.Type)
-                    If a Is Nothing AndAlso p.Init IsNot Nothing Then pv.V = Env.Coerce(en.Eval(p.Init), p.Type)
+                    Dim pv As New PlVariable With {.T = p.Type}
+                    If a IsNot Nothing AndAlso p.Kind <> "O"c Then pv.V = PlEnvironment.Coerce(a.GetV(), p.Type)
+                    If a Is Nothing AndAlso p.Init IsNot Nothing Then pv.V = PlEnvironment.Coerce(en.Eval(p.Init), p.Type)
                     frame(p.Name) = pv
-                    If a IsNot Nothing AndAlso p.Kind <> "I"c Then bound.Add(New KeyValuePair(Of Decl, Arg)(p, a))
+                    If a IsNot Nothing AndAlso p.Kind <> "I"c Then bound.Add(New KeyValuePair(Of Decl, PlArgument)(p, a))
                 Next
                 en.RunBlk(unit.Blk)
                 For Each kv In bound : kv.Value.SetV(frame(kv.Key.Name).V) : Next

@@ -6,7 +6,7 @@ Imports Mono.Data.Sqlite
 Namespace Oracle.ManagedDataAccess.Client
 
     ' A materialized result: column names and .NET types and rows, or the number of rows changed.
-    Friend Class Rs
+    Friend Class ResultRows
         Public Names As New List(Of String), Types As New List(Of Type), Rows As New List(Of Object()), Affected As Integer = -1
     End Class
 
@@ -79,7 +79,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Sub
 
         Friend Function Scalar(sql As String, ParamArray args() As Object) As Object
-            Using c = Cmd(sql, args.Select(AddressOf Em.Norm).ToList())
+            Using c = Cmd(sql, args.Select(AddressOf SqliteWriter.Norm).ToList())
                 Dim r = c.ExecuteScalar()
                 Return If(TypeOf r Is DBNull, Nothing, r)
             End Using
@@ -96,12 +96,12 @@ Namespace Oracle.ManagedDataAccess.Client
 
         ' Oracle SELECT/DML -> SQLite for this session, with no binds (for view texts and column defaults).
         Function TranslateSql(oracleSql As String) As String
-            Dim em As New Em(Me, Nothing)
+            Dim em As New SqliteWriter(Me, Nothing)
             Return em.Stmt(New SqlParser(Lexer.Lex(oracleSql)).Stmt())
         End Function
 
         ' Runs a command's statement; outside an OracleTransaction each statement commits (ODP.NET's autocommit).
-        Friend Function Run(c As OracleCommand) As Rs
+        Friend Function Run(c As OracleCommand) As ResultRows
             Dim prev = Current : Current = Me
             Try
                 If c.CommandType = CommandType.StoredProcedure Then Return Wrapped(Function() Plsql.CallProc(Me, c))
@@ -115,7 +115,7 @@ Namespace Oracle.ManagedDataAccess.Client
             End Try
         End Function
 
-        Function Wrapped(f As Func(Of Rs)) As Rs
+        Function Wrapped(f As Func(Of ResultRows)) As ResultRows
             Dim mode = If(TxnOpen, 2, 1), old = _wrap
             Exec(If(mode = 1, "BEGIN IMMEDIATE", "SAVEPOINT ora_stmt"))
             _wrap = mode
@@ -143,8 +143,8 @@ Namespace Oracle.ManagedDataAccess.Client
         End Sub
 
         ' One SQL statement (not PL/SQL): DDL goes to Catalog; ALTER SESSION SET CURRENT_SCHEMA; else SELECT/DML.
-        Friend Function RunSql(text As String, r As Resolver, Optional toks As List(Of Tk) = Nothing) As Rs
-            If Catalog.TryExecuteDdl(Me, text) Then Return New Rs
+        Friend Function RunSql(text As String, r As Resolver, Optional toks As List(Of Token) = Nothing) As ResultRows
+            If Catalog.TryExecuteDdl(Me, text) Then Return New ResultRows
             If text.TrimEnd().EndsWith(";") Then Throw Ora(911, "invalid character")
             toks = If(toks, Lexer.Lex(text))
             If toks(0).T = "ALTER" AndAlso toks(1).T = "SESSION" Then
@@ -154,18 +154,18 @@ Namespace Oracle.ManagedDataAccess.Client
                     If Scalar("SELECT 1 FROM STANDIN_USERS WHERE USERNAME = @p0 UNION SELECT 1 FROM ALL_OBJECTS WHERE OWNER = @p0", s) Is Nothing Then Throw Ora(1435, "user does not exist")
                     CurrentSchema = s
                 End If
-                Return New Rs
+                Return New ResultRows
             End If
             Dim p As New SqlParser(toks), st = p.Stmt()
             If p.Pk().K <> "E"c Then Throw p.Bad()
             Return RunSt(st, r)
         End Function
 
-        Friend Function RunSt(st As St, r As Resolver, Optional schema As String = Nothing) As Rs
-            Dim em As New Em(Me, r, schema), sql = em.Stmt(st)
+        Friend Function RunSt(st As SqlStatement, r As Resolver, Optional schema As String = Nothing) As ResultRows
+            Dim em As New SqliteWriter(Me, r, schema), sql = em.Stmt(st)
             If st.K = "SELECT" Then Return Query(sql, em.Prm, em.Hints)
             Try
-                Using c = Cmd(sql, em.Prm) : Return New Rs With {.Affected = c.ExecuteNonQuery()} : End Using
+                Using c = Cmd(sql, em.Prm) : Return New ResultRows With {.Affected = c.ExecuteNonQuery()} : End Using
             Catch ex As SqliteException
                 Throw Map(ex)
             End Try
@@ -179,8 +179,8 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' Reads all rows; each column gets one .NET type from its declared type, else the hint, else its values.
-        Friend Function Query(sql As String, prm As List(Of Object), hints As String) As Rs
-            Dim rs As New Rs, decl As New List(Of String)
+        Friend Function Query(sql As String, prm As List(Of Object), hints As String) As ResultRows
+            Dim rs As New ResultRows, decl As New List(Of String)
             Try
                 Using c = Cmd(sql, prm), r = c.ExecuteReader()
                     For i = 0 To r.FieldCount - 1 : rs.Names.Add(r.GetName(i)) : decl.Add(If(r.GetDataTypeName(i), "").ToUpperInvariant()) : Next
@@ -202,7 +202,7 @@ Namespace Oracle.ManagedDataAccess.Client
             For i = 0 To rs.Names.Count - 1
                 Dim d = decl(i), k = If(hints IsNot Nothing AndAlso i < hints.Length, hints(i), "?"c)
                 If d <> "" Then k = If(d.Contains("DATE") OrElse d.Contains("TIME"), "D"c, If(d.Contains("CHAR") OrElse d.Contains("CLOB") OrElse d.Contains("TEXT") OrElse d = "LONG", "S"c, "N"c))
-                rs.Types.Add(F.NormColumn(rs.Rows, i, k))
+                rs.Types.Add(OracleFunctions.NormColumn(rs.Rows, i, k))
             Next
             Return rs
         End Function
@@ -228,7 +228,7 @@ Namespace Oracle.ManagedDataAccess.Client
         Inherits Resolver
         ReadOnly Ps As OracleParameterCollection, ByName, Pl As Boolean, Names As New List(Of String)
 
-        Sub New(c As OracleCommand, toks As List(Of Tk), plsql As Boolean)
+        Sub New(c As OracleCommand, toks As List(Of Token), plsql As Boolean)
             Ps = c.Parameters : ByName = c.BindByName : Pl = plsql
             For Each t In toks
                 If t.K = "B"c AndAlso (Not plsql OrElse Not Names.Contains(t.T)) Then Names.Add(t.T)
@@ -241,7 +241,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return Ps(i)
         End Function
 
-        Overrides Function BindVal(b As Nd) As Object
+        Overrides Function BindVal(b As Node) As Object
             Return Param(b.S, b.Ix).InValue()
         End Function
     End Class

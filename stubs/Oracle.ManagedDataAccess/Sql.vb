@@ -6,45 +6,45 @@ Imports Mono.Data.Sqlite
 
 Namespace Oracle.ManagedDataAccess.Client
 
-    Friend Class Tk
+    Friend Class Token
         Public K As Char, T As String, Pos As Integer   ' I ident (upper), Q quoted ident, S string, N number, B bind, O operator, E end; Pos in the text
     End Class
 
     ' Expression node (K: s n null b id f op u case q list cast star isnull in between like exists pct named over).
-    Friend Class Nd
-        Public K, S As String, A As New List(Of Nd), Nm As List(Of String), Neg, Dist As Boolean
-        Public Q As Sel, B, Ov As Nd, Wg As List(Of Ob), Ix As Integer
+    Friend Class Node
+        Public K, S As String, A As New List(Of Node), Nm As List(Of String), Neg, Dist As Boolean
+        Public Q As SqlQuery, B, Ov As Node, Wg As List(Of OrderItem), Ix As Integer
     End Class
 
-    Friend Class Ob
-        Public E As Nd, Desc As Boolean, Nulls As String
+    Friend Class OrderItem
+        Public E As Node, Desc As Boolean, Nulls As String
     End Class
 
     ' A query: a compound (Subs joined by Ops) or one SELECT.
-    Friend Class Sel
-        Public Subs As List(Of Sel), Ops As List(Of String), Dist As Boolean
-        Public Items As New List(Of Nd), Als As New List(Of String), Into As List(Of Nd), From As New List(Of Src)
-        Public Where, Having As Nd, Group As List(Of Nd), Order As List(Of Ob)
+    Friend Class SqlQuery
+        Public Subs As List(Of SqlQuery), Ops As List(Of String), Dist As Boolean
+        Public Items As New List(Of Node), Als As New List(Of String), Into As List(Of Node), From As New List(Of FromItem)
+        Public Where, Having As Node, Group As List(Of Node), Order As List(Of OrderItem)
     End Class
 
-    Friend Class Src   ' K: T table, Q subquery, J join
-        Public K As Char, Nm As List(Of String), Al As String, Q As Sel, L, R As Src, JT As String, On_ As Nd
+    Friend Class FromItem   ' K: T table, Q subquery, J join
+        Public K As Char, Nm As List(Of String), Al As String, Q As SqlQuery, L, R As FromItem, JT As String, On_ As Node
     End Class
 
-    Friend Class St
-        Public K As String, Q As Sel, T, U As Src, Cols, SetL, ICols As List(Of String), Vals, SetV, IVals As List(Of Nd), Where, On_, UWhere, IWhere As Nd
+    Friend Class SqlStatement
+        Public K As String, Q As SqlQuery, T, U As FromItem, Cols, SetL, ICols As List(Of String), Vals, SetV, IVals As List(Of Node), Where, On_, UWhere, IWhere As Node
     End Class
 
     Friend Module Lexer
-        Function Lex(s As String) As List(Of Tk)
-            Dim r As New List(Of Tk), i = 0, n = s.Length
+        Function Lex(s As String) As List(Of Token)
+            Dim r As New List(Of Token), i = 0, n = s.Length
             Dim at = Function(k As Integer) If(k < n, s(k), ChrW(0))
             Dim word = Function(k As Integer)
                            While k < n AndAlso (Char.IsLetterOrDigit(s(k)) OrElse "_$#".IndexOf(s(k)) >= 0) : k += 1 : End While
                            Return k
                        End Function
             While i < n
-                Dim c = s(i), st = i, t As New Tk With {.Pos = i}
+                Dim c = s(i), st = i, t As New Token With {.Pos = i}
                 If Char.IsWhiteSpace(c) Then
                     i += 1 : Continue While
                 ElseIf c = "-"c AndAlso at(i + 1) = "-"c Then
@@ -81,7 +81,7 @@ Namespace Oracle.ManagedDataAccess.Client
                 End If
                 r.Add(t)
             End While
-            r.Add(New Tk With {.K = "E"c, .T = "", .Pos = n})
+            r.Add(New Token With {.K = "E"c, .T = "", .Pos = n})
             Return r
         End Function
 
@@ -92,14 +92,14 @@ Namespace Oracle.ManagedDataAccess.Client
 
     ' Recursive-descent parser for the Oracle SQL forms in use.
     Friend Class SqlParser
-        Friend Tks As List(Of Tk), P, NB As Integer
+        Friend Tks As List(Of Token), P, NB As Integer
         Shared ReadOnly Reserved As New HashSet(Of String)(("FROM WHERE GROUP ORDER HAVING UNION MINUS INTERSECT JOIN INNER LEFT RIGHT FULL CROSS ON AND OR NOT AS " &
             "INTO THEN ELSE END WHEN CONNECT START FOR USING SET VALUES RETURN LOOP IS IN LIKE BETWEEN WITHIN OVER SELECT WITH BULK OUTER EXCEPTION BEGIN IF ELSIF").Split(" "c))
 
-        Sub New(t As List(Of Tk))
+        Sub New(t As List(Of Token))
             Tks = t
         End Sub
-        Function Pk(Optional o As Integer = 0) As Tk
+        Function Pk(Optional o As Integer = 0) As Token
             Return Tks(Math.Min(P + o, Tks.Count - 1))
         End Function
         ' Is the token at P+o the keyword or operator w?
@@ -133,8 +133,8 @@ Namespace Oracle.ManagedDataAccess.Client
         Function IsQuery(Optional o As Integer = 0) As Boolean
             Return Iz("SELECT", o) OrElse Iz("WITH", o) OrElse (Iz("(", o) AndAlso IsQuery(o + 1))
         End Function
-        Function Lst(f As Func(Of Nd)) As List(Of Nd)
-            Dim l As New List(Of Nd)
+        Function Lst(f As Func(Of Node)) As List(Of Node)
+            Dim l As New List(Of Node)
             Do : l.Add(f()) : Loop While Eat(",")
             Return l
         End Function
@@ -142,8 +142,8 @@ Namespace Oracle.ManagedDataAccess.Client
             Need("(") : Dim r = f() : Need(")") : Return r
         End Function
 
-        Function Stmt() As St
-            Dim s As New St
+        Function Stmt() As SqlStatement
+            Dim s As New SqlStatement
             If IsQuery() Then
                 s.K = "SELECT" : s.Q = Query()
             ElseIf Eat("INSERT") Then
@@ -175,43 +175,43 @@ Namespace Oracle.ManagedDataAccess.Client
             Return s
         End Function
 
-        Sub SetList(s As St)
-            s.SetL = New List(Of String) : s.SetV = New List(Of Nd)
+        Sub SetList(s As SqlStatement)
+            s.SetL = New List(Of String) : s.SetV = New List(Of Node)
             Do : s.SetL.Add(Name().Last) : Need("=") : s.SetV.Add(Expr()) : Loop While Eat(",")
         End Sub
         Function Cols() As List(Of String)
-            Return Par(Function() Lst(Function() New Nd With {.S = Name().Last}).Select(Function(x) x.S).ToList())
+            Return Par(Function() Lst(Function() New Node With {.S = Name().Last}).Select(Function(x) x.S).ToList())
         End Function
-        Function Tbl() As Src
-            Return New Src With {.K = "T"c, .Nm = Name(), .Al = If(IsAlias(), Ident(), Nothing)}
+        Function Tbl() As FromItem
+            Return New FromItem With {.K = "T"c, .Nm = Name(), .Al = If(IsAlias(), Ident(), Nothing)}
         End Function
 
-        Function Query() As Sel
+        Function Query() As SqlQuery
             Dim q = QTerm()
             If Iz("UNION") OrElse Iz("MINUS") OrElse Iz("INTERSECT") Then
-                q = New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)}
+                q = New SqlQuery With {.Subs = New List(Of SqlQuery) From {q}, .Ops = New List(Of String)}
                 While Iz("UNION") OrElse Iz("MINUS") OrElse Iz("INTERSECT")
                     Dim op = Pk().T : P += 1
                     q.Ops.Add(If(op = "MINUS", "EXCEPT", If(op = "UNION" AndAlso Eat("ALL"), "UNION ALL", op))) : q.Subs.Add(QTerm())
                 End While
             End If
             If Iz("ORDER") Then
-                If q.Order IsNot Nothing Then q = New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)}
+                If q.Order IsNot Nothing Then q = New SqlQuery With {.Subs = New List(Of SqlQuery) From {q}, .Ops = New List(Of String)}
                 q.Order = OrderBy()
             End If
             Return q
         End Function
 
-        Function QTerm() As Sel
+        Function QTerm() As SqlQuery
             If Iz("(") Then
                 Dim q = Par(AddressOf Query)
-                Return If(q.Subs Is Nothing AndAlso q.Order Is Nothing, q, New Sel With {.Subs = New List(Of Sel) From {q}, .Ops = New List(Of String)})
+                Return If(q.Subs Is Nothing AndAlso q.Order Is Nothing, q, New SqlQuery With {.Subs = New List(Of SqlQuery) From {q}, .Ops = New List(Of String)})
             End If
             Need("SELECT")
-            Dim s As New Sel With {.Dist = Eat("DISTINCT") OrElse Eat("UNIQUE")}
+            Dim s As New SqlQuery With {.Dist = Eat("DISTINCT") OrElse Eat("UNIQUE")}
             Eat("ALL")
             Do
-                If Eat("*") Then s.Items.Add(New Nd With {.K = "star", .S = ""}) : s.Als.Add(Nothing) : Continue Do
+                If Eat("*") Then s.Items.Add(New Node With {.K = "star", .S = ""}) : s.Als.Add(Nothing) : Continue Do
                 Dim st = P, e = Expr(), al As String = Nothing
                 If Eat("AS") OrElse IsAlias() Then
                     al = Ident()
@@ -235,7 +235,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return s
         End Function
 
-        Function JoinChain() As Src
+        Function JoinChain() As FromItem
             Dim l = SrcPrim()
             Do
                 Dim jt As String = Nothing
@@ -248,25 +248,25 @@ Namespace Oracle.ManagedDataAccess.Client
                 Else
                     Return l
                 End If
-                l = New Src With {.K = "J"c, .L = l, .JT = jt, .R = SrcPrim()}
+                l = New FromItem With {.K = "J"c, .L = l, .JT = jt, .R = SrcPrim()}
                 If jt <> "CROSS" Then Need("ON") : l.On_ = Expr()
             Loop
         End Function
 
-        Function SrcPrim() As Src
-            Dim s As Src
+        Function SrcPrim() As FromItem
+            Dim s As FromItem
             If Iz("(") AndAlso Not IsQuery(1) Then Return Par(AddressOf JoinChain)
-            s = If(Iz("("), New Src With {.K = "Q"c, .Q = Par(AddressOf Query)}, New Src With {.K = "T"c, .Nm = Name()})
+            s = If(Iz("("), New FromItem With {.K = "Q"c, .Q = Par(AddressOf Query)}, New FromItem With {.K = "T"c, .Nm = Name()})
             Eat("AS")
             If IsAlias() Then s.Al = Ident()
             Return s
         End Function
 
-        Function OrderBy() As List(Of Ob)
+        Function OrderBy() As List(Of OrderItem)
             Need("ORDER") : Need("BY")
-            Dim l As New List(Of Ob)
+            Dim l As New List(Of OrderItem)
             Do
-                Dim o As New Ob With {.E = Expr(), .Desc = Eat("DESC")}
+                Dim o As New OrderItem With {.E = Expr(), .Desc = Eat("DESC")}
                 Eat("ASC")
                 If Eat("NULLS") Then o.Nulls = Ident()
                 l.Add(o)
@@ -274,23 +274,23 @@ Namespace Oracle.ManagedDataAccess.Client
             Return l
         End Function
 
-        Shared Function Mk(k As String, s As String, ParamArray a() As Nd) As Nd
-            Dim n As New Nd With {.K = k, .S = s} : n.A.AddRange(a) : Return n
+        Shared Function Mk(k As String, s As String, ParamArray a() As Node) As Node
+            Dim n As New Node With {.K = k, .S = s} : n.A.AddRange(a) : Return n
         End Function
 
-        Function Expr() As Nd
+        Function Expr() As Node
             Dim l = AndE()
             While Eat("OR") : l = Mk("op", "OR", l, AndE()) : End While
             Return l
         End Function
-        Function AndE() As Nd
+        Function AndE() As Node
             Dim l = NotE()
             While Eat("AND") : l = Mk("op", "AND", l, NotE()) : End While
             Return l
         End Function
-        Function NotE() As Nd
+        Function NotE() As Node
             If Eat("NOT") Then Return Mk("u", "NOT", NotE())
-            If Iz("EXISTS") AndAlso Iz("(", 1) Then P += 1 : Return New Nd With {.K = "exists", .Q = Par(AddressOf Query)}
+            If Iz("EXISTS") AndAlso Iz("(", 1) Then P += 1 : Return New Node With {.K = "exists", .Q = Par(AddressOf Query)}
             Dim l = Add()
             Do
                 Dim t = Pk()
@@ -318,39 +318,39 @@ Namespace Oracle.ManagedDataAccess.Client
                 End If
             Loop
         End Function
-        Function Add() As Nd
+        Function Add() As Node
             Dim l = Mul()
             While Iz("+") OrElse Iz("-") OrElse Iz("||") : P += 1 : l = Mk("op", Pk(-1).T, l, Mul()) : End While
             Return l
         End Function
-        Function Mul() As Nd
+        Function Mul() As Node
             Dim l = Un()
             While Iz("*") OrElse Iz("/") : P += 1 : l = Mk("op", Pk(-1).T, l, Un()) : End While
             Return l
         End Function
-        Function Un() As Nd
+        Function Un() As Node
             If Eat("-") Then Return Mk("u", "-", Un())
             If Eat("+") Then Return Un()
             Return Prim()
         End Function
 
-        Function Prim() As Nd
+        Function Prim() As Node
             Dim t = Pk()
             Select Case t.K
-                Case "S"c : P += 1 : Return New Nd With {.K = "s", .S = t.T}
-                Case "N"c : P += 1 : Return New Nd With {.K = "n", .S = t.T}
-                Case "B"c : P += 1 : NB += 1 : Return New Nd With {.K = "b", .S = t.T, .Ix = NB - 1}
+                Case "S"c : P += 1 : Return New Node With {.K = "s", .S = t.T}
+                Case "N"c : P += 1 : Return New Node With {.K = "n", .S = t.T}
+                Case "B"c : P += 1 : NB += 1 : Return New Node With {.K = "b", .S = t.T, .Ix = NB - 1}
                 Case "O"c
-                    If Eat("*") Then Return New Nd With {.K = "star", .S = ""}
+                    If Eat("*") Then Return New Node With {.K = "star", .S = ""}
                     If Not Eat("(") Then Exit Select
                     If IsQuery() Then
-                        Dim q As New Nd With {.K = "q", .Q = Query()} : Need(")") : Return q
+                        Dim q As New Node With {.K = "q", .Q = Query()} : Need(")") : Return q
                     End If
                     Dim l = Lst(AddressOf Expr) : Need(")")
                     Return If(l.Count = 1, l(0), Mk("list", Nothing, l.ToArray()))
                 Case "I"c, "Q"c
                     If t.K = "I"c Then
-                        If Eat("NULL") Then Return New Nd With {.K = "null"}
+                        If Eat("NULL") Then Return New Node With {.K = "null"}
                         If Eat("CASE") Then
                             Dim n = Mk("case", Nothing, If(Iz("WHEN"), Nothing, Expr()))
                             While Eat("WHEN") : n.A.Add(Expr()) : Need("THEN") : n.A.Add(Expr()) : End While
@@ -365,31 +365,31 @@ Namespace Oracle.ManagedDataAccess.Client
                     End If
                     Dim nm As New List(Of String) From {Ident()}
                     While Eat(".")
-                        If Eat("*") Then Return New Nd With {.K = "star", .S = String.Join(".", nm), .Nm = nm}
+                        If Eat("*") Then Return New Node With {.K = "star", .S = String.Join(".", nm), .Nm = nm}
                         nm.Add(Ident())
                     End While
                     If Iz("(") Then Return Call_(nm)
-                    If Iz("%") AndAlso Pk(1).K = "I"c Then P += 2 : Return New Nd With {.K = "pct", .Nm = nm, .S = Pk(-1).T}
-                    Return New Nd With {.K = "id", .Nm = nm}
+                    If Iz("%") AndAlso Pk(1).K = "I"c Then P += 2 : Return New Node With {.K = "pct", .Nm = nm, .S = Pk(-1).T}
+                    Return New Node With {.K = "id", .Nm = nm}
             End Select
             Throw Ora(936, "missing expression")
         End Function
 
-        Function Call_(nm As List(Of String)) As Nd
-            Dim f As New Nd With {.K = "f", .Nm = nm, .S = String.Join(".", nm)}
+        Function Call_(nm As List(Of String)) As Node
+            Dim f As New Node With {.K = "f", .Nm = nm, .S = String.Join(".", nm)}
             If f.S.StartsWith("SYS.") Then f.S = f.S.Substring(4)
             P += 1 : f.Dist = Eat("DISTINCT")
             If Not Iz(")") Then
                 f.A = Lst(Function()
-                              If Iz("*") AndAlso Iz(")", 1) Then P += 1 : Return New Nd With {.K = "star", .S = ""}
+                              If Iz("*") AndAlso Iz(")", 1) Then P += 1 : Return New Node With {.K = "star", .S = ""}
                               If Pk().K <> "I"c OrElse Not Iz("=>", 1) Then Return Expr()
-                              Dim n As New Nd With {.K = "named", .S = Ident()} : P += 1 : n.A.Add(Expr()) : Return n
+                              Dim n As New Node With {.K = "named", .S = Ident()} : P += 1 : n.A.Add(Expr()) : Return n
                           End Function)
             End If
             Need(")")
             If Iz("WITHIN") Then P += 1 : Need("GROUP") : f.Wg = Par(AddressOf OrderBy)
             If Eat("OVER") Then
-                Need("(") : f.Ov = New Nd With {.K = "over", .S = ""}
+                Need("(") : f.Ov = New Node With {.K = "over", .S = ""}
                 If Eat("PARTITION") Then Need("BY") : f.Ov.A = Lst(AddressOf Expr)
                 If Iz("ORDER") Then f.Ov.Wg = OrderBy()
                 While Not Eat(")")
@@ -403,29 +403,29 @@ Namespace Oracle.ManagedDataAccess.Client
 
     ' Resolves what is not a column: binds, PL/SQL variables, cursor attributes, the package's own functions.
     Friend Class Resolver
-        Overridable Function BindVal(b As Nd) As Object
+        Overridable Function BindVal(b As Node) As Object
             Throw Ora(1008, "not all variables bound")
         End Function
         Overridable Function TryVar(nm As List(Of String), ByRef v As Object) As Boolean
             Return False
         End Function
-        Overridable Function Attr(e As Nd) As Object
+        Overridable Function Attr(e As Node) As Object
             Throw Ora(904, """" & String.Join(".", e.Nm) & "%" & e.S & """: invalid identifier")
         End Function
-        Overridable Function LocalFn(f As Nd) As String
+        Overridable Function LocalFn(f As Node) As String
             Return Nothing
         End Function
     End Class
 
     ' Writes a parsed statement as SQLite SQL; values go into parameters @p0, @p1, ...
-    Friend Class Em
+    Friend Class SqliteWriter
         Public Ss As OracleSession, Schema As String, R As Resolver, Prm As New List(Of Object), Hints As String
         Private ReadOnly Sc As New List(Of Dictionary(Of String, Object)), Vars As Boolean
         Shared ReadOnly Native As New HashSet(Of String)("COUNT SUM AVG MIN MAX ROW_NUMBER RANK DENSE_RANK LAG LEAD FIRST_VALUE LAST_VALUE ABS UPPER LOWER NULLIF LENGTH COALESCE".Split(" "c))
         Shared ReadOnly Custom As New HashSet(Of String)("SUBSTR INSTR REPLACE TRIM LTRIM RTRIM REGEXP_SUBSTR REGEXP_INSTR TO_CHAR TO_DATE TO_TIMESTAMP TO_NUMBER TRUNC ROUND SIMPLE_SQL_NAME".Split(" "c))
 
         Sub New(s As OracleSession, r As Resolver, Optional schema As String = Nothing)
-            Ss = s : Me.Schema = If(schema, s.CurrentSchema) : Me.R = If(r, New Resolver) : Vars = TypeOf Me.R Is Env
+            Ss = s : Me.Schema = If(schema, s.CurrentSchema) : Me.R = If(r, New Resolver) : Vars = TypeOf Me.R Is PlEnvironment
         End Sub
 
         Function P(v As Object) As String
@@ -442,7 +442,7 @@ Namespace Oracle.ManagedDataAccess.Client
                     Return If(d = Decimal.Truncate(d) AndAlso Math.Abs(d) < 9.2E+18D, CObj(CLng(d)), CDbl(d))
                 Case TypeCode.Single, TypeCode.Double : Return CDbl(v)
                 Case TypeCode.Boolean : Return If(CBool(v), 1L, 0L)
-                Case TypeCode.DateTime : Return F.DT(CDate(v))
+                Case TypeCode.DateTime : Return OracleFunctions.DT(CDate(v))
                 Case TypeCode.Object : Throw Ora(932, "inconsistent datatypes: unexpected " & v.GetType().Name)
             End Select
             Return Convert.ToInt64(v)
@@ -451,14 +451,14 @@ Namespace Oracle.ManagedDataAccess.Client
         Shared Function Br(n As String) As String
             Return "[" & n & "]"
         End Function
-        Function Lst(l As IEnumerable(Of Nd)) As String
+        Function Lst(l As IEnumerable(Of Node)) As String
             Return String.Join(", ", l.Select(Function(x) E(x)))
         End Function
-        Function Als(t As Src) As String
+        Function Als(t As FromItem) As String
             Return Br(If(t.Al, t.Nm.Last))
         End Function
 
-        Function Stmt(s As St) As String
+        Function Stmt(s As SqlStatement) As String
             Dim t = If(s.T Is Nothing, Nothing, Table(s.T.Nm)), sql As String
             Select Case s.K
                 Case "SELECT"
@@ -497,10 +497,10 @@ Namespace Oracle.ManagedDataAccess.Client
             Return Br(own & "." & n)
         End Function
 
-        ' A new name scope: alias -> its columns (a set) or its table (Src, columns looked up when needed).
-        Sub Push(srcs As IEnumerable(Of Src))
+        ' A new name scope: alias -> its columns (a set) or its table (FromItem, columns looked up when needed).
+        Sub Push(srcs As IEnumerable(Of FromItem))
             Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-            Dim add As Action(Of Src) = Nothing
+            Dim add As Action(Of FromItem) = Nothing
             add = Sub(s)
                       If s.K = "J"c Then
                           add(s.L) : add(s.R)
@@ -518,10 +518,10 @@ Namespace Oracle.ManagedDataAccess.Client
             Return Sc.Any(Function(d) d.ContainsKey(a))
         End Function
         Function IsColumn(c As String) As Boolean
-            Return Sc.Any(Function(d) d.Values.Any(Function(v) If(TypeOf v Is Src, Ss.Columns(Table(DirectCast(v, Src).Nm)).Contains(c), v IsNot Nothing AndAlso DirectCast(v, HashSet(Of String)).Contains(c))))
+            Return Sc.Any(Function(d) d.Values.Any(Function(v) If(TypeOf v Is FromItem, Ss.Columns(Table(DirectCast(v, FromItem).Nm)).Contains(c), v IsNot Nothing AndAlso DirectCast(v, HashSet(Of String)).Contains(c))))
         End Function
 
-        Function Query(q As Sel) As String
+        Function Query(q As SqlQuery) As String
             If q.Subs Is Nothing Then Return Core(q, True)
             Dim sb As New StringBuilder
             For i = 0 To q.Subs.Count - 1
@@ -535,7 +535,7 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' Takes "ROWNUM < n" style conjuncts out of a WHERE clause (ByRef); returns the row limit (em Nothing: only tells).
-        Shared Function Take(ByRef w As Nd, em As Em) As String
+        Shared Function Take(ByRef w As Node, em As SqliteWriter) As String
             If w Is Nothing Then Return Nothing
             If w.K = "op" AndAlso w.S = "AND" Then
                 Dim l = w.A(0), r = w.A(1), a = Take(l, em), b = Take(r, em)
@@ -544,8 +544,8 @@ Namespace Oracle.ManagedDataAccess.Client
                 Return If(a IsNot Nothing AndAlso b IsNot Nothing, "min(" & a & ", " & b & ")", If(a, b))
             End If
             If w.K <> "op" Then Return Nothing
-            Dim rn = Function(y As Nd) y.K = "id" AndAlso y.Nm.Count = 1 AndAlso y.Nm(0) = "ROWNUM"
-            Dim op = w.S, v As Nd = Nothing
+            Dim rn = Function(y As Node) y.K = "id" AndAlso y.Nm.Count = 1 AndAlso y.Nm(0) = "ROWNUM"
+            Dim op = w.S, v As Node = Nothing
             If rn(w.A(0)) Then
                 v = w.A(1)
             ElseIf rn(w.A(1)) Then
@@ -557,7 +557,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return If(op = "<", "((" & x & ") - 1)", If(op = "<=", "(" & x & ")", "(CASE WHEN (" & x & ") = 1 THEN 1 ELSE 0 END)"))
         End Function
 
-        Function Core(q As Sel, withOrder As Boolean) As String
+        Function Core(q As SqlQuery, withOrder As Boolean) As String
             Push(q.From)
             Dim sb As New StringBuilder("SELECT " & If(q.Dist, "DISTINCT ", ""))
             sb.Append(String.Join(", ", q.Items.Select(Function(it, i) If(it.K = "star", E(it), E(it) & " AS " & Br(q.Als(i))))))
@@ -573,21 +573,21 @@ Namespace Oracle.ManagedDataAccess.Client
         End Function
 
         ' Oracle sorts NULLs last ascending and first descending.
-        Function Ords(l As List(Of Ob)) As String
+        Function Ords(l As List(Of OrderItem)) As String
             Return String.Join(", ", l.Select(Function(o) E(o.E) & If(o.Desc, " DESC", "") & " NULLS " & If(o.Nulls, If(o.Desc, "FIRST", "LAST"))))
         End Function
 
-        Function FromSrc(s As Src) As String
+        Function FromSrc(s As FromItem) As String
             If s.K = "J"c Then Return FromSrc(s.L) & " " & s.JT & " JOIN " & FromSrc(s.R) & If(s.On_ Is Nothing, "", " ON " & E(s.On_))
             If s.K = "Q"c Then Return "(" & Query(s.Q) & ")" & If(s.Al Is Nothing, "", " AS " & Br(s.Al))
             Return Table(s.Nm) & " AS " & Als(s)
         End Function
 
         ' Expected kinds (N, S, D or ?) of a query's result columns, through * of subqueries.
-        Function HintsOf(q As Sel) As String
+        Function HintsOf(q As SqlQuery) As String
             While q.Subs IsNot Nothing : q = q.Subs(0) : End While
-            Dim sb As New StringBuilder, leaves As New List(Of Src)
-            Dim walk As Action(Of Src) = Sub(x)
+            Dim sb As New StringBuilder, leaves As New List(Of FromItem)
+            Dim walk As Action(Of FromItem) = Sub(x)
                                              If x.K = "J"c Then walk(x.L) : walk(x.R) Else leaves.Add(x)
                                          End Sub
             q.From.ForEach(walk)
@@ -600,7 +600,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return sb.ToString()
         End Function
 
-        Function Ty(e As Nd) As Char
+        Function Ty(e As Node) As Char
             Dim v As Object = Nothing
             Select Case e.K
                 Case "s" : Return "S"c
@@ -642,7 +642,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return If(t.Contains("CHAR") OrElse t.Contains("CLOB"), "S"c, "N"c)
         End Function
 
-        Function E(x As Nd) As String
+        Function E(x As Node) As String
             Dim a = x.A
             Select Case x.K
                 Case "s" : Return If(x.S = "", "NULL", "'" & x.S.Replace("'", "''") & "'")
@@ -671,8 +671,8 @@ Namespace Oracle.ManagedDataAccess.Client
                 Case "op"
                     Select Case x.S
                         Case "||"
-                            Dim l As New List(Of Nd)
-                            Dim flat As Action(Of Nd) = Sub(y)
+                            Dim l As New List(Of Node)
+                            Dim flat As Action(Of Node) = Sub(y)
                                                             If y.K = "op" AndAlso y.S = "||" Then flat(y.A(0)) : flat(y.A(1)) Else l.Add(y)
                                                         End Sub
                             flat(x) : Return "ora('CAT', " & Lst(l) & ")"
@@ -685,7 +685,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Throw Ora(936, "missing expression")
         End Function
 
-        Function Id(e As Nd) As String
+        Function Id(e As Node) As String
             Dim nm = e.Nm, n = nm.Count, v As Object = Nothing
             If n >= 2 AndAlso (nm(n - 1) = "NEXTVAL" OrElse nm(n - 1) = "CURRVAL") Then Return "ora('" & nm(n - 1) & "', '" & If(n > 2, nm(n - 3), Schema) & "', '" & nm(n - 2) & "')"
             If n = 1 Then
@@ -705,7 +705,7 @@ Namespace Oracle.ManagedDataAccess.Client
             Return Br(nm(n - 2)) & "." & Br(nm(n - 1))
         End Function
 
-        Function Fn(f As Nd) As String
+        Function Fn(f As Node) As String
             Dim a = f.A, nm = f.S.Replace("DBMS_ASSERT.", ""), args = If(f.Dist, "DISTINCT ", "") & Lst(a)
             Select Case nm
                 Case "NVL" : Return "coalesce(" & args & ")"
@@ -717,7 +717,7 @@ Namespace Oracle.ManagedDataAccess.Client
                     For i = 1 To a.Count - 2 Step 2 : sb.Append(" WHEN " & x0 & " IS " & E(a(i)) & " THEN " & E(a(i + 1))) : Next
                     Return sb.Append(If(a.Count Mod 2 = 0, " ELSE " & E(a.Last), "") & " END)").ToString()
                 Case "LISTAGG"
-                    Dim sep = If(a.Count > 1, E(a(1)), "''"), keys = If(f.Wg, New List(Of Ob))
+                    Dim sep = If(a.Count > 1, E(a(1)), "''"), keys = If(f.Wg, New List(Of OrderItem))
                     If f.Ov Is Nothing Then Return "olistagg(" & E(a(0)) & ", " & sep & ", '" & String.Concat(keys.Select(Function(o) If(o.Desc, "D", "A"))) & "'" & String.Concat(keys.Select(Function(o) ", " & E(o.E))) & ")"
                     Return "group_concat(" & E(a(0)) & ", " & sep & ") OVER (" & If(f.Ov.A.Count > 0, "PARTITION BY " & Lst(f.Ov.A) & " ", "") &
                         If(f.Wg Is Nothing, "", "ORDER BY " & Ords(f.Wg) & " ") & "ROWS BETWEEN UNBOUNDED PRECEDING AND UNBOUNDED FOLLOWING)"
@@ -741,7 +741,7 @@ Namespace Oracle.ManagedDataAccess.Client
     End Class
 
     ' Oracle's scalar functions, date formats and value conversions, called from SQL as ora('NAME', ...).
-    Friend Module F
+    Friend Module OracleFunctions
         ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
         ReadOnly DateRx As New Regex("^\d{4}-\d\d-\d\d( \d\d:\d\d:\d\d(\.\d+)?)?$")
         ReadOnly Mon() As String = "JANUARY FEBRUARY MARCH APRIL MAY JUNE JULY AUGUST SEPTEMBER OCTOBER NOVEMBER DECEMBER".Split(" "c)
@@ -779,7 +779,7 @@ Namespace Oracle.ManagedDataAccess.Client
         ' A number for SQLite (Long or Double); text that is no number gives ORA-01722.
         Function ToNum(v As Object) As Object
             If TypeOf v Is Long OrElse TypeOf v Is Double Then Return v
-            If Not TypeOf v Is String Then Return Em.Norm(v)
+            If Not TypeOf v Is String Then Return SqliteWriter.Norm(v)
             Dim s = CStr(v).Trim(), l As Long, d As Double
             If Long.TryParse(s, NumberStyles.AllowLeadingSign, Inv, l) Then Return l
             If Double.TryParse(s, NumberStyles.Float, Inv, d) Then Return d
@@ -960,7 +960,7 @@ Namespace Oracle.ManagedDataAccess.Client
                     End Try
                     If r Is Nothing Then Throw Ora(2289, "sequence does not exist")
                     ss.CurrVals(key) = r : Return r
-                Case "CALL" : Return Em.Norm(Plsql.CallFunction(OracleSession.Current, CStr(a(1)), a.Skip(2).ToArray()))
+                Case "CALL" : Return SqliteWriter.Norm(Plsql.CallFunction(OracleSession.Current, CStr(a(1)), a.Skip(2).ToArray()))
                 Case "REPLACE" : Return If(has(1), Nz(If(has(2), Str(a(1)).Replace(Str(a(2)), If(has(3), Str(a(3)), "")), Str(a(1)))), DBNull.Value)
             End Select
             If Not has(1) Then Return DBNull.Value
@@ -1003,7 +1003,7 @@ Namespace Oracle.ManagedDataAccess.Client
                         Return DT(If(f.StartsWith("M"), New DateTime(d.Year, d.Month, 1), If(f.StartsWith("Y"), New DateTime(d.Year, 1, 1), If(f.StartsWith("HH"), d.Date.AddHours(d.Hour), If(f = "MI", d.Date.AddHours(d.Hour).AddMinutes(d.Minute), d.Date)))))
                     End If
                     Dim x = Num(a(1)), p = CDec(Math.Pow(10, opt(2, 0)))
-                    Return Em.Norm(If(n = "TRUNC", Decimal.Truncate(x * p), Math.Round(x * p, MidpointRounding.AwayFromZero)) / p)
+                    Return SqliteWriter.Norm(If(n = "TRUNC", Decimal.Truncate(x * p), Math.Round(x * p, MidpointRounding.AwayFromZero)) / p)
                 Case "DIV"
                     If Not has(2) Then Return DBNull.Value
                     If Dbl(a(2)) = 0 Then Throw Ora(1476, "divisor is equal to zero")
@@ -1032,7 +1032,7 @@ Namespace Oracle.ManagedDataAccess.Client
     Public NotInheritable Class OraFn
         Inherits SqliteFunction
         Public Overrides Function Invoke(args() As Object) As Object
-            Return F.Invoke(CStr(args(0)), args)
+            Return OracleFunctions.Invoke(CStr(args(0)), args)
         End Function
     End Class
 
@@ -1052,13 +1052,13 @@ Namespace Oracle.ManagedDataAccess.Client
                           For k = 0 To dirs.Length - 1
                               Dim a = x(3 + k), b = y(3 + k)
                               Dim r = If(TypeOf a Is DBNull OrElse TypeOf b Is DBNull, If(TypeOf a Is DBNull, 1, 0) - If(TypeOf b Is DBNull, 1, 0),
-                                      If(TypeOf a Is String OrElse TypeOf b Is String, String.CompareOrdinal(F.Str(a), F.Str(b)), F.Dbl(a).CompareTo(F.Dbl(b))))
+                                      If(TypeOf a Is String OrElse TypeOf b Is String, String.CompareOrdinal(OracleFunctions.Str(a), OracleFunctions.Str(b)), OracleFunctions.Dbl(a).CompareTo(OracleFunctions.Dbl(b))))
                               If r <> 0 Then Return If(dirs(k) = "D"c, -r, r)
                           Next
                           Return 0
                       End Function
             Dim sorted = l.Select(Function(v, i) Tuple.Create(v, i)).OrderBy(Function(p) p.Item1, Comparer(Of Object()).Create(Function(x, y) cmp(x, y))).ThenBy(Function(p) p.Item2)
-            Return String.Join(If(F.Str(l(0)(1)), ""), sorted.Select(Function(p) F.Str(p.Item1(0))))
+            Return String.Join(If(OracleFunctions.Str(l(0)(1)), ""), sorted.Select(Function(p) OracleFunctions.Str(p.Item1(0))))
         End Function
     End Class
 
