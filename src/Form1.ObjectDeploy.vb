@@ -129,9 +129,7 @@ Partial Public Class Form1
             pForm.fnShowMessageNoSleep("Refreshing entire project", 0)
             InitializeMainForm(cbDeployManagerProject, New System.EventArgs)
             ' The binding above loads the first project; its workers must end before the stored one is selected.
-            Do While loadRunWorker.IsBusy Or loadRunWorkerObjectsComparison.IsBusy
-                Application.DoEvents()
-            Loop
+            WaitForProjectLoads()
             cbDeployManagerProject.SelectedValue = CDec(_selectedProjectId)
             Me.Enabled = True
         End Using

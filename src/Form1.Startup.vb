@@ -319,9 +319,7 @@ WHERE
             End Using
 
             'start repo load, once the previous project's loads have ended (a busy worker throws)
-            Do While loadRunWorker.IsBusy Or loadRunWorkerObjectsComparison.IsBusy
-                Application.DoEvents()
-            Loop
+            WaitForProjectLoads()
             loadRunWorker.RunWorkerAsync()
 
             'reset load flag
@@ -350,6 +348,13 @@ WHERE
         If _projectFileRepo Like "\\some_network_path*" Then
             MsgBox("You may want to change the default project network path (PROJECT_FILE_REPO). Currently, after deploy, scripts will be copied to the dummy non-existant path: " & _projectFileRepo, MsgBoxStyle.Exclamation, Me.Text)
         End If
+    End Sub
+
+    ' Keeps the form responsive until the project loader and the comparison loader have ended.
+    Private Sub WaitForProjectLoads()
+        Do While loadRunWorker.IsBusy Or loadRunWorkerObjectsComparison.IsBusy
+            Application.DoEvents()
+        Loop
     End Sub
 
     Private Sub LoadSourceEnvironments(con As OracleConnection)
